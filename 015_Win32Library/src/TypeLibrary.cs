@@ -45,6 +45,7 @@ namespace Win32Library
 		None = 1,
 		Demo = 2,
 		Annual = 3,
-		Lifetime = 4
+		Lifetime = 4,
+		Other = 5
 	}
 }
