@@ -22,6 +22,9 @@ namespace GoogleSearchLibraries	{
 		EmailRead,
 		EmailReadWithAttachment,
 		Chat,
-		Web
+		Web,
+		// The names the desktop search pane (GoogleListViewHandler) uses.
+		Musicfile, Picturefile, Videofile, Folder,
+		Excelfile = ExcelFile, Ppt = PowerPointFile, Pdffile = PDFFile, Word = WordFile, Text = TextFile, Mail = EmailRead, Vmail = EmailReadWithAttachment
 	}
 }

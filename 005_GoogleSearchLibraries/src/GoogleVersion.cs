@@ -10,6 +10,7 @@ namespace GoogleSearchLibraries
         /// GetDocumentFromUrl.
         /// </summary>
         OriginalVersion, 
-        APIVersion
+        APIVersion,
+        DesktopVersion = OriginalVersion
     }
 }

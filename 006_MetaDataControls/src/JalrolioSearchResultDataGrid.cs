@@ -152,6 +152,12 @@ namespace MetaDataControls
             base.OnMouseMove(e);
         }
 
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            mDown = new Point(e.X, e.Y);
+            base.OnMouseDown(e);
+        }
+
         protected override void OnMouseUp(MouseEventArgs e)
         {
             System.Windows.Forms.DataGrid.HitTestInfo hit = this.HitTest(new Point(e.X, e.Y));
