@@ -119,6 +119,15 @@ namespace GoogleSearchLibraries
                 }
 
                 dTable.EndLoadData();
+                // Mono leaves a read-only grid that was bound while empty with no rows and no
+                // current row after the load; binding again and moving to the first row shows them.
+                BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
+                if (manager.Position < 0 && manager.Count > 0)
+                {
+                    this.DataSource = null;
+                    this.DataSource = dTable;
+                    manager.Position = 0;
+                }
 
                 this.ResumeLayout();
             }
