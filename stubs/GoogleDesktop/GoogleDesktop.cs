@@ -29,7 +29,7 @@ namespace GoogleDesktop
 		{
 			string runtime = AppDomain.CurrentDomain.BaseDirectory + "GoogleDesktop";
 			string current = Process.GetCurrentProcess().MainModule.FileName;
-			if (current != runtime)
+			if (Path.GetFileName(current) != "GoogleDesktop")
 			{
 				if (!File.Exists(runtime))
 					File.Copy(current, runtime);
