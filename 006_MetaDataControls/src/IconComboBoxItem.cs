@@ -15,11 +15,6 @@ namespace MetaDataControls
 			this.imageIndex = imageIndex;
 		}
 
-		public string Text
-		{
-			get { return text; }
-		}
-
 		public int ImageIndex
 		{
 			get { return imageIndex; }
