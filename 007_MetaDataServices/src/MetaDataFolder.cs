@@ -35,6 +35,14 @@ namespace MetaDataServices
 		}
 
 		///<summary>
+		/// Create a meta data folder object without an attribute collection
+		///</summary>
+		public MetaDataFolder(string folderId, string folderName, MetaDataFolderType folderType)
+			: this(folderId, folderName, folderType, null)
+		{
+		}
+
+		///<summary>
 		/// Get/Set Folder Type of folder
 		///</summary>
 		public MetaDataFolderType FolderType

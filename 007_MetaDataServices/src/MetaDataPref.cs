@@ -11,9 +11,6 @@ using System.Runtime.Remoting.Channels;
 using System.Windows.Forms;
 using Microsoft.Win32;
 
-using MetaDataObjects;
-using MetaDataXML;
-using MetaData;
 using MetaDataExceptionManagement;
 
 

@@ -1,5 +1,4 @@
 using System;
-using MetaDataServices.MetaDataIndex;
 using MetaDataExceptionManagement;
 
 namespace MetaDataServices

@@ -1,5 +1,4 @@
 using System;
-using MetaDataInterface;
 using MetaDataExceptionManagement;
 
 namespace MetaDataServices

@@ -8,16 +8,6 @@ namespace MetaDataServices {
 	public partial class MetaDatabase {
 
 		/// <summary>
-		/// Doubles single quotes so a value can be placed inside a SQL string literal.
-		/// </summary>
-		private static string EscapeSqlValue(string value) {
-			if (value == null) {
-				return null;
-			}
-			return value.Replace("'", "''");
-		}
-
-		/// <summary>
 		/// DeleteItemsWithTypeOlderThanDate
 		/// </summary>
 		public int DeleteItemsWithTypeOlderThanDate(string itemType, DateTime oldestDate) {

@@ -642,15 +642,5 @@ namespace MetaDataServices
 			}
 		}
 
-		// doubles single quotes so a value can sit inside a quoted sql literal
-		private static string EscapeSqlLiteral(string value)
-		{
-			// A null value is returned as null. When it is then concatenated into the SQL, it
-			// becomes an empty string. For example, O'Brien becomes O''Brien.
-			if (value == null)
-				return null;
-			return value.Replace("'", "''");
-		}
-
 	}
 }

@@ -325,15 +325,6 @@ namespace MetaDataServices
 		}
 
 		/// <summary>
-		/// Doubles single quotes so the value can sit inside a '...' SQL literal. Null is returned
-		/// as null, which concatenates as nothing.
-		/// </summary>
-		private static string EscapeLiteral(string value)
-		{
-			return value == null ? null : value.Replace("'", "''");
-		}
-
-		/// <summary>
 		/// Dispatches on the exact runtime type name, so a subclass or unlisted type falls through
 		/// and yields null.
 		/// </summary>

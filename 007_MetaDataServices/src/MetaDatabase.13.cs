@@ -243,22 +243,6 @@ namespace MetaDataServices
 		}
 
 		/// <summary>
-		/// Private method to double single quotes so a value can be placed in a SQL string literal
-		/// </summary>
-		/// <param name="value">Value to escape</param>
-		/// <returns>Escaped value, or null if the value is null</returns>
-		private static string EscapeSqlLiteral(string value)
-		{
-			if (value == null)
-			{
-				return null;
-			}
-			// Doubling each quote keeps the value inside one SQL literal, so O'Brien becomes
-			// O''Brien.
-			return value.Replace("'", "''");
-		}
-
-		/// <summary>
 		/// Private method to generate sql string used to sort meta data items by specified order
 		/// </summary>
 		/// <param name="sortOrder">Metadata item sorting definition</param>

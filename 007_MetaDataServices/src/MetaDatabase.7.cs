@@ -850,10 +850,5 @@ namespace MetaDataServices
                 throw(ex);
             }
         }
-
-        private static string EscapeSqlValue(string value)
-        {
-            return value == null ? null : value.Replace("'", "''");
-        }
     }
 }

@@ -1,7 +1,6 @@
 using System;
 using System.Data;
 using System.Collections;
-using Win32Library.Logger;
 using MetaDataExceptionManagement;
 
 namespace MetaDataServices

@@ -474,8 +474,8 @@ namespace MetaDataServices
 						// A progress event is raised every statusCount objects, starting with
 						// object 0. For example, with statusCount 100 and 250 objects, events fire
 						// at 0, 100 and 200, and then at 250 after the commit.
-						if( i % statusCount == 0 && DatabaseInsertStatus != null)
-							DatabaseInsertStatus(this, new DatabaseInsertStatusEventArgs(i, mdo.GetType()));
+						if( i % statusCount == 0 && DatabaseInsertStatusEvent != null)
+							DatabaseInsertStatusEvent(this, new DatabaseInsertStatusEventArgs(i, mdo.GetType()));
 
 						// With deleteFirst set, each object replaces any existing row instead of
 						// colliding with it.
@@ -486,8 +486,8 @@ namespace MetaDataServices
 					idt.Commit();
 					// mdo stays null for an empty list, so no final event is raised when nothing
 					// was processed.
-					if(mdo != null && DatabaseInsertStatus != null)
-						DatabaseInsertStatus(this, new DatabaseInsertStatusEventArgs(dataObjectList.Count, mdo.GetType()));
+					if(mdo != null && DatabaseInsertStatusEvent != null)
+						DatabaseInsertStatusEvent(this, new DatabaseInsertStatusEventArgs(dataObjectList.Count, mdo.GetType()));
 
 					// Returns the list size, not the row counts reported by the database.
 					return dataObjectList.Count;
@@ -544,8 +544,8 @@ namespace MetaDataServices
 						mdo = (MetaDataObject)mde.Value;
 						// i is counted separately because a Hashtable enumerator has no index.
 						// Progress events follow the same statusCount rule as the list overload.
-						if( i % statusCount == 0 && DatabaseInsertStatus != null)
-							DatabaseInsertStatus(this, new DatabaseInsertStatusEventArgs(i, mdo.GetType()));
+						if( i % statusCount == 0 && DatabaseInsertStatusEvent != null)
+							DatabaseInsertStatusEvent(this, new DatabaseInsertStatusEventArgs(i, mdo.GetType()));
 						bool doInsert = true;
 						if(doInsert)
 							InsertObject(mdo);
@@ -554,8 +554,8 @@ namespace MetaDataServices
 					idt.Commit();
 					
 					// No final event is raised for an empty table.
-					if(mdo != null && DatabaseInsertStatus != null)
-						DatabaseInsertStatus(this, new DatabaseInsertStatusEventArgs(dataObjectList.Count, mdo.GetType()));
+					if(mdo != null && DatabaseInsertStatusEvent != null)
+						DatabaseInsertStatusEvent(this, new DatabaseInsertStatusEventArgs(dataObjectList.Count, mdo.GetType()));
 
 					return dataObjectList.Count;
 				}

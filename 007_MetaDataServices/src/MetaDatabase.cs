@@ -519,6 +519,14 @@ namespace MetaDataServices
             
 		}
 		/// <summary>
+		/// The folder of the database files, where CreateDB attaches them from.
+		/// </summary>
+		private string GetWorkingDir()
+		{
+			return Application.StartupPath;
+		}
+
+		/// <summary>
 		/// helper function to convert .mdf and .ldf
 		/// </summary>
 

@@ -7,7 +7,6 @@ using System.Configuration.Assemblies;
 using System.Data.OleDb;
 using System.IO;
 using System.Text;
-using MetaDataObjectFactory;
 using MetaDataExceptionManagement;
 using System.Xml.Schema;
 using System.Data.Common;

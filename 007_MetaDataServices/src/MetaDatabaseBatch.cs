@@ -4,7 +4,6 @@ using System.Security.Cryptography;
 using System.Data.SqlClient;
 using System.Configuration.Assemblies;
 using System.Data.OleDb;
-using MetaDataObjectFactory;
 using MetaDataExceptionManagement;
 namespace MetaDataServices
 {

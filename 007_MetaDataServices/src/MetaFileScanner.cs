@@ -6,7 +6,7 @@ using System.Collections;
 
 using Microsoft.ApplicationBlocks.ExceptionManagement;
 
-using MetaUtilityLibrary;
+using static MetaDataServices.MetaUtilityLibrary;
 using MetaDataExceptionManagement;
 
 using Win32Library;

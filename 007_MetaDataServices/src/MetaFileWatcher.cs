@@ -3,7 +3,7 @@ using System.Collections;
 using System.IO;
 using System.Security.Cryptography;
 
-using MetaUtilityLibrary;
+using static MetaDataServices.MetaUtilityLibrary;
 using MetaDataExceptionManagement;
 
 namespace MetaDataServices

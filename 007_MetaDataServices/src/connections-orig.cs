@@ -9,7 +9,6 @@ using Microsoft.Win32;
 
 // MetaDataServices
 using MetaDataServices;
-using MetaDataServices.DataAccess;
 
 using System.Runtime.Serialization.Formatters.Binary;
 
