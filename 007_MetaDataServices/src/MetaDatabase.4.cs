@@ -815,7 +815,7 @@ namespace MetaDataServices
 
 		public ArrayList GetSubFolders(string folderId, bool unassigned)
 		{
-			return GetSubFolders(folderId, false, false);
+			return GetSubFolders(folderId, unassigned, false);
 		}
 
 		public ArrayList GetSubFolders(string folderId, bool unassigned, bool orderMetaDataFirst)

@@ -521,7 +521,8 @@ namespace MetaDataServices
 
 			try
 			{
-				pathSubfolders = folderPath.Split(Path.DirectorySeparatorChar);
+				// Folder paths are written with backslashes ("Jalrolio\\Scanned Content") on every platform.
+				pathSubfolders = folderPath.Split('\\');
 				folderId = parentFolderId;
 				folder = null;
 					

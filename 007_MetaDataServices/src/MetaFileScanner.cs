@@ -999,11 +999,9 @@ namespace MetaDataServices
 		{
 			try
 			{
-				dtFiles.AcceptChanges();
-
-				//Return File Scanning Event
+				//Return File Scanning Event with the files scanned so far
 				if (this.FinishedScan!=null) 
-					this.FinishedScan(this, new FileScanFinishedArgs(this.dtFiles.Rows.Count));
+					this.FinishedScan(this, new FileScanFinishedArgs(fileCount));
 			}
 			catch(Exception e)
 			{
