@@ -52,7 +52,7 @@ namespace MetaDataServices
 			[Category("Groupings")] GROUPING = 8213,
 			[Category("Identifiers")] IDENTIFIER = 8214,
 			[Category("Keywords")] Keyword = 8215,
-			[Category("Misc")] Misc = 8216,
+			[Category("News Sites")] Misc = 8216,
 			[Category("Months")] MONTH = 8217,
 			[Category("News Sites")] NEWS = 8218,
 			[Category("News Sites")] NEWS_UPDATE = 8219,
