@@ -433,8 +433,9 @@ namespace MetaDataServices
 							MetaDataFolder attrFolder = CreateCategoryFolder(attrType, rootFolder, "ROOT", MetaDataFolderType.MDFolder_SubDirectories);
 							
 							// Previously created root records are moved under the Directory folder
-							// or the start folder. UpdateFolderRoot(…, false) clears their root
-							// flag so they are no longer listed as roots.
+							// or the start folder; the start folder itself stays a root.
+							// UpdateFolderRoot(…, false) clears their root flag so they are no
+							// longer listed as roots.
 							ArrayList rootRecords = db.GetRootFolders();
 
 							if (rootRecords != null)
@@ -453,7 +454,7 @@ namespace MetaDataServices
 										dataMgr.AttachSubFolderToFolder(attrFolder.FolderId, mdf.FolderId);
 									}
 
-									else if (mdf.FolderType < MetaDataFolderType.MDAttr_Person_Directory)
+									else if (mdf.FolderType < MetaDataFolderType.MDAttr_Person_Directory && mdf.FolderId != rootFolder.FolderId)
 									{
 										db.UpdateFolderRoot(mdf.FolderId, false);
 										dataMgr.AttachSubFolderToFolder(rootFolder.FolderId, mdf.FolderId);

@@ -714,8 +714,8 @@ namespace MetaDataServices
 					targetAttrId = "'" + CheckData( rule.TargetAttrId ) + "'";
 
 				// query
-				string queryText = "INSERT INTO VPRULES (RULETYPE, TARGETATTR, TARGETATTRID, " +
-					"TARGETATTRTYPE, SOURCEATTR, SOURCEATTRID, SOURCEATTRTYPE) VALUES (" +
+				string queryText = "INSERT INTO VPRULES (RULETYPE, SOURCEATTR, SOURCEATTRID, " +
+					"SOURCEATTRTYPE, TARGETATTR, TARGETATTRID, TARGETATTRTYPE) VALUES (" +
 					((int)rule.RuleType).ToString() + "," +
 					sourceAttrName + "," + sourceAttrId + ",'" + rule.SourceAttrType.ToString( "G" ) + "'," +
 					targetAttrName + "," + targetAttrId + ",'" + rule.TargetAttrType.ToString( "G" ) + "'); ";
