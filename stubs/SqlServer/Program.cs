@@ -132,7 +132,7 @@ namespace SqlServerStandIn
 				reply.Done(DoneError, 0, 0);
 				return;
 			}
-			db = Open(file);
+			db = Open(file, false);
 			reply.EnvChange(1, database, "master");
 			reply.EnvChange(7, new byte[] { 0x09, 0x04, 0xD0, 0x00, 0x34 }, new byte[0]);
 			reply.EnvChange(4, packetSize, "4096");
@@ -148,11 +148,12 @@ namespace SqlServerStandIn
 			reply.Done(0, 0, 0);
 		}
 
-		private static SqliteConnection Open(string file)
+		// A new database file is put in WAL mode, so that readers and one writer don't block each other.
+		private static SqliteConnection Open(string file, bool create)
 		{
-			SqliteConnection connection = new SqliteConnection("Data Source=" + file + ";Default Timeout=60");
+			SqliteConnection connection = new SqliteConnection("Data Source=" + file);
 			connection.Open();
-			using(SqliteCommand command = new SqliteCommand("PRAGMA journal_mode=WAL; PRAGMA busy_timeout=60000", connection))
+			using(SqliteCommand command = new SqliteCommand(create ? "PRAGMA journal_mode=WAL" : "PRAGMA busy_timeout=60000", connection))
 			{
 				command.ExecuteNonQuery();
 			}
@@ -198,7 +199,10 @@ namespace SqlServerStandIn
 				{
 					throw new SqlError(5105, "Device activation error. The physical file name for database '" + database + "' may be incorrect.");
 				}
-				Open(DatabaseFile(database)).Dispose();
+				if(!File.Exists(DatabaseFile(database)))
+				{
+					Open(DatabaseFile(database), true).Dispose();
+				}
 				reply.Done(more, 0, 0);
 				return;
 			}
