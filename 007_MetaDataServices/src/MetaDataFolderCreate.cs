@@ -538,6 +538,7 @@ namespace MetaDataServices
 											break;
 
 										case "picture":
+										case "pictures":
 											MetaDataFolder pictureFolder = db.GetSubFolderByName(appFolder.FolderId, "Image Files");
 											if (pictureFolder == null)
 											{
@@ -565,6 +566,7 @@ namespace MetaDataServices
 											}
 											break;
 										case "document":
+										case "documents":
 											MetaDataFolder docFolder = db.GetSubFolderByName(appFolder.FolderId, "Document Files");
 											if (docFolder == null)
 											{

@@ -110,6 +110,11 @@ namespace RssScannerLibraries
 			if (this.rdfMode)
 			{
 				// RDF (RSS 0.90/1.0): the items stand beside the channel under the root.
+				if (root.LocalName != "RDF")
+				{
+					feed.ErrorMessage = "Unable to find root <rdf:RDF> node";
+					return feed;
+				}
 				channel = ChildElement(root, "channel");
 				foreach (XmlNode node in root.ChildNodes)
 				{

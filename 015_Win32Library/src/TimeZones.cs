@@ -25,7 +25,7 @@ namespace Win32Library
 						rule = candidate;
 					}
 				}
-				if (rule == null || !zone.SupportsDaylightSavingTime || rule.DaylightTransitionStart.IsFixedDateRule || rule.DaylightTransitionEnd.IsFixedDateRule)
+				if (rule == null || !zone.SupportsDaylightSavingTime)
 				{
 					zones.Add(new Win32TimeZone(index, zone.DisplayName, zone.BaseUtcOffset, zone.StandardName, zone.StandardName));
 				}
@@ -33,14 +33,22 @@ namespace Win32Library
 				{
 					zones.Add(new Win32TimeZone(index, zone.DisplayName, zone.BaseUtcOffset, zone.StandardName, zone.StandardName,
 						rule.DaylightDelta, zone.DaylightName, zone.DaylightName,
-						GetChange(rule.DaylightTransitionStart), GetChange(rule.DaylightTransitionEnd)));
+						GetChange(rule.DaylightTransitionStart, thisYear), GetChange(rule.DaylightTransitionEnd, thisYear)));
 				}
 			}
 			return (Win32TimeZone[])zones.ToArray(typeof(Win32TimeZone));
 		}
 
-		private static DaylightTimeChange GetChange(TimeZoneInfo.TransitionTime transition)
+		private static DaylightTimeChange GetChange(TimeZoneInfo.TransitionTime transition, int year)
 		{
+			if (transition.IsFixedDateRule)
+			{
+				// A fixed date (Mono gives every rule so) becomes its weekday and week in this
+				// year's month; a date in the month's last seven days is the last such weekday.
+				DateTime date = new DateTime(year, transition.Month, Math.Min(transition.Day, DateTime.DaysInMonth(year, transition.Month)));
+				int week = date.AddDays(7).Month != date.Month ? 5 : (date.Day - 1) / 7 + 1;
+				return new DaylightTimeChange(transition.Month, date.DayOfWeek, week, transition.TimeOfDay.TimeOfDay);
+			}
 			return new DaylightTimeChange(transition.Month, transition.DayOfWeek, transition.Week, transition.TimeOfDay.TimeOfDay);
 		}
 	}

@@ -95,7 +95,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 3: the standard folder tree is built, its sub-folders listed, and an item attached
+		// Job 3: the standard folder tree is built with the wizard's file groups, its sub-folders listed, and an item attached
 		// to a folder's index is found there until it is deleted.
 		[Fact]
 		public void FolderTreeHoldsItemsUntilTheyAreDeleted()
@@ -106,11 +106,16 @@ namespace MetaDataServices.Tests
 				{
 					MetaDatabase db = Open(server);
 					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
+					// The file groups as the scan wizard stores them.
+					MetaDataPref.GetMetaDataPref().SetPref("FILE INCLUDE GROUPS", new string[] { "Documents", "Office", "Pictures" });
 					new MetaDataFolderCreate(db, manager).CreateMetaDataFolders();
 
 					MetaDataFolder start = Named(db.GetRootFolders(), "Jalrolio");
 					Assert.NotNull(start);
 					ArrayList top = db.GetSubFolders(start.FolderId);
+					List<string> types = Names(db.GetSubFolders(Named(top, "Types").FolderId));
+					types.Sort();
+					Assert.Equal(new string[] { "Document Files", "Image Files", "Microsoft Office Files" }, types);
 					Assert.Contains("Keywords", Names(top));
 					Assert.Contains("Workspace", Names(top));
 					MetaDataFolder keywords = Named(top, "Keywords");

@@ -157,6 +157,15 @@ namespace RssScannerLibraries.Tests
 			Assert.Throws<ApplicationException>(() => RssScanner.ParseRssDate("yesterday at noon"));
 		}
 
+		// A page that is XML but no feed fails the RSS read and the RDF retry alike.
+		[Fact]
+		public void PageThatIsNoFeedFailsBothReads()
+		{
+			string page = WriteFeed("<?xml version=\"1.0\"?><html xmlns=\"http://www.w3.org/1999/xhtml\"><head><title>Home</title></head><body/></html>");
+			Assert.Equal("Unable to find root <rss> node", RssReader.GetFeed(page).ErrorMessage);
+			Assert.Equal("Unable to find root <rdf:RDF> node", RssReader.GetFeed(page, true).ErrorMessage);
+		}
+
 		// Job 5: a feed that isn't XML, or isn't there, files nothing; the missing one is logged.
 		[Fact]
 		public void UnreadableFeedsFileNothing()

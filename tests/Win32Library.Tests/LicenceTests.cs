@@ -1,3 +1,4 @@
+using System;
 using Win32Library;
 using Xunit;
 
@@ -23,6 +24,24 @@ namespace Win32Library.Tests
 			Assert.NotEqual("0", serial);
 			Assert.Equal(serial, new GetVol().GetVolumeSerial("D"));
 			Assert.True(Player.MessageBeep(0));
+		}
+
+		// The news date parser's zone table: the machine's zones keep their daylight time.
+		[Fact]
+		public void TimeZonesHaveTheirDaylightTime()
+		{
+			Win32TimeZone newYork = null;
+			foreach (Win32TimeZone zone in new TimeZones().GetTimeZones())
+			{
+				if (zone.DaylightAbbreviation == "EDT")
+				{
+					newYork = zone;
+				}
+			}
+			Assert.NotNull(newYork);
+			Assert.Equal(TimeSpan.FromHours(-4), newYork.GetUtcOffset(new DateTime(2026, 7, 1)));
+			Assert.Equal(TimeSpan.FromHours(-5), newYork.GetUtcOffset(new DateTime(2026, 12, 1)));
+			Assert.Equal(new DateTime(2026, 3, 8, 2, 0, 0), newYork.GetDaylightChanges(2026).Start);
 		}
 	}
 }
