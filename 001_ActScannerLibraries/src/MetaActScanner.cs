@@ -160,7 +160,7 @@ namespace ActScannerLibraries
 				rootIndex = actDataManager.CreateIndex(rootAttributes, appAttributes);
 
 				// Create the ACT data folder
-				parentFolder = actDataManager.CreateFolder("ACT! Data", MetaDataFolderType.RootMenu, rootIndex);
+				parentFolder = actDataManager.CreateFolder("ACT! Data", MetaDataFolderType.ACT_Directory, rootIndex);
 
 				// This node anchors the date index. Its SubItems table is shared with every copy
 				// passed to AssignToDateIndex.
@@ -293,7 +293,7 @@ namespace ActScannerLibraries
 						{
 							// Create the index/folder
 							index = actDataManager.CreateIndex(currentCategoryAttributes, appAttributes);
-							categoryFolder = actDataManager.CreateFolder(categoryAttr.AttrName, MetaDataFolderType.Folder, index);
+							categoryFolder = actDataManager.CreateFolder(categoryAttr.AttrName, MetaDataFolderType.ACT_Company, index);
 							actDataManager.AttachSubFolderToFolder(parentFolder, categoryFolder);
 
 							parentItem.Attr = categoryAttr;
@@ -353,7 +353,7 @@ namespace ActScannerLibraries
 						if (obj == null)
 						{							
 							index = actDataManager.CreateIndex(currentAttributes, appAttributes);
-							subFolder = actDataManager.CreateFolder(categoryAttr.AttrName, MetaDataFolderType.Contact, index);
+							subFolder = actDataManager.CreateFolder(categoryAttr.AttrName, MetaDataFolderType.ACT_Contact, index);
 							actDataManager.AttachSubFolderToFolder(parentItem.Folder, subFolder);
 
 							subItem.Attr = categoryAttr;
@@ -584,7 +584,7 @@ namespace ActScannerLibraries
 						Hashtable attributes = (Hashtable) contactAttrList.Clone();
 						attributes.Add("ACT! Notes", attr);
 						MetaDataAttrIndex index1 = actDataManager.CreateIndex(attributes);
-						folder = actDataManager.CreateFolder("ACT! Notes", MetaDataFolderType.Note, index1);
+						folder = actDataManager.CreateFolder("ACT! Notes", MetaDataFolderType.ACT_Notes, index1);
 						actDataManager.AttachSubFolderToFolder(contactFolder, folder);
 					}
 
@@ -755,7 +755,7 @@ namespace ActScannerLibraries
 						Hashtable attributes = (Hashtable) contactAttrList.Clone();
 						attributes.Add("ACT! Activities", attr);
 						MetaDataAttrIndex index1 = actDataManager.CreateIndex(attributes);
-						folder = actDataManager.CreateFolder("ACT! Activities", MetaDataFolderType.Activity, index1);
+						folder = actDataManager.CreateFolder("ACT! Activities", MetaDataFolderType.ACT_Activities, index1);
 						actDataManager.AttachSubFolderToFolder(contactFolder, folder);
 					}
 					
@@ -966,7 +966,7 @@ namespace ActScannerLibraries
 					// dates.
 					if (createFolder)
 					{
-						yearMetaFolder = actDataManager.CreateFolder(sYear, MetaDataFolderType.Event, yearFolder.DateIndexId);
+						yearMetaFolder = actDataManager.CreateFolder(sYear, MetaDataFolderType.ACT_Year, yearFolder.DateIndexId);
 						yearFolder.DateFolderId = yearMetaFolder.FolderId;
 						actDataManager.AttachSubFolderToFolder(parentFolder.DateFolderId, yearFolder.DateFolderId);
 					}
@@ -1004,7 +1004,7 @@ namespace ActScannerLibraries
 					monthFolder.DateIndexId = monthIndex.AttrIndexId;
 					if (createFolder)
 					{
-						monthMetaFolder = actDataManager.CreateFolder(sMonth, MetaDataFolderType.EventH, monthFolder.DateIndexId);
+						monthMetaFolder = actDataManager.CreateFolder(sMonth, MetaDataFolderType.ACT_Month, monthFolder.DateIndexId);
 						monthFolder.DateFolderId = monthMetaFolder.FolderId;
 						actDataManager.AttachSubFolderToFolder(yearFolder.DateFolderId, monthFolder.DateFolderId);
 					}
@@ -1035,7 +1035,7 @@ namespace ActScannerLibraries
 					dayFolder.DateIndexId = dayIndex.AttrIndexId;
 					if (createFolder)
 					{
-						dayMetaFolder = actDataManager.CreateFolder(sDay, MetaDataFolderType.EventI, dayFolder.DateIndexId);
+						dayMetaFolder = actDataManager.CreateFolder(sDay, MetaDataFolderType.ACT_Day, dayFolder.DateIndexId);
 						dayFolder.DateFolderId = dayMetaFolder.FolderId;
 						actDataManager.AttachSubFolderToFolder(monthFolder.DateFolderId, dayFolder.DateFolderId);
 					}

@@ -235,7 +235,7 @@ Public Class ACTConnection
     Public Overloads Sub Dispose() Implements IDisposable.Dispose
         Try
             If Not (Me.actDb Is Nothing) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(Me.actDb)
+                If Marshal.IsComObject(Me.actDb) Then Marshal.ReleaseComObject(Me.actDb)
                 Me.actDb = Nothing
             End If
         Catch axe As ApplicationException

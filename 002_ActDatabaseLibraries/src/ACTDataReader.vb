@@ -287,7 +287,7 @@ Public Class ACTDataReader
         Try
             If Not (db Is Nothing) Then db.Dispose()
             If Not (actDbObject Is Nothing) Then
-                Marshal.ReleaseComObject(actDbObject)
+                If Marshal.IsComObject(actDbObject) Then Marshal.ReleaseComObject(actDbObject)
                 ' Clearing the field makes a second Dispose skip the COM release.
                 actDbObject = Nothing
             End If
