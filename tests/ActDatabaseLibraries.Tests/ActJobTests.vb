@@ -1,0 +1,87 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports ActDatabaseLibraries
+Imports Xunit
+
+''' <summary>
+''' The ACT! jobs of ActDatabaseLibraries on the test's ACT database file (ActDatabase.xml), read
+''' and shown through the ACT! stand-in.
+''' </summary>
+Public Class ActJobTests
+
+    Private Shared ReadOnly DatabasePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml")
+
+    ' Job 1: the contacts, and each contact's activities and notes, come back as rows of the typed
+    ' tables, dates as dates; disposing of the readers ends the reading.
+    <Fact>
+    Public Sub ReadsContactsActivitiesAndNotes()
+        Dim contacts As New ACTDataReader("ACT_Contact", DatabasePath)
+        Assert.Equal(3, contacts.GetItemCount())
+        Assert.True(contacts.MoveFirst())
+        Dim row As DataRow = contacts.CurrentRow
+        Assert.Equal("ACT_Contact", row.Table.TableName)
+        Assert.Equal("John", row("First Name"))
+        Assert.Equal("john.smith@acme.example", row("E-mail Address"))
+        Assert.Equal(New DateTime(2004, 3, 1, 10, 0, 0), row("Edit Timestamp"))
+        Assert.True(row.IsNull("Fax"))
+        Assert.True(contacts.MoveNext())
+        Assert.Equal("Mary", contacts.CurrentRow("First Name"))
+        Assert.True(contacts.MoveNext())
+        Assert.False(contacts.MoveNext())
+        Assert.Null(contacts.CurrentRow)
+        contacts.Dispose()
+
+        Dim activities As New ACTDataReader("ACT_Activity", "ContactID", "C1", DatabasePath)
+        Assert.Equal(2, activities.GetItemCount())
+        activities.MoveFirst()
+        Assert.Equal("Call about the order", activities.CurrentRow("Regarding"))
+        Assert.Equal(New DateTime(2004, 3, 15, 9, 30, 0), activities.CurrentRow("Date/Time"))
+        activities.MoveNext()
+        Assert.Equal("A2", activities.CurrentRow("Unique ID"))
+        activities.Dispose()
+
+        Dim notes As New ACTDataReader("ACT_NoteHistory", "ContactID", "C2", DatabasePath)
+        Assert.Equal(1, notes.GetItemCount())
+        notes.MoveFirst()
+        Assert.Equal("Signed contract", notes.CurrentRow("Regarding"))
+        Assert.Equal("Attachment", ACTFields.GetTextFromType(CType(CInt(notes.CurrentRow("Type")), ACTFields.NoteHistoryTypes)))
+        notes.Dispose()
+    End Sub
+
+    ' A contact with no notes gives a reader with no rows; a path that names no file is refused.
+    <Fact>
+    Public Sub EmptyScopeHasNoRowsAndMissingFileIsRefused()
+        Dim notes As New ACTDataReader("ACT_NoteHistory", "ContactID", "C3", DatabasePath)
+        Assert.Equal(0, notes.GetItemCount())
+        Assert.False(notes.MoveFirst())
+        Assert.Null(notes.CurrentRow)
+        notes.Dispose()
+        Assert.Throws(Of ArgumentException)(Function() New ACTDataReader("ACT_Contact", DatabasePath & ".missing"))
+    End Sub
+
+    ' Job 3: a contact, an activity and a note open in ACT!, whose window shows the contact with
+    ' its activities and notes.
+    <Fact>
+    Public Sub OpensContactActivityAndNoteInAct()
+        Dim act As New ActApplicationObject(DatabasePath)
+        act.OpenContact("C1")
+        Assert.Contains("First Name: John", ActWindowText("C1"))
+
+        act.OpenActivity("A2", "C1")
+        Assert.Contains("Regarding: Quarterly review", ActWindowText("C1"))
+
+        act.OpenNote("N2", "C2")
+        Dim shown As String = ActWindowText("C2")
+        Assert.Contains("First Name: Mary", shown)
+        Assert.Contains("Regarding: Signed contract", shown)
+        Assert.DoesNotContain("John", shown)
+    End Sub
+
+    Private Shared Function ActWindowText(ByVal contactId As String) As String
+        For Each window As Form In Application.OpenForms
+            If window.Visible AndAlso window.Text = "ACT! - " & contactId Then Return window.Controls(0).Text
+        Next
+        Throw New Xunit.Sdk.XunitException("No ACT! window shows contact " & contactId)
+    End Function
+
+End Class
