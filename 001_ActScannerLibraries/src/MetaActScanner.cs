@@ -792,6 +792,7 @@ namespace ActScannerLibraries
 							fileName2 = fileName2.Substring(0, 47) + "...";
 
 						iargs = new ActItemScanStartArgs(fileName2);
+						ActItemScanStart(this, iargs);
 					}
 					details = dr["Details"].ToString();
 					priority = dr["Priority"].ToString();
