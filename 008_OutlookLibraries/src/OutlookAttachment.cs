@@ -114,21 +114,20 @@ namespace OutlookLibraries
 
         /// <summary>
         /// The COM reference is released on the finalizer thread, so release time depends on
-        /// garbage collection, and an exception thrown here is rethrown from the finalizer.
+        /// garbage collection; an exception here is only logged, since one thrown from a finalizer
+        /// ends the process.
         /// </summary>
         ~OutlookAttachment()
         {
             try
             {
-				Marshal.ReleaseComObject(this.baseAttachmentObj);
+				OutlookUtilityLibrary.ReleaseComObject(this.baseAttachmentObj);
 				this.baseAttachmentObj  = null;
             }
             catch(Exception e)
             {
                 ExceptionHandler.HandleMethodException(
                     "Error destroying attachment object", e);
-
-                throw e;
             }
         }
 

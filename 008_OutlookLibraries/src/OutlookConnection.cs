@@ -82,7 +82,7 @@ namespace OutlookLibraries
 
         /// <summary>
         /// The finalizer releases the namespace before the application. It runs on the finalizer
-        /// thread, and rethrowing from here would end the process.
+        /// thread, where rethrowing would end the process, so an error is only logged.
         /// </summary>
         ~OutlookConnection()
         {
@@ -90,20 +90,19 @@ namespace OutlookLibraries
             {
                 if (outlookNameSpace != null)
                 {
-                    Marshal.ReleaseComObject(outlookNameSpace);
+                    OutlookUtilityLibrary.ReleaseComObject(outlookNameSpace);
                     outlookNameSpace = null;
                 }
 
                 if (outlookApp != null)
                 {
-                    Marshal.ReleaseComObject(outlookApp);
+                    OutlookUtilityLibrary.ReleaseComObject(outlookApp);
                     outlookApp = null;
                 }
             }
             catch (Exception e)
             {
                 MetaDataExceptionManagement.ExceptionHandler.HandleMethodException("Error destroying outlookconnection", e);
-                throw e;
             }
         }
 
@@ -269,7 +268,7 @@ namespace OutlookLibraries
 						folderInfoList[i - 1] = GetFolderInfo(folder);
 
 						//let the garbage collector have these
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(folder);
+						OutlookUtilityLibrary.ReleaseComObject(folder);
 						folder = null;
 					}
 					catch(Exception e)
@@ -334,7 +333,7 @@ namespace OutlookLibraries
                         storeIdTable.Add(storeId, null);
                     }
 
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(folder);
+                    OutlookUtilityLibrary.ReleaseComObject(folder);
                     folder = null;
                 }
 
@@ -538,7 +537,7 @@ namespace OutlookLibraries
                     //WARNING:  WILL NOT WORK WITH ALL OBJECTS SUCH AS SENT ITEM
                     OutlookUtilityLibrary.InvokeDataObjectMethod(item, "Display", false);
 
-                    Marshal.ReleaseComObject(item);
+                    OutlookUtilityLibrary.ReleaseComObject(item);
                     item = null;
                     return true;
                 }
@@ -598,11 +597,11 @@ namespace OutlookLibraries
                     folderInfoList[i - 1] = GetFolderInfo(subFolder);
 
                     //let the garbage collector have these
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(subFolder);
+                    OutlookUtilityLibrary.ReleaseComObject(subFolder);
                     subFolder = null;
                 }
 
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(folder);
+                OutlookUtilityLibrary.ReleaseComObject(folder);
                 folder = null;
 
                 return folderInfoList;
@@ -650,14 +649,14 @@ namespace OutlookLibraries
 
                 if (folder != null)
                 {
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(folder);
+                    OutlookUtilityLibrary.ReleaseComObject(folder);
                 }
                 folder = null;
 
 
                 if (selection != null)
                 {
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(selection);
+                    OutlookUtilityLibrary.ReleaseComObject(selection);
                 }
                 selection = null;
 
@@ -678,7 +677,7 @@ namespace OutlookLibraries
             {
                 // A missing default folder gives an empty OutlookFolderInfo instead of null, so
                 // callers get back blank fields rather than an exception.
-                Outlook.MAPIFolder outlookFolder = outlookNameSpace.GetDefaultFolder(specialFolder);
+                Outlook.MAPIFolder outlookFolder = outlookNameSpace.GetDefaultFolder((Outlook.OlDefaultFolders)specialFolder);
                 OutlookFolderInfo folderInfo;
 
                 //Return the on folder information if it is found else r
@@ -694,7 +693,7 @@ namespace OutlookLibraries
 
                 if (outlookFolder != null)
                 {
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookFolder);
+                    OutlookUtilityLibrary.ReleaseComObject(outlookFolder);
                     outlookFolder = null;
                 }
                 return folderInfo;
@@ -728,12 +727,12 @@ namespace OutlookLibraries
 
                 if (mapiFolder != null)
                 {
-                    Marshal.ReleaseComObject(mapiFolder);
+                    OutlookUtilityLibrary.ReleaseComObject(mapiFolder);
                 }
 
                 if (currentFolder != null)
                 {
-                    Marshal.ReleaseComObject(currentFolder);
+                    OutlookUtilityLibrary.ReleaseComObject(currentFolder);
                 }
 
                 currentFolder = null;
@@ -1013,7 +1012,7 @@ namespace OutlookLibraries
                     //Clean up the mapi folder object
                     if (defaultFolder != null)
                     {
-                        Marshal.ReleaseComObject(defaultFolder);
+                        OutlookUtilityLibrary.ReleaseComObject(defaultFolder);
                     }
                 }
                 else
@@ -1067,7 +1066,7 @@ namespace OutlookLibraries
 
                 if (folder != null)
                 {
-                    Marshal.ReleaseComObject(folder);
+                    OutlookUtilityLibrary.ReleaseComObject(folder);
                     folder = null;
                 }
 
@@ -1421,7 +1420,7 @@ namespace OutlookLibraries
                 // reference is what gets displayed.
                 DisplayOutlookObject(item.EntryID, draftFolder.StoreId, "Outlook Mail");
 
-                Marshal.ReleaseComObject(item);
+                OutlookUtilityLibrary.ReleaseComObject(item);
                 item = null;
             }
             catch (Exception e)
@@ -1786,7 +1785,7 @@ namespace OutlookLibraries
 							//if the folders arrray is null then we found our folder
 							if(folders == null)
 							{
-								Marshal.ReleaseComObject(folderList);
+								OutlookUtilityLibrary.ReleaseComObject(folderList);
 								folderList = null;
 								return folder;
 							}
@@ -1810,7 +1809,7 @@ namespace OutlookLibraries
 							}
 							found = true;
 						}
-						Marshal.ReleaseComObject(folder);
+						OutlookUtilityLibrary.ReleaseComObject(folder);
 						folder = null;
 
 						//start over at the first of the sub folders
@@ -1825,7 +1824,7 @@ namespace OutlookLibraries
 
 				if(folderList != null)
 				{
-					Marshal.ReleaseComObject(folderList);
+					OutlookUtilityLibrary.ReleaseComObject(folderList);
 				}
 				folderList = null;
 

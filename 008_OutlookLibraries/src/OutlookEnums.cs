@@ -17,7 +17,9 @@ namespace OutlookLibraries
 		DeletedItems= 3,
 		Drafts		= 16,
 		Notes		= 12,
-		SentMail	= 5
+		SentMail	= 5,
+		Deleted		= 3,
+		SENT_ITEMS	= 5
 	};
 
 	/// <summary>
@@ -28,14 +30,19 @@ namespace OutlookLibraries
 		Normal,
 		Fast,
 		FullStart,
-		Full
+		Full,
+		Regular,
+		SyncToClient,
+		OneWay,
+		NoSync
 	}
 
 	public enum OutlookChangeType {
 		None	= 0,
 		Add		= 1,
 		Change	= 2,
-		Delete	= 3
+		Delete	= 3,
+		Added	= 1
 	};
 
 	public enum RecipientTypes

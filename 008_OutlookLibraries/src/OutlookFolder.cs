@@ -22,6 +22,7 @@ namespace OutlookLibraries
 		private Items folderItems = null;
 		private Items queryItems = null;
 		private OutlookSynchronizationMode syncMode;
+		private Timer watchTimer = null;
 
 		// property variables
 		public int SynchronizationCount
@@ -180,20 +181,65 @@ namespace OutlookLibraries
 			{
 				if(folder != null)
 				{
-					// The finalizer runs on the finalizer thread. Throwing from it, as the catch
-					// below does, ends the process.
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(folder);
+					// The finalizer runs on the finalizer thread, where a throw would end the
+					// process, so the catch below only logs.
+					OutlookUtilityLibrary.ReleaseComObject(folder);
 					folder = null;
 				}
 			}
 			catch(Exception err)
 			{
 				ExceptionHandler.HandleMethodException("Error destroying OutlookFolder", err);
-				throw err;
 			}
 		}
 		
 		// public methods
+		/// <summary>
+		/// Releases the item collections this object took from the folder and stops watching it;
+		/// the folder itself belongs to the caller that handed it in.
+		/// </summary>
+		public void Dispose()
+		{
+			try
+			{
+				if(watchTimer != null)
+				{
+					watchTimer.Stop();
+					watchTimer = null;
+				}
+				OutlookUtilityLibrary.ReleaseComObject(queryItems);
+				queryItems = null;
+				OutlookUtilityLibrary.ReleaseComObject(folderItems);
+				folderItems = null;
+			}
+			catch(Exception err)
+			{
+				ExceptionHandler.HandleMethodException("Error disposing OutlookFolder", err);
+				throw err;
+			}
+		}
+		/// <summary>
+		/// Starts the queue of changes and a timer that every minute posts the items changed since
+		/// the last synchronization to it.
+		/// </summary>
+		public void StartWatchingEvents()
+		{
+			try
+			{
+				if(eventsStarted)
+					return;
+				changes = new Queue();
+				watchTimer = new Timer(60000);
+				watchTimer.Elapsed += new ElapsedEventHandler(TimerElapsed);
+				watchTimer.Start();
+				eventsStarted = true;
+			}
+			catch(Exception err)
+			{
+				ExceptionHandler.HandleMethodException("Error starting to watch folder events", err);
+				throw err;
+			}
+		}
 		public void UnRestrictFolder()
 		{
 			// sets the folder to unrestricted
@@ -201,7 +247,7 @@ namespace OutlookLibraries
 			{
 				if(queryItems != null)
 				{
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(queryItems);
+					OutlookUtilityLibrary.ReleaseComObject(queryItems);
 					queryItems = null;
 				}
 				queryItems = folder.Items;
@@ -246,7 +292,7 @@ namespace OutlookLibraries
 				// COM reference to it is held.
 				if(queryItems != null)
 				{
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(queryItems);
+					OutlookUtilityLibrary.ReleaseComObject(queryItems);
 					queryItems = null;
 				}
 				queryItems = folder.Items.Restrict(restrictOn + " >= '" + restrictTime + "'");
@@ -581,7 +627,7 @@ namespace OutlookLibraries
 							{
 								// Items of unsupported types are released at once; valid items are
 								// kept in the queue, so the caller owns them.
-								System.Runtime.InteropServices.Marshal.ReleaseComObject(tempItem);
+								OutlookUtilityLibrary.ReleaseComObject(tempItem);
 								tempItem = null;
 								continue;
 							}
@@ -593,7 +639,7 @@ namespace OutlookLibraries
 					// unrestrict the query
 					if(folderItems != null)
 					{
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(folderItems);
+						OutlookUtilityLibrary.ReleaseComObject(folderItems);
 					}
 					folderItems = null;
 
@@ -629,7 +675,7 @@ namespace OutlookLibraries
 						{
 							if(!this.IsValidType(tempItem))
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject(tempItem);
+								OutlookUtilityLibrary.ReleaseComObject(tempItem);
 								tempItem = null;
 								continue;
 							}
@@ -646,7 +692,7 @@ namespace OutlookLibraries
 					// unrestrict the query
 					if(folderItems != null)
 					{
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(folderItems);
+						OutlookUtilityLibrary.ReleaseComObject(folderItems);
 					}
 					folderItems = null;
 					return;
@@ -1016,11 +1062,11 @@ namespace OutlookLibraries
 					returnType = newOutlookItem.GetType();
 				}
 				// release the COM objects
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(newApplication);
+				OutlookUtilityLibrary.ReleaseComObject(newApplication);
 				newApplication = null;
 				// If CreateItem returns null, ReleaseComObject throws here. The error is logged
 				// and the constructor fails.
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(newOutlookItem);
+				OutlookUtilityLibrary.ReleaseComObject(newOutlookItem);
 				newOutlookItem = null;
 
 				// return the type
@@ -1328,7 +1374,7 @@ namespace OutlookLibraries
 					// free the com object
 					if(folderItems != null)
 					{
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(folderItems);
+						OutlookUtilityLibrary.ReleaseComObject(folderItems);
 					}
 					folderItems = null;
 					// The flag is reset only on this path; if anything before it throws,

@@ -5,7 +5,7 @@ using System.Runtime.InteropServices;
 using System.Collections;
 using OutlookLibraries;
 using MetaDataExceptionManagement;
-using OutlookSchema;
+using static OutlookLibraries.OutlookSchema;
 using Redemption;
 using Microsoft.Office.Interop.Outlook;
 using Attachment = Microsoft.Office.Interop.Outlook.Attachment;
@@ -374,7 +374,7 @@ namespace OutlookLibraries
 			{
 				if( baseObject != null )
 				{
-					Marshal.ReleaseComObject( baseObject );
+					OutlookUtilityLibrary.ReleaseComObject( baseObject );
 					baseObject = null;
 				}
 			}
@@ -639,7 +639,7 @@ namespace OutlookLibraries
 					{
 						// The collection is released straight after counting so that the COM
 						// reference is not kept until garbage collection.
-						Marshal.ReleaseComObject( attachments );
+						OutlookUtilityLibrary.ReleaseComObject( attachments );
 						attachments = null;
 					}
 					catch
@@ -804,7 +804,7 @@ namespace OutlookLibraries
 				}
 				try
 				{
-					Marshal.ReleaseComObject( redemptionAttachments );
+					OutlookUtilityLibrary.ReleaseComObject( redemptionAttachments );
 					redemptionAttachments = null;
 				}
 				catch
@@ -887,7 +887,7 @@ namespace OutlookLibraries
 					}
 					try
 					{
-						Marshal.ReleaseComObject( redemptionRecipients );
+						OutlookUtilityLibrary.ReleaseComObject( redemptionRecipients );
 						redemptionRecipients = null;
 					}
 					catch
@@ -897,7 +897,7 @@ namespace OutlookLibraries
 				}
 				try
 				{
-					Marshal.ReleaseComObject( redemptionRecipients );
+					OutlookUtilityLibrary.ReleaseComObject( redemptionRecipients );
 					redemptionRecipients = null;
 				}
 				catch
@@ -1048,7 +1048,7 @@ namespace OutlookLibraries
 			{
 				if( baseObject != null )
 				{
-					Marshal.ReleaseComObject( baseObject );
+					OutlookUtilityLibrary.ReleaseComObject( baseObject );
 					baseObject = null;
 				}
 			}
@@ -1379,7 +1379,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olAppointment:
 						if( safeApptItem != null )
 						{
-							Marshal.ReleaseComObject( safeApptItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeApptItem );
 							safeApptItem = null;
 						}
 						safeApptItem = new SafeAppointmentItemClass();
@@ -1393,7 +1393,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olContact:
 						if( safeContactItem != null )
 						{
-							Marshal.ReleaseComObject( safeContactItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeContactItem );
 							safeContactItem = null;
 						}
 						safeContactItem = new SafeContactItemClass();
@@ -1403,7 +1403,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olJournal:
 						if( safeJournalItem != null )
 						{
-							Marshal.ReleaseComObject( safeJournalItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeJournalItem );
 							safeJournalItem = null;
 						}
 						safeJournalItem = new SafeJournalItemClass();
@@ -1413,7 +1413,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olMail:
 						if( safeMailItem != null )
 						{
-							Marshal.ReleaseComObject( safeMailItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeMailItem );
 							safeMailItem = null;
 						}
 						safeMailItem = new SafeMailItemClass();
@@ -1425,7 +1425,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olNote:
 						if( safeMailItem != null )
 						{
-							Marshal.ReleaseComObject( safeMailItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeMailItem );
 							safeMailItem = null;
 						}
 						safeMailItem = new SafeMailItemClass();
@@ -1441,7 +1441,7 @@ namespace OutlookLibraries
 					case OlObjectClass.olTask:
 						if( safeTaskItem != null )
 						{
-							Marshal.ReleaseComObject( safeTaskItem );
+							OutlookUtilityLibrary.ReleaseComObject( safeTaskItem );
 							safeTaskItem = null;
 						}
 						safeTaskItem = new SafeTaskItemClass();

@@ -192,7 +192,7 @@ namespace OutlookLibraries{
                 {
 				    // Setting the field to null afterwards stops a second release when both
 				    // Dispose and the finalizer run.
-				    System.Runtime.InteropServices.Marshal.ReleaseComObject(this.baseRecipient);
+				    OutlookUtilityLibrary.ReleaseComObject(this.baseRecipient);
                 }
 				this.baseRecipient = null;
 			}
@@ -208,7 +208,7 @@ namespace OutlookLibraries{
 			try{
                 if (this.baseRecipient != null)
                 {
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(this.baseRecipient);
+                    OutlookUtilityLibrary.ReleaseComObject(this.baseRecipient);
                 }
 				this.baseRecipient = null;
 			}

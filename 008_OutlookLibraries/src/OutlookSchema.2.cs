@@ -371,8 +371,8 @@ namespace OutlookLibraries {
             /// </summary>
             protected override void OnRowChanged(DataRowChangeEventArgs e) {
                 base.OnRowChanged(e);
-                if ((this.ContactItemRowChanged != null)) {
-                    this.ContactItemRowChanged(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
+                if ((this.ac != null)) {
+                    this.ac(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
                 }
             }
             
@@ -383,8 +383,8 @@ namespace OutlookLibraries {
             /// </summary>
             protected override void OnRowChanging(DataRowChangeEventArgs e) {
                 base.OnRowChanging(e);
-                if ((this.ContactItemRowChanging != null)) {
-                    this.ContactItemRowChanging(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
+                if ((this.ad != null)) {
+                    this.ad(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
                 }
             }
             
@@ -395,8 +395,8 @@ namespace OutlookLibraries {
             /// </summary>
             protected override void OnRowDeleted(DataRowChangeEventArgs e) {
                 base.OnRowDeleted(e);
-                if ((this.ContactItemRowDeleted != null)) {
-                    this.ContactItemRowDeleted(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
+                if ((this.ae != null)) {
+                    this.ae(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
                 }
             }
             
@@ -406,8 +406,8 @@ namespace OutlookLibraries {
             /// </summary>
             protected override void OnRowDeleting(DataRowChangeEventArgs e) {
                 base.OnRowDeleting(e);
-                if ((this.ContactItemRowDeleting != null)) {
-                    this.ContactItemRowDeleting(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
+                if ((this.af != null)) {
+                    this.af(this, new ContactItemRowChangeEvent(((ContactItemRow)(e.Row)), e.Action));
                 }
             }
             

@@ -3,13 +3,8 @@ namespace OutlookLibraries
     using System.Data;
     
     
-    [System.Serializable()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.ComponentModel.ToolboxItem(true)]
-    [System.Diagnostics.DebuggerStepThrough()]
     public partial class OutlookSchema : DataSet {
         
-        [System.Diagnostics.DebuggerStepThrough()]
         public partial class ContactItemRow : DataRow {
 
             /// <summary>

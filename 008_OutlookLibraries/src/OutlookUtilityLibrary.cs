@@ -147,7 +147,7 @@ namespace OutlookLibraries
 					catch { blnMatch = false; }
 					// The parent COM object is released whether or not it matched, so Outlook does
 					// not hold a reference to it.
-					try { if (result != null) System.Runtime.InteropServices.Marshal.ReleaseComObject( result ); result = null; } catch { }
+					try { if (result != null) OutlookUtilityLibrary.ReleaseComObject( result ); result = null; } catch { }
 					return blnMatch;
 				}
 				return false;
@@ -160,6 +160,20 @@ namespace OutlookLibraries
 		}
 		#endregion
 		
+		#region [STATIC METHOD] ReleaseComObject
+		/// <summary>
+		/// Releases a COM object; any other object, such as a stand-in's, is left to the garbage
+		/// collector, since Marshal.ReleaseComObject throws on it.
+		/// </summary>
+		public static void ReleaseComObject(object obj)
+		{
+			if (obj != null && System.Runtime.InteropServices.Marshal.IsComObject(obj))
+			{
+				System.Runtime.InteropServices.Marshal.ReleaseComObject(obj);
+			}
+		}
+		#endregion
+
 		#region [STATIC METHOD] IsOutlookInstalled
 		/// <summary>
 		/// Only checks for the App Paths registry key of OUTLOOK.EXE; it does not check the version

@@ -279,7 +279,7 @@ namespace OutlookLibraries
 									// Setting FolderItem to null after release stops the release
 									// block at the end of the loop from releasing the same COM
 									// object again.
-									System.Runtime.InteropServices.Marshal.ReleaseComObject(evtArgs.FolderItem);
+									OutlookUtilityLibrary.ReleaseComObject(evtArgs.FolderItem);
 									evtArgs.FolderItem = null;
 								}
 							} 
@@ -307,7 +307,7 @@ namespace OutlookLibraries
 									{
 										if (evtArgs.FolderItem != null)
 										{
-											System.Runtime.InteropServices.Marshal.ReleaseComObject(evtArgs.FolderItem);
+											OutlookUtilityLibrary.ReleaseComObject(evtArgs.FolderItem);
 											evtArgs.FolderItem = null;
 										}
 									} 
@@ -315,7 +315,7 @@ namespace OutlookLibraries
 
 									try
 									{
-										System.Runtime.InteropServices.Marshal.ReleaseComObject(parentFolder);
+										OutlookUtilityLibrary.ReleaseComObject(parentFolder);
 										parentFolder = null;
 									}
 									catch {}
@@ -339,7 +339,7 @@ namespace OutlookLibraries
 						{
 							if (evtArgs.FolderItem != null)
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject(evtArgs.FolderItem);
+								OutlookUtilityLibrary.ReleaseComObject(evtArgs.FolderItem);
 								evtArgs.FolderItem = null;
 							}
 						} 
@@ -363,7 +363,7 @@ namespace OutlookLibraries
 					{
 						if (evtArgs.FolderItem != null)
 						{
-							System.Runtime.InteropServices.Marshal.ReleaseComObject(evtArgs.FolderItem);
+							OutlookUtilityLibrary.ReleaseComObject(evtArgs.FolderItem);
 							evtArgs.FolderItem = null;
 						}
 					} 

@@ -1414,7 +1414,7 @@ namespace OutlookScannerLibraries{
 					{
 						// Releases the COM reference to the Outlook item right away instead of
 						// waiting for finalization. The wrapper has already been disposed above.
-						Marshal.ReleaseComObject(outlookObj);
+						OutlookUtilityLibrary.ReleaseComObject(outlookObj);
 						outlookObj = null;
 					}
 				}
@@ -1505,7 +1505,7 @@ namespace OutlookScannerLibraries{
 					}
 					if (outlookObj != null)
 					{
-						Marshal.ReleaseComObject(outlookObj);
+						OutlookUtilityLibrary.ReleaseComObject(outlookObj);
 						outlookObj = null;
 					}
 				}
