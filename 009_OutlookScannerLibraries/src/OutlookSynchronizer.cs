@@ -1627,7 +1627,7 @@ namespace OutlookScannerLibraries{
 							{
 								System.Diagnostics.Trace.WriteLineIf(traceOn,"folder is not null");
 								AssignToDateIndex(item, categorizationAttributes);
-								MetaDataAttrIndex index = dataMgr.Database.GetIndexFromAttrs(categorizationAttributes, true);
+								MetaDataAttrIndex index = dataMgr.Database.GetIndexFromAttrs((MetaDataAttr[])new ArrayList(categorizationAttributes.Values).ToArray(typeof(MetaDataAttr)), true);
 								dataMgr.AttachItemToIndex(index.AttrIndexId, item);
 								if (this.includeAttachments && listenerItem.AttachmentItems != null && listenerItem.AttachmentItems.Count > 0)
 								{
