@@ -11,8 +11,9 @@ namespace Microsoft.Office.Interop.Outlook.StandIn
 {
 	internal static class Store
 	{
+		private const OlItemType none = (OlItemType)(-1);
 		private static readonly string[] defaultFolderNames = { "", "", "", "Deleted Items", "Outbox", "Sent Items", "Inbox", "", "", "Calendar", "Contacts", "Journal", "Notes", "Tasks", "", "", "Drafts" };
-		private static readonly OlItemType[] defaultFolderTypes = { 0, 0, 0, OlItemType.olMailItem, OlItemType.olMailItem, OlItemType.olMailItem, OlItemType.olMailItem, 0, 0, OlItemType.olAppointmentItem, OlItemType.olContactItem, OlItemType.olJournalItem, OlItemType.olNoteItem, OlItemType.olTaskItem, 0, 0, OlItemType.olMailItem };
+		private static readonly OlItemType[] defaultFolderTypes = { none, none, none, OlItemType.olMailItem, OlItemType.olMailItem, OlItemType.olMailItem, OlItemType.olMailItem, none, none, OlItemType.olAppointmentItem, OlItemType.olContactItem, OlItemType.olJournalItem, OlItemType.olNoteItem, OlItemType.olTaskItem, none, none, OlItemType.olMailItem };
 		private static readonly Random random = new Random();
 
 		internal static string Root
@@ -53,9 +54,10 @@ namespace Microsoft.Office.Interop.Outlook.StandIn
 			return Path.Combine(Stores()[0], defaultFolderNames[(int)folder]);
 		}
 
+		/// <summary>Where a new item of the type is saved: Drafts for mail.</summary>
 		internal static string DefaultFolder(OlItemType itemType)
 		{
-			return DefaultFolder((OlDefaultFolders)Array.IndexOf(defaultFolderTypes, itemType, 6));
+			return DefaultFolder((OlDefaultFolders)Array.IndexOf(defaultFolderTypes, itemType, (int)OlDefaultFolders.olFolderInbox + 1));
 		}
 
 		internal static OlItemType TypeOf(string folder)
