@@ -596,10 +596,10 @@ namespace Win32Library
     private static void DeallocMAPIMessageHelperPtr(IntPtr pNativeData)
     {
       // Offset of the originator pointer within MAPIMessageHelper
-      int recipientOffset = 4 + 4 + 4 + 8 + 8;
+      int recipientOffset = (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "originator");
 
       // Offset of the recipient count within MAPIMessageHelper
-      int filesOffset = 8 * 4;
+      int filesOffset = (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "recipCount");
 
       // Every exception is swallowed, so a failed free can never replace the result of the send.
       try
@@ -608,52 +608,44 @@ namespace Win32Library
         if (pNativeData != IntPtr.Zero)
         {
           // Parse out direct structure variables
-          int pNativeIndex = (int)pNativeData;
-          // Reads the originator pointer at a fixed byte offset of 28, which is one int plus five
-          // 32-bit string pointers less 4. With 32-bit pointers that lands on flags+4, and it
-          // depends on that layout.
           IntPtr originatorPtr = Marshal.ReadIntPtr(pNativeData, recipientOffset);
           if (originatorPtr != IntPtr.Zero)
           {
             Marshal.DestroyStructure(originatorPtr, typeof(MAPIRecipientHelper));
             Marshal.FreeHGlobal(originatorPtr);
           }
-          // Moves the read position 32 bytes past the start of the block. The recipient count and
-          // pointer, then the file count and pointer, are read in that order from there.
-          pNativeIndex = pNativeIndex + filesOffset;
-
           // Parse out Recipients
-          int fileCount = Win32Functions.ReadInt32FromMemory(ref pNativeIndex);
-          int pNativeIndexRecips = Win32Functions.ReadInt32FromMemory(ref pNativeIndex);
-          int indexRecips = pNativeIndexRecips;
+          int fileCount = Marshal.ReadInt32(pNativeData, filesOffset);
+          IntPtr pNativeIndexRecips = Marshal.ReadIntPtr(pNativeData, (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "recips"));
+          IntPtr indexRecips = pNativeIndexRecips;
           int recipientSize = Marshal.SizeOf(typeof(MAPIRecipientHelper));
 
-          if ((IntPtr)pNativeIndexRecips != IntPtr.Zero)
+          if (pNativeIndexRecips != IntPtr.Zero)
           {
             for (int i = 0; i < fileCount; i++)
             {
               // DestroyStructure frees the name and address strings inside each record. The block
               // itself is freed once, after the loop.
-              Marshal.DestroyStructure((IntPtr)indexRecips, typeof(MAPIRecipientHelper));
+              Marshal.DestroyStructure(indexRecips, typeof(MAPIRecipientHelper));
               indexRecips = indexRecips + recipientSize;
             }
-            Marshal.FreeHGlobal((IntPtr)pNativeIndexRecips);
+            Marshal.FreeHGlobal(pNativeIndexRecips);
           }
 
           // Parse out Files
-          int attachmentCount = Win32Functions.ReadInt32FromMemory(ref pNativeIndex);
-          int pNativeIndexFiles = Win32Functions.ReadInt32FromMemory(ref pNativeIndex);
-          int indexFiles = pNativeIndexFiles;
+          int attachmentCount = Marshal.ReadInt32(pNativeData, (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "fileCount"));
+          IntPtr pNativeIndexFiles = Marshal.ReadIntPtr(pNativeData, (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "files"));
+          IntPtr indexFiles = pNativeIndexFiles;
           int attachementSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
 
-          if ((IntPtr)pNativeIndexFiles != IntPtr.Zero)
+          if (pNativeIndexFiles != IntPtr.Zero)
           {
             for (int i = 0; i < attachmentCount; i++)
             {
-              Marshal.DestroyStructure((IntPtr)indexFiles, typeof(MAPIAttachmentHelper));
+              Marshal.DestroyStructure(indexFiles, typeof(MAPIAttachmentHelper));
               indexFiles = indexFiles + attachementSize;
             }
-            Marshal.FreeHGlobal((IntPtr)pNativeIndexFiles);
+            Marshal.FreeHGlobal(pNativeIndexFiles);
           }
 
           // Frees the subject and other string fields of the message before the block itself is
@@ -726,9 +718,7 @@ namespace Win32Library
             // One contiguous block of Count times the record size. For example, three recipients
             // make a single allocation of 3 * recipientSize bytes.
             recipIntPtr = Marshal.AllocHGlobal(message.Recipients.Count * recipientSize);
-            // The address is moved along as a 32-bit integer, which holds only for 32-bit
-            // pointers.
-            int recipPtrInt32 = (int)recipIntPtr;
+            IntPtr recipPtrInt32 = recipIntPtr;
 
             for (int i = 0; i < message.Recipients.Count; i++)
             {
@@ -741,7 +731,7 @@ namespace Win32Library
               maRecipientHelper.eIDSize = mapiRecipient.EntryIDLength;
               maRecipientHelper.entryID = mapiRecipient.EntryID;
 
-              Marshal.StructureToPtr(maRecipientHelper, (IntPtr)recipPtrInt32, false);
+              Marshal.StructureToPtr(maRecipientHelper, recipPtrInt32, false);
               recipPtrInt32 = recipPtrInt32 + recipientSize;
             }
           }
@@ -755,7 +745,7 @@ namespace Win32Library
           if (message.Attachments.Count > 0)
           {
             fileIntPtr = Marshal.AllocHGlobal(message.Attachments.Count * attachmentSize);
-            int fileInt32Ptr = (int)fileIntPtr;
+            IntPtr fileInt32Ptr = fileIntPtr;
 
             for (int i = 0; i < message.Attachments.Count; i++)
             {
@@ -768,7 +758,7 @@ namespace Win32Library
               attachmentHelper.name = mapiAttachment.Name;
               attachmentHelper.type = mapiAttachment.Type;
 
-              Marshal.StructureToPtr(attachmentHelper, (IntPtr)fileInt32Ptr, false);
+              Marshal.StructureToPtr(attachmentHelper, fileInt32Ptr, false);
               fileInt32Ptr = fileInt32Ptr + attachmentSize;
             }
           }
@@ -815,11 +805,11 @@ namespace Win32Library
           if ((maprh.flags & (int)MAPIMessageFlags.MAPIReceiptRequested) == (int)MAPIMessageFlags.MAPIReceiptRequested)
             message.ReceiptRequested = true;
 
-          int pNative = 0;
+          IntPtr pNative = IntPtr.Zero;
           if (maprh.originator != IntPtr.Zero)
           {
-            pNative = (int)maprh.originator;
-            message.Sender = MarshalPtrToMapiRecipient((IntPtr)pNative);
+            pNative = maprh.originator;
+            message.Sender = MarshalPtrToMapiRecipient(pNative);
           }
 
           // Either a zero count or a null array pointer skips the recipients, leaving the list
@@ -827,11 +817,11 @@ namespace Win32Library
           if (maprh.recipCount > 0 && maprh.recips != IntPtr.Zero)
           {
             int recipientSize = Marshal.SizeOf(typeof(MAPIRecipientHelper));
-            pNative = (int)maprh.recips;
+            pNative = maprh.recips;
 
             for (int i = 0; i < maprh.recipCount; i++)
             {
-              MapiRecipient recipient = MarshalPtrToMapiRecipient((IntPtr)pNative);
+              MapiRecipient recipient = MarshalPtrToMapiRecipient(pNative);
               message.Recipients.Add(recipient);
               pNative = pNative + recipientSize;
             }
@@ -839,11 +829,11 @@ namespace Win32Library
           if (maprh.fileCount > 0 && maprh.files != IntPtr.Zero)
           {
             int attachmentSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
-            pNative = (int)maprh.files;
+            pNative = maprh.files;
 
             for (int i = 0; i < maprh.fileCount; i++)
             {
-              MapiAttachment attachment = MarshalPtrToMapiAttachment((IntPtr)pNative);
+              MapiAttachment attachment = MarshalPtrToMapiAttachment(pNative);
               message.Attachments.Add(attachment);
               pNative = pNative + attachmentSize;
             }

@@ -2,7 +2,6 @@ using System;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
-using System.Runtime.InteropServices;
 using Microsoft.Win32;
 
 namespace Win32Library
@@ -37,14 +36,6 @@ namespace Win32Library
 			Region[] regions = graphics.MeasureCharacterRanges(text, font, layout, format);
 			RectangleF bounds = regions[0].GetBounds(graphics);
 			return (int)(bounds.Right + 1.0f);
-		}
-
-		/// <summary>Reads the 32-bit value at an address and moves the address past it.</summary>
-		public static int ReadInt32FromMemory(ref int address)
-		{
-			int value = Marshal.ReadInt32((IntPtr)address);
-			address += 4;
-			return value;
 		}
 
 		/// <summary>The registered type name of an extension such as ".doc"; null when none is registered.</summary>
