@@ -1,16 +1,9 @@
 using System;
 using System.Collections;
 
-using GoogleSearchScannerNameSpace;
-using ACTScannerNameSpace;
-using OutlookScannerNameSpace;
-using ScannerNameSpace;
-using RssScannerNameSpace;
 using MetaDataServices;
 using MetaDataControls;
 using MetaDataExceptionManagement;
-using ContentScanners;
-using SimpleMapiScannerNameSpace;
 
 namespace MetaDataForms
 {

@@ -8,9 +8,8 @@ using System.Windows.Forms;
 using Microsoft.ApplicationBlocks.ExceptionManagement;
 using MetaDataExceptionManagement;
 using MetaDataControls;
-using FirebirdSql.Data.Firebird;
 using MetaDataServices;
-using MetaDataServices.MetaUtilityLibrary;
+using static MetaDataServices.MetaUtilityLibrary;
 
 namespace MetaDataForms
 {

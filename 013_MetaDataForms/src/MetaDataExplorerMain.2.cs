@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.Web.Mail;
 using System.Data;
 using System.Data.SqlClient;
-using FirebirdSql.Data.Firebird;
 using System.IO.Ports;
 using System.ServiceProcess;
 using System.Timers;

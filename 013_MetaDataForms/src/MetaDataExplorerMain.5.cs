@@ -11,7 +11,6 @@ using ActScannerLibraries;
 using Microsoft.ApplicationBlocks.ExceptionManagement;
 using Win32Library;
 using MetaDataServices;
-using MetaDataCreateFolders;
 using MetaDataExceptionManagement;
 
 namespace MetaDataForms

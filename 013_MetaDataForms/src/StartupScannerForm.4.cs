@@ -7,7 +7,6 @@ using MetaDataExceptionManagement;
 using Microsoft.ApplicationBlocks.ExceptionManagement;
 using ActScannerLibraries;
 using OutlookScannerLibraries;
-using FirebirdSql.Data.Firebird;
 
 
 namespace MetaDataForms
