@@ -60,7 +60,7 @@ namespace MetaDataForms
 
 										if (this.lViewHandler != null)
 										{
-											MetaDataServices.UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
+											UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 											this.lViewHandler.OnUpdateCaller(lca);
 										}
 										// The tree node is removed only after the database and the
@@ -83,7 +83,7 @@ namespace MetaDataForms
 
 										if (this.lViewHandler != null)
 										{
-											MetaDataServices.UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
+											UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 											this.lViewHandler.OnUpdateCaller(lca);
 										}
 										sourceNode.Remove();
@@ -552,7 +552,7 @@ namespace MetaDataForms
 
 									if (this.lViewHandler != null)
 									{
-										MetaDataServices.UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
+										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
 									sourceNode.Remove();
@@ -851,7 +851,7 @@ namespace MetaDataForms
 
 									if (this.lViewHandler != null)
 									{
-										MetaDataServices.UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
+										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
 									sourceNode.Remove();
@@ -1444,7 +1444,7 @@ namespace MetaDataForms
 
 									if (this.lViewHandler != null)
 									{
-										MetaDataServices.UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
+										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
 									sourceNode.Remove();

@@ -773,6 +773,10 @@ namespace MetaDataForms
 		{
 		}
 
+		public virtual void MouseUp(object sender, MouseEventArgs e)
+		{
+		}
+
 		/// <summary>
 		/// Defalut drag drop handling
 		/// </summary>

@@ -14,7 +14,6 @@ namespace MetaDataForms
 	
 	using MetaDataServices;
 	using MetaDataExceptionManagement;
-	using FirebirdSql.Data.Firebird;
 	using OutlookLibraries;
 	using GoogleSearchLibraries;
 	using MetaDataControls;

@@ -3825,6 +3825,9 @@ namespace MetaDataForms
                     , ex); throw;
             }
         }
+        public void MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)
+        {
+        }
         public void MouseUp(object sender, System.Windows.Forms.MouseEventArgs e)
         {
                 
