@@ -2,11 +2,81 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
+using System.Collections;
+using System.Threading;
+using MetaDataServices;
+using OutlookLibraries;
+using OutlookScannerLibraries;
+using ActScannerLibraries;
 
 namespace MetaDataForms
 {
     public partial class StartupScannerForm : System.Windows.Forms.Form
     {
+        private MetaDatabase db;
+        private MetaDataRuleServer ruleServer;
+        private MetaDataPref mdPref;
+        private MetaDataManager dataMgr;
+        private OutlookConnection outlookConn;
+        private FileImageHandler iconHandler;
+        private SystemImageList sysImageList;
+        private OutlookScanner scanOutlook;
+        private MetaActScanner ActScanner;
+        private MetaFileScanner ScanFile;
+        private MetaFileSynchronizer SyncFile;
+        private MetaDataFolderCreate folderMaker;
+        private Thread actThread, outlookThread, fileThread, metaThread;
+        private System.Timers.Timer scantimer;
+        private Hashtable directoryList, outlookFolderList, newDirectoryList, newOutlookFolderList;
+        private Hashtable checkedNodesDisk, checkedNodesOutlook, filterList, groupDictionary;
+        private MetaDataFolder[] folderlistDisk;
+        private OpenFileDialog openFileActDB;
+        private string lastTimeText, lastrescanoption, folderIdToReplace;
+        private DateTime scanStart, lastItemScanned, actStartTime, outlookStartTime, fileStartTime, metaStartTime;
+        private double totalSecs;
+        private int totalChecks;
+        private bool outlookInstalled, rerun, canceling, timerLocked, queryData, newData, indexesDropped, indexesCreated;
+        private bool simplefailedfiles, simplefailedoutlook, preClear, preAct, preOutlook, preFile, preVia;
+
+        /// <summary>
+        /// The Add Content wizard over the given database, with the main window's icons.
+        /// outlookRootNode is the id of the "Outlook Items" folder that a new Outlook or ACT! scan
+        /// replaces, or null.
+        /// </summary>
+        public StartupScannerForm(MetaDatabase db, MetaDataRuleServer ruleServer, ImageList smallImageList, ImageList largeImageList, string outlookRootNode)
+        {
+            InitializeComponent();
+            this.db = db;
+            this.ruleServer = ruleServer;
+            this.folderIdToReplace = outlookRootNode;
+            mdPref = MetaDataPref.GetMetaDataPref();
+            iconHandler = new FileImageHandler(smallImageList, largeImageList);
+            sysImageList = new SystemImageList(iconHandler);
+            tvcDisks.ImageList = smallImageList;
+            tvcOutlook.ImageList = smallImageList;
+            checkedNodesDisk = new Hashtable();
+            checkedNodesOutlook = new Hashtable();
+            directoryList = mdPref.GetPrefHashtable("SCANNED FILE FOLDERS");
+            outlookFolderList = mdPref.GetPrefHashtable("SCANNED OUTLOOK FOLDERS");
+            lastrescanoption = "none";
+            openFileActDB = new OpenFileDialog();
+            openFileActDB.FileOk += new CancelEventHandler(openFileDialog_FileOk);
+            outlookInstalled = OutlookUtilityLibrary.IsOutlookInstalled();
+            if (outlookInstalled)
+            {
+                outlookConn = new OutlookConnection();
+                PopulateTreeView();
+            }
+            PopulateTreeView_Disks(true);
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && components != null)
+                components.Dispose();
+            base.Dispose(disposing);
+        }
+
         private System.ComponentModel.IContainer components;
         private System.Windows.Forms.Button buttonScan;
         private System.Windows.Forms.Label label2;
