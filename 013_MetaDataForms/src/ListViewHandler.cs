@@ -42,6 +42,12 @@ namespace MetaDataForms
         protected ListViewItem oldDragItem = null;
         protected Hashtable columnMapping;
         protected FileImageHandler imageHandler;
+        /// <summary>The subclasses' name for imageHandler.</summary>
+        protected FileImageHandler b
+        {
+            get { return imageHandler; }
+            set { imageHandler = value; }
+        }
         protected DragDropManager dropManager;
         protected ToolTip listViewToolTip;
         protected Point contextMenuPos;

@@ -2,6 +2,10 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using System.Configuration;
+using System.Threading;
+using MetaDataServices;
+using RssScannerLibraries;
 
 
 namespace MetaDataForms
@@ -11,6 +15,74 @@ namespace MetaDataForms
 	/// </summary>
 	public partial class MetaDataExplorerMain : System.Windows.Forms.Form
 	{
+		private static SplashScreen splash;
+		private MetaDatabase db;
+		private MetaDataRuleServer ruleServer;
+		private MetaDataPref mdPref;
+		private FileImageHandler imageHandler;
+		private TreeViewDataHandler treeViewHandler;
+		private ListViewHandler listViewHandler, listViewHandlerHold;
+		private GoogleListViewHandler glv;
+		private RssWatcher rssWatcher;
+		private System.Timers.Timer refreshTimer, checkListenersTimer, newsTimer;
+		private Thread holdingThread, googleThread;
+		private Point contextMenuPos;
+		private DragEventArgs dragDropArgs;
+		private int dragKeyState;
+		private bool getStarted, scanresult, googleAdvancedVisible, textBoxClear, useToolBarText;
+
+		/// <summary>
+		/// Opens the database of App.config, joins the tree and list handlers to the window and
+		/// fills the tree; on a first start, with no folders yet, it runs the Add Content wizard.
+		/// </summary>
+		public MetaDataExplorerMain()
+		{
+			InitializeComponent();
+			db = new MetaDatabase(ConfigurationSettings.AppSettings["Server"], ConfigurationSettings.AppSettings["Database"], ConfigurationSettings.AppSettings["DBType"]);
+			ruleServer = MetaDataRuleServer.GetRuleServer();
+			mdPref = MetaDataPref.GetMetaDataPref();
+			imageHandler = new FileImageHandler(smallImageList, largeImageList);
+			treeViewHandler = new TreeViewDataHandler(treeViewMain, db, imageHandler, ruleServer);
+			treeViewHandler.UpdateCaller = new TreeViewDataHandler.UpdateCallerHandler(TreeViewUpdateCaller);
+			listViewHandler = new MetaDataListViewDataHandler(listViewMain, db, ruleServer, imageHandler);
+			this.treeViewMain.MouseDown += new MouseEventHandler(this.treeViewMain_MouseDown);
+			this.treeViewMain.DragOver += new DragEventHandler(this.treeViewMain_DragOver);
+			this.treeViewMain.AfterSelect += new TreeViewEventHandler(this.treeViewMain_AfterSelect);
+			this.treeViewMain.BeforeSelect += new TreeViewCancelEventHandler(this.treeViewMain_BeforeSelect);
+			this.treeViewMain.BeforeExpand += new TreeViewCancelEventHandler(this.treeViewMain_BeforeExpand);
+			this.treeViewMain.DragEnter += new DragEventHandler(this.treeViewMain_DragEnter);
+			this.treeViewMain.ItemDrag += new ItemDragEventHandler(this.treeViewMain_ItemDrag);
+			this.treeViewMain.DragLeave += new EventHandler(this.treeViewMain_DragLeave);
+			this.treeViewMain.DragDrop += new DragEventHandler(this.treeViewMain_DragDrop);
+			this.treeViewMain.GiveFeedback += new GiveFeedbackEventHandler(this.treeViewMain_GiveFeedback);
+			this.treeViewMain.AfterLabelEdit += new NodeLabelEditEventHandler(this.treeViewMain_AfterLabelEdit);
+			this.treeViewMain.KeyDown += new KeyEventHandler(this.treeViewMain_KeyDown);
+			refreshTimer = new System.Timers.Timer(5000);
+			refreshTimer.Elapsed += new System.Timers.ElapsedEventHandler(refreshTimer_Elapsed);
+			checkListenersTimer = new System.Timers.Timer(60000);
+			checkListenersTimer.Elapsed += new System.Timers.ElapsedEventHandler(checkListenersTimer_Elapsed);
+			int activeFolders = mdPref.GetPrefInt("ACTIVE VIRTUAL FOLDERS");
+			if (activeFolders != 0)
+				treeViewHandler.ActiveVirtualFolders = (VirtualFolders)activeFolders;
+			SetViewMenu(treeViewHandler.ActiveVirtualFolders);
+			useToolBarText = mdPref.GetPrefBool("TURN ON TOOLBAR TEXT", true);
+			SetToolBarText(useToolBarText);
+			if (treeViewHandler.PopulateRootNodes() == 0)
+			{
+				getStarted = true;
+				scanresult = openStartupScanner();
+			}
+			refreshTimer.Start();
+			checkListenersTimer.Start();
+		}
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing && components != null)
+				components.Dispose();
+			base.Dispose(disposing);
+		}
+
 		private System.ComponentModel.IContainer components;
 		private System.Windows.Forms.MainMenu mainMenu1;
 		private System.Windows.Forms.MenuItem menuItem1;
