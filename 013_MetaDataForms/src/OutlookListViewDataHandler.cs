@@ -656,7 +656,7 @@ namespace MetaDataForms
 						// Several icon indexes, attachment icons among them, all open as a mail
 						// item. This literal must match what DisplayOutlookObject expects for
 						// mail.
-						return "Outlook MailItem";
+						return OutlookConstants.PUBLIC_OUTLOOK_MAIL_ITEM;
 					case 17:
 						return OutlookConstants.PUBLIC_OUTLOOK_NOTE_ITEM;
 					case 20:
