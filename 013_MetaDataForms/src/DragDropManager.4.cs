@@ -638,7 +638,7 @@ namespace MetaDataForms
 								// Company, website and contacts folders appear only when the email
 								// view bit is set. They are never shown under an email-address
 								// folder.
-								if ((vMask & VirtualFolders.ViewEmail) == 0 ||
+								if ((vMask & VirtualFolders.Email) == 0 ||
 									(targetNode.nodeType == MetaDataFolderType.MetaData_EmailAddress_Folder))
 									break;
 								
@@ -651,7 +651,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.MetaData_Project_Folder:
 							case MetaDataFolderType.MetaData_PersonAttr:
 
-								if ((vMask & VirtualFolders.ViewPeople) == 0)
+								if ((vMask & VirtualFolders.Contacts) == 0)
 									break;
 								
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -663,7 +663,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.MetaData_Application_Directory:
 							case MetaDataFolderType.MetaData_WorkingFolder_Attr:
 							
-								if ((vMask & VirtualFolders.ViewApplications) == 0)
+								if ((vMask & VirtualFolders.Applications) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -675,7 +675,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.MetaData_Website_Attributes:
 							case MetaDataFolderType.MetaData_WebsitesFolder_Attr:
 
-								if ((vMask & VirtualFolders.ViewWebsites) == 0)
+								if ((vMask & VirtualFolders.Websites) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -687,7 +687,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.MetaData_Company_Attributes:
 							case MetaDataFolderType.MetaData_CompaniesFolder_Attr:
 
-								if ((vMask & VirtualFolders.ViewCompanies) == 0)
+								if ((vMask & VirtualFolders.Companies) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -696,7 +696,7 @@ namespace MetaDataForms
 
 							case MetaDataFolderType.MetaData_Content_Folder:
 
-								if ((vMask & VirtualFolders.ViewContent) == 0)
+								if ((vMask & VirtualFolders.Folders) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -705,7 +705,7 @@ namespace MetaDataForms
 
 							case MetaDataFolderType.MetaData_Calendar_Folder:
 
-								if ((vMask & VirtualFolders.ViewDates) == 0)
+								if ((vMask & VirtualFolders.Calendar) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -714,7 +714,7 @@ namespace MetaDataForms
 
 							case MetaDataFolderType.MetaData_EmailAddress_Folder:
 
-								if ((vMask & VirtualFolders.ViewEmail) == 0)
+								if ((vMask & VirtualFolders.Email) == 0)
 									break;
 
 								lViewHandler.CurrentListView.Items.Add(lItem);
@@ -732,42 +732,42 @@ namespace MetaDataForms
 								// view bit is set. Any other name is stored but never displayed
 								// here.
 								if(newFolder.FolderName.ToUpper().Equals("COMPANIES") &&
-									(vMask & VirtualFolders.ViewPeople) > 0)
+									(vMask & VirtualFolders.Contacts) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);
 
 								}
 								else if(newFolder.FolderName.ToUpper().Equals("CONTACTS") &&
-									(vMask & VirtualFolders.ViewEmail) > 0)
+									(vMask & VirtualFolders.Email) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);
 
 								}
 								else if(newFolder.FolderName.ToUpper().Equals("SCANNED CONTENT") &&
-									(vMask & VirtualFolders.ViewScanning) > 0)
+									(vMask & VirtualFolders.Folders) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);
 
 								}
 								else if(newFolder.FolderName.ToUpper().Equals("PROJECTS") &&
-									(vMask & VirtualFolders.ViewProjects) > 0)
+									(vMask & VirtualFolders.Project) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);
 
 								}
 								else if(newFolder.FolderName.ToUpper().Equals("FAVORITES") &&
-									(vMask & VirtualFolders.ViewFavorites) > 0)
+									(vMask & VirtualFolders.Workspace) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);
 
 								}
 								else if(newFolder.FolderName.ToUpper().Equals("GROUPINGS") && 
-									(vMask & VirtualFolders.ViewGroupings) > 0)
+									(vMask & VirtualFolders.Grouping) > 0)
 								{
 
 									lViewHandler.CurrentListView.Items.Add(lItem);

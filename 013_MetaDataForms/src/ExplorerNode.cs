@@ -20,7 +20,7 @@ namespace MetaDataForms
 		internal string uniqueId = null;
 		internal string indexId = null;
 		internal MetaDataFolderType nodeType = MetaDataFolderType.UNDEFINED;
-		internal VirtualFolders subNodesView = VirtualFolders.INCLUSIVE;
+		internal VirtualFolders subNodesView = VirtualFolders.None;
 
 		public ExplorerNode(string name, string id, string indexid, MetaDataFolderType type, VirtualFolders includedSubNodes) : base(name)
 		{

@@ -638,13 +638,13 @@ namespace MetaDataForms
 				}
 			
 				
-				if ((activeFolders & VirtualFolders.Groupings) > 0)
+				if ((activeFolders & VirtualFolders.Grouping) > 0)
 				{
 					this.menuItemVGroupings.Checked = true;
 				}
 				
 				
-				if ((activeFolders & VirtualFolders.Projects) > 0)
+				if ((activeFolders & VirtualFolders.Project) > 0)
 				{
 					this.menuItemVProjects.Checked = true;
 				}
@@ -926,7 +926,7 @@ namespace MetaDataForms
 							}
 							else
 							{
-								MetaDataServices.MetaPersonArray.MetaPerson mdPerson = MetaDataServices.MetaUtilityLibrary.NormalizeName(contactsfound[i],false);
+								MetaDataServices.MetaUtilityLibrary.NormalName mdPerson = MetaDataServices.MetaUtilityLibrary.NormalizeName(contactsfound[i],false);
 								if (mdlvItem.Text==mdPerson.FullName)
 								{
 									selectedcontact = contactsfound[i];

@@ -490,7 +490,7 @@ namespace MetaDataForms
 					scantimer.Stop();
 					label_Item.Text = "Subscribing to news feeds...";
 					if(radioButtonClear.Checked) //Erase the old news feeds
-						mdPref.SetPref("RSS NEWS SITES", null);
+						mdPref.SetPref("RSS NEWS SITES", (Hashtable)null);
 					SubscribeToNewsFeeds();
 
 					label_Item.Text = "Starting listeners...";
