@@ -1656,7 +1656,7 @@ namespace MetaDataForms
 						items = db.GetAllItemsFromTypes("FILE", groupExtensionTable);
 						break;
 					case MetaDataFolderType.UserDefined:
-					case MetaDataFolderType.MDFolder_Calendar:
+					case MetaDataFolderType.MDSpecial_Calendar:
 					case MetaDataFolderType.MDFolder_ScannedContent:
 					case MetaDataFolderType.MDFolder_Contacts:
 					case MetaDataFolderType.MDFolder_Companies:

@@ -406,7 +406,7 @@ namespace MetaDataForms
                         case MetaDataServices.MetaDataFolderType.MDFolder_Grouping_Attributes:
                             fldrs = db.GetSubFoldersByType(node.uniqueId, node.nodeType);
                             break;
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Workspace:
+                        case MetaDataServices.MetaDataFolderType.MDSpecial_Workspace:
                             fldrs = db.GetSubFolders(node.uniqueId);
                             break;
                         default:
@@ -448,7 +448,7 @@ namespace MetaDataForms
                                 // instead means Project is the only view, in which case the folder
                                 // is flattened rather than shown as a node.
                                 if (((int)subView & (int)VirtualFolders.Project) > 0 && (node.indexId.Equals("ROOT")
-                                    || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Workspace
+                                    || node.nodeType == MetaDataServices.MetaDataFolderType.MDSpecial_Workspace
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Project_Folder
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Project_Attributes
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Project_Directory
@@ -479,7 +479,7 @@ namespace MetaDataForms
                                 }
                                 break;
 
-                            case MetaDataServices.MetaDataFolderType.MDFolder_Calendar:
+                            case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:
                                 // Calendar shows as a year list. When Calendar is the only active
                                 // view, the years are placed directly under the parent and the
                                 // method returns with the node in the ATTRS state.
@@ -518,7 +518,7 @@ namespace MetaDataForms
                                 }
                                 break;
 
-                            case MetaDataServices.MetaDataFolderType.MDFolder_Keywords:
+                            case MetaDataServices.MetaDataFolderType.MDSpecial_Keywords:
                                 if (((int)subView & (int)VirtualFolders.Keywords) > 0)
                                 {
                                     if (subView == VirtualFolders.Keywords)
@@ -714,7 +714,7 @@ namespace MetaDataForms
                                 // Groupings and projects may nest inside each other and inside
                                 // Workspace. Any other parent type hides them.
                                 if (((int)subView & (int)VirtualFolders.Grouping) > 0 && (node.indexId.Equals("ROOT")
-                                    || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Workspace
+                                    || node.nodeType == MetaDataServices.MetaDataFolderType.MDSpecial_Workspace
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Grouping_Folder
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Grouping_Attributes
                                     || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Grouping_Directory
@@ -966,7 +966,7 @@ namespace MetaDataForms
                                 {
                                     eNode.Nodes.Add(new System.Windows.Forms.TreeNode("$CHILD$"));
                                 }
-                                if (fldr.FolderType == MetaDataServices.MetaDataFolderType.MDFolder_Workspace)
+                                if (fldr.FolderType == MetaDataServices.MetaDataFolderType.MDSpecial_Workspace)
                                 {
                                     if (node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Virtual)
                                     {
@@ -1089,7 +1089,7 @@ namespace MetaDataForms
 
                 if (((int)node.nodeType) >= (int)MetaDataServices.MetaDataFolderType.MDFolder_Virtual) {                    
                     switch (node.nodeType) {
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar:                            
+                        case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:                            
                             isyeardatezero = true;
                             hideCalendarFolders = false;
                             System.Collections.ArrayList sysycattrs = db.GetSubFolders(node.uniqueId);
@@ -1223,7 +1223,7 @@ namespace MetaDataForms
                                     }
                                     else {
                                         sName = "Calendar";
-                                        fType = MetaDataFolderType.MDFolder_Calendar;
+                                        fType = MetaDataFolderType.MDSpecial_Calendar;
                                     }
                                     // Skips an association whose display name already appears as a
                                     // path segment, so a branch such as Companies\Acme\Companies
@@ -1399,7 +1399,7 @@ namespace MetaDataForms
                                 // back to the plain attribute list.
                                 if ((attrs == null || attrs.Count == 0) && !isAssociations)
                                 {
-                                    if (node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Virtual || node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Keywords)
+                                    if (node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Virtual || node.nodeType == MetaDataServices.MetaDataFolderType.MDSpecial_Keywords)
                                     {
                                         // Returns right after switching to directories. The ATTRS
                                         // state set at the end is skipped, so the node keeps
@@ -1440,7 +1440,7 @@ namespace MetaDataForms
                             continue;
                         }
                         // The "No Date" year bucket is not shown under Calendar.
-                        if (node.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Calendar && attr.FolderName.Equals("No Date"))
+                        if (node.nodeType == MetaDataServices.MetaDataFolderType.MDSpecial_Calendar && attr.FolderName.Equals("No Date"))
                         {
                             continue;
                         }
@@ -1455,7 +1455,7 @@ namespace MetaDataForms
 
                         // Items under Calendar stay incomplete, so their contents are fetched when
                         // selected.
-                        if (node.nodeType != MetaDataFolderType.MDFolder_Calendar) {
+                        if (node.nodeType != MetaDataFolderType.MDSpecial_Calendar) {
                             eNode.allFilesAdded = true;
                         }
                         node.Nodes.Add((System.Windows.Forms.TreeNode)eNode);
@@ -1997,7 +1997,7 @@ namespace MetaDataForms
                 // directories.
                 if ((fileImageHandler.HasMetaIcon(node) && node.currentState != ExplorerNode.NodeState.DIRECTORIES && 
                     node.nodeType == MetaDataFolderType.MDFolder_Person_Directory) ||
-                    (node.nodeType == MetaDataFolderType.MDFolder_Company_Directory || node.nodeType == MetaDataFolderType.MDFolder_Workspace || 
+                    (node.nodeType == MetaDataFolderType.MDFolder_Company_Directory || node.nodeType == MetaDataFolderType.MDSpecial_Workspace || 
                     node.nodeType == MetaDataFolderType.MDFolder_Grouping_Directory || node.nodeType == MetaDataFolderType.MDFolder_Project_Directory || 
                     node.nodeType == MetaDataFolderType.MDFolder_Application_Directory || node.nodeType == MetaDataFolderType.MDFolder_EmailAddress_Directory || 
                     node.nodeType == MetaDataFolderType.MDFolder_Website_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Year_Directory ||
@@ -2404,7 +2404,7 @@ namespace MetaDataForms
                     case MetaDataServices.MetaDataFolderType.MD_Type:
                     case MetaDataServices.MetaDataFolderType.SECTOR:
                     case MetaDataServices.MetaDataFolderType.MD_Entities:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar:
+                    case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Folder:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Directory:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Attributes:
@@ -2414,12 +2414,12 @@ namespace MetaDataForms
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Folder:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Directory:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Attributes:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Today:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Yesterday:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_This_Week:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Last_Week:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_This_Month:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Last_Month:
+                    case MetaDataServices.MetaDataFolderType.MDDate_Today:
+                    case MetaDataServices.MetaDataFolderType.MDDate_Yesterday:
+                    case MetaDataServices.MetaDataFolderType.MDDate_ThisWeek:
+                    case MetaDataServices.MetaDataFolderType.MDDate_LastWeek:
+                    case MetaDataServices.MetaDataFolderType.MDDate_ThisMonth:
+                    case MetaDataServices.MetaDataFolderType.MDDate_LastMonth:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Years:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Months:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Days:
@@ -2429,7 +2429,7 @@ namespace MetaDataForms
                             // because the parent may be a plain TreeNode.
                             if (eNode.Parent != null && ((object)eNode.Parent).GetType().Equals(typeof(ExplorerNode))) {
                                 ExplorerNode pNode = (ExplorerNode)eNode.Parent;
-                                if (pNode.nodeType == MetaDataServices.MetaDataFolderType.MDFolder_Workspace) {
+                                if (pNode.nodeType == MetaDataServices.MetaDataFolderType.MDSpecial_Workspace) {
                                     return true;
                                 }
                             }
@@ -2545,7 +2545,7 @@ namespace MetaDataForms
             try {
                 switch (eNode.nodeType) {
                     case MetaDataServices.MetaDataFolderType.MDFolder_Project_Attributes:
-                    case MetaDataServices.MetaDataFolderType.MDFolder_Workspace:
+                    case MetaDataServices.MetaDataFolderType.MDSpecial_Workspace:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Company_Folder:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Company_Directory:
                     case MetaDataServices.MetaDataFolderType.MDFolder_Company_Attributes:
@@ -3024,7 +3024,7 @@ namespace MetaDataForms
                         case MetaDataServices.MetaDataFolderType.MD_Type:
                         case MetaDataServices.MetaDataFolderType.SECTOR:
                         case MetaDataServices.MetaDataFolderType.MD_Entities:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar:
+                        case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Folder:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Year_Attributes:
@@ -3034,19 +3034,19 @@ namespace MetaDataForms
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Folder:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Month_Attributes:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Today:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Yesterday:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_This_Week:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Last_Week:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_This_Month:
-                        case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Last_Month:
+                        case MetaDataServices.MetaDataFolderType.MDDate_Today:
+                        case MetaDataServices.MetaDataFolderType.MDDate_Yesterday:
+                        case MetaDataServices.MetaDataFolderType.MDDate_ThisWeek:
+                        case MetaDataServices.MetaDataFolderType.MDDate_LastWeek:
+                        case MetaDataServices.MetaDataFolderType.MDDate_ThisMonth:
+                        case MetaDataServices.MetaDataFolderType.MDDate_LastMonth:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Years:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Months:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Calendar_Days:
                             {
                                 // Matches CanDeleteNode: these nodes are only removed from a
                                 // Workspace.
-                                if (parentNode != null && parentNode.nodeType == MetaDataFolderType.MDFolder_Workspace)
+                                if (parentNode != null && parentNode.nodeType == MetaDataFolderType.MDSpecial_Workspace)
                                 {
                                     MetaDataFolderHierarchy fHier = new MetaDataFolderHierarchy(System.Guid.NewGuid().ToString(), parentNode.uniqueId, eNode.uniqueId);
                                     db.DeleteObject(fHier);
