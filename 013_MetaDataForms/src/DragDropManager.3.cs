@@ -138,6 +138,47 @@ namespace MetaDataForms
 			}
 
 		}
+
+		/// <summary>
+		/// Files one list item under targetNode: a folder row is linked as a sub folder of the
+		/// target, any other item is linked into the target's index, a disk file first entered
+		/// as a FILE item.
+		/// </summary>
+		public void DragDropListViewItem(ExplorerNode targetNode, ExplorerNode sourceNode, ListViewItem lvItem)
+		{
+			try
+			{
+				ListViewDataItem dataItem = (ListViewDataItem)lvItem;
+				MetaDataFolder folder = db.GetFolderById(dataItem.UniqueId);
+				if (folder != null)
+				{
+					if (folder.FolderId != targetNode.uniqueId && db.GetSubFolderByName(targetNode.uniqueId, folder.FolderName) == null)
+						db.InsertObject(new MetaDataFolderHierarchy(Guid.NewGuid().ToString(), targetNode.uniqueId, folder.FolderId));
+					return;
+				}
+				MetaDataItem item = db.GetObjectFromId(dataItem.UniqueId);
+				if (item == null && lvItem is FileListViewItem)
+				{
+					System.IO.FileInfo file = new System.IO.FileInfo(((FileListViewItem)lvItem).FilePath);
+					item = db.GetObjectFromPath(file.FullName);
+					if (item == null)
+					{
+						item = new MetaDataItem(Guid.NewGuid().ToString(), file.FullName, file.Name, file.Length, file.LastWriteTime, "FILE", null, null);
+						db.InsertObject(item);
+					}
+				}
+				if (item == null)
+					return;
+				MetaDataIndexItem indexItem = new MetaDataIndexItem(targetNode.indexId, item.ItemId);
+				db.DeleteObject(indexItem);
+				db.InsertObject(indexItem);
+			}
+			catch(System.Exception ex)
+			{
+				ExceptionHandler.HandleMethodException("Error processing dragged list view item", ex);
+				throw;
+			}
+		}
 		#endregion
 	}
 }
