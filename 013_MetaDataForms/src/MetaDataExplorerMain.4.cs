@@ -1227,6 +1227,7 @@ namespace MetaDataForms
 		{
 			try
 			{
+				this.contextMenuPos = new Point(e.X, e.Y);
 				this.treeViewHandler.MouseDown(sender, e);
 			}
 			catch (System.Exception exc)
