@@ -8,9 +8,8 @@ using System.Windows.Forms;
 using Microsoft.ApplicationBlocks.ExceptionManagement;
 using MetaDataExceptionManagement;
 using MetaDataControls;
-using FirebirdSql.Data.Firebird;
 using MetaDataServices;
-using MetaDataServices.MetaUtilityLibrary;
+using static MetaDataServices.MetaUtilityLibrary;
 
 namespace MetaDataForms
 {
@@ -43,6 +42,12 @@ namespace MetaDataForms
         protected ListViewItem oldDragItem = null;
         protected Hashtable columnMapping;
         protected FileImageHandler imageHandler;
+        /// <summary>The subclasses' name for imageHandler.</summary>
+        protected FileImageHandler b
+        {
+            get { return imageHandler; }
+            set { imageHandler = value; }
+        }
         protected DragDropManager dropManager;
         protected ToolTip listViewToolTip;
         protected Point contextMenuPos;
@@ -771,6 +776,10 @@ namespace MetaDataForms
 		}		
 		
 		public virtual void MouseDown(object sender, MouseEventArgs e)
+		{
+		}
+
+		public virtual void MouseUp(object sender, MouseEventArgs e)
 		{
 		}
 

@@ -9,9 +9,8 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using System.Collections;
 using MetaDataServices;
-using MetaDataServices.MetaUtilityLibrary;
+using static MetaDataServices.MetaUtilityLibrary;
 using MetaDataExceptionManagement;
-using MetaDataServicesConstants;
 using OutlookScannerLibraries;
 using OutlookLibraries;
 using Win32Library;
@@ -1657,7 +1656,7 @@ namespace MetaDataForms
 						items = db.GetAllItemsFromTypes("FILE", groupExtensionTable);
 						break;
 					case MetaDataFolderType.UserDefined:
-					case MetaDataFolderType.MDFolder_Calendar:
+					case MetaDataFolderType.MDSpecial_Calendar:
 					case MetaDataFolderType.MDFolder_ScannedContent:
 					case MetaDataFolderType.MDFolder_Contacts:
 					case MetaDataFolderType.MDFolder_Companies:
