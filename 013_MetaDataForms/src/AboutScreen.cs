@@ -26,7 +26,7 @@ namespace MetaDataForms
 			if (license == null || license.Length < 10)
 				this.labelLicense.Text = "Unregistered copy";
 			else
-				this.labelLicense.Text = "Registered: " + license;
+				this.labelLicense.Text = "Registered copy";
 		}
 
 		private void InitializeComponent()
