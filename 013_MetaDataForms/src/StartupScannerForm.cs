@@ -2,11 +2,229 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
+using System.Collections;
+using System.Threading;
+using MetaDataServices;
+using OutlookLibraries;
+using OutlookScannerLibraries;
+using ActScannerLibraries;
 
 namespace MetaDataForms
 {
     public partial class StartupScannerForm : System.Windows.Forms.Form
     {
+        private MetaDatabase db;
+        private MetaDataRuleServer ruleServer;
+        private MetaDataPref mdPref;
+        private MetaDataManager dataMgr;
+        private OutlookConnection outlookConn;
+        private FileImageHandler iconHandler;
+        private SystemImageList sysImageList;
+        private OutlookScanner scanOutlook;
+        private MetaActScanner ActScanner;
+        private MetaFileScanner ScanFile;
+        private MetaFileSynchronizer SyncFile;
+        private MetaDataFolderCreate folderMaker;
+        private Thread actThread, outlookThread, fileThread, metaThread;
+        private System.Timers.Timer scantimer;
+        private Hashtable directoryList, outlookFolderList, newDirectoryList, newOutlookFolderList;
+        private Hashtable checkedNodesDisk, checkedNodesOutlook, filterList, groupDictionary;
+        private MetaDataFolder[] folderlistDisk;
+        private OpenFileDialog openFileActDB;
+        private string lastTimeText, lastrescanoption, folderIdToReplace;
+        private DateTime scanStart, lastItemScanned, actStartTime, outlookStartTime, fileStartTime, metaStartTime;
+        private double totalSecs;
+        private int totalChecks;
+        private bool outlookInstalled, rerun, canceling, timerLocked, queryData, newData, indexesDropped, indexesCreated;
+        private bool simplefailedfiles, simplefailedoutlook, preClear, preAct, preOutlook, preFile, preVia;
+
+        /// <summary>
+        /// The Add Content wizard over the given database, with the main window's icons.
+        /// outlookRootNode is the id of the "Outlook Items" folder that a new Outlook or ACT! scan
+        /// replaces, or null.
+        /// </summary>
+        public StartupScannerForm(MetaDatabase db, MetaDataRuleServer ruleServer, ImageList smallImageList, ImageList largeImageList, string outlookRootNode)
+        {
+            InitializeComponent();
+            this.db = db;
+            this.ruleServer = ruleServer;
+            this.folderIdToReplace = outlookRootNode;
+            mdPref = MetaDataPref.GetMetaDataPref();
+            iconHandler = new FileImageHandler(smallImageList, largeImageList);
+            sysImageList = new SystemImageList(iconHandler);
+            tvcDisks.ImageList = smallImageList;
+            tvcOutlook.ImageList = smallImageList;
+            checkedNodesDisk = new Hashtable();
+            checkedNodesOutlook = new Hashtable();
+            directoryList = mdPref.GetPrefHashtable("SCANNED FILE FOLDERS");
+            outlookFolderList = mdPref.GetPrefHashtable("SCANNED OUTLOOK FOLDERS");
+            lastrescanoption = "none";
+            openFileActDB = new OpenFileDialog();
+            openFileActDB.FileOk += new CancelEventHandler(openFileDialog_FileOk);
+            outlookInstalled = OutlookUtilityLibrary.IsOutlookInstalled();
+            if (outlookInstalled)
+            {
+                outlookConn = new OutlookConnection();
+                PopulateTreeView();
+            }
+            PopulateTreeView_Disks(true);
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && components != null)
+                components.Dispose();
+            base.Dispose(disposing);
+        }
+
+        private System.ComponentModel.IContainer components;
+        private System.Windows.Forms.Button buttonScan;
+        private System.Windows.Forms.Label label2;
+        private System.Windows.Forms.TextBox tb_FileName;
+        private System.Windows.Forms.Button buttonActfile;
+        private System.Windows.Forms.Label labelact;
+        private System.Windows.Forms.ImageList imageList1;
+        private System.Windows.Forms.CheckBox checkBoxAct;
+        private System.Windows.Forms.CheckBox checkBoxOutlook;
+        private System.Windows.Forms.CheckBox checkBoxClear;
+        private System.Windows.Forms.CheckBox checkBoxFiles;
+        private System.Windows.Forms.CheckBox checkBoxFolders;
+        private System.Windows.Forms.CheckBox checkBoxContents;
+        private System.Windows.Forms.CheckBox checkBoxOnlyContacts;
+        private System.Windows.Forms.Label label3;
+        private System.Windows.Forms.CheckBox checkBoxSystem;
+        private System.Windows.Forms.CheckBox checkBoxAll;
+        private System.Windows.Forms.CheckBox checkBoxAudio;
+        private System.Windows.Forms.CheckBox checkBoxMultiMedia;
+        private System.Windows.Forms.CheckBox checkBoxDocuments;
+        private System.Windows.Forms.CheckBox checkBoxOffice;
+        private System.Windows.Forms.CheckBox checkBoxSource;
+        private System.Windows.Forms.CheckBox checkBoxCC;
+        private System.Windows.Forms.CheckBox checkBoxPix;
+        private System.Windows.Forms.ImageList imageList2;
+        private System.Windows.Forms.TabControl tabControlWizard;
+        private System.Windows.Forms.TabPage tabPageWelcome;
+        private System.Windows.Forms.RadioButton radioButtonSimplescan;
+        private System.Windows.Forms.Label labelWelcomeNote;
+        private System.Windows.Forms.Label label12;
+        private System.Windows.Forms.RadioButton radioButtonAdvancedScan;
+        private System.Windows.Forms.TabPage tabPageDone;
+        private System.Windows.Forms.Label labelEndOutlook;
+        private System.Windows.Forms.Label labelEndFiles;
+        private System.Windows.Forms.Label labelEndMessage;
+        private System.Windows.Forms.Label label22;
+        private System.Windows.Forms.Label label19;
+        private System.Windows.Forms.Label labelEndListener;
+        private System.Windows.Forms.Label labelEndHeader;
+        private System.Windows.Forms.Label labelEndStatus;
+        private System.Windows.Forms.TabPage tabPageStatus;
+        private System.Windows.Forms.CheckBox checkBoxContactsDone;
+        private System.Windows.Forms.GroupBox groupBox2;
+        private System.Windows.Forms.Label labelMailitemcount;
+        private System.Windows.Forms.Label label1;
+        private System.Windows.Forms.Label label1Fileitemcount;
+        private System.Windows.Forms.Label label13;
+        private System.Windows.Forms.Label label10;
+        private System.Windows.Forms.Label label8;
+        private System.Windows.Forms.Label labelTotalitemcount;
+        private System.Windows.Forms.Label label14;
+        private System.Windows.Forms.Label labelOutlookTime;
+        private System.Windows.Forms.Label labelFileTime;
+        private System.Windows.Forms.Label labelTotalTime;
+        private System.Windows.Forms.Label labelFolderitemcount;
+        private System.Windows.Forms.Label label7;
+        private System.Windows.Forms.Label labelMeta;
+        private System.Windows.Forms.Label labelStartTime;
+        private System.Windows.Forms.Label labelEndTime;
+        private System.Windows.Forms.Label label4;
+        private System.Windows.Forms.Label label6;
+        private System.Windows.Forms.Label labelTimer;
+        private System.Windows.Forms.Label label11;
+        private System.Windows.Forms.Label label9;
+        private System.Windows.Forms.Label labelPhase;
+        private System.Windows.Forms.Label label5;
+        private System.Windows.Forms.ProgressBar progressBarItems;
+        private System.Windows.Forms.Label label_Item;
+        private System.Windows.Forms.Label labelActTime;
+        private System.Windows.Forms.ProgressBar progressBarOverall;
+        private System.Windows.Forms.GroupBox groupBox3;
+        private System.Windows.Forms.Label labelViaFoldersIndicatorText;
+        private System.Windows.Forms.Label labelFilesIndicatorText;
+        private System.Windows.Forms.Label labelOutlookIndicatorText;
+        private System.Windows.Forms.Label labelFilesDone;
+        private System.Windows.Forms.Label labelJalrolioDone;
+        private System.Windows.Forms.Label labelOutlookDone;
+        private System.Windows.Forms.Label labelFilesIndicator;
+        private System.Windows.Forms.ImageList imageListStatus;
+        private System.Windows.Forms.Label labelViaFolderIndicator;
+        private System.Windows.Forms.Label labelOutlookIndicator;
+        private System.Windows.Forms.Label labelPhaseProgress;
+        private System.Windows.Forms.Label label_OverallStatus;
+        private System.Windows.Forms.LinkLabel linkLabelInfo;
+        private System.Windows.Forms.TabPage tabPageGroups;
+        private System.Windows.Forms.GroupBox groupBox5;
+        private System.Windows.Forms.Label label21;
+        private System.Windows.Forms.CheckBox checkBoxBBC;
+        private System.Windows.Forms.CheckBox checkBoxYahoo;
+        private System.Windows.Forms.CheckBox checkBoxWSJMarkets;
+        private System.Windows.Forms.CheckBox checkBoxESPN;
+        private System.Windows.Forms.CheckBox checkBoxWPPolitics;
+        private System.Windows.Forms.CheckBox checkBoxCnet;
+        private System.Windows.Forms.CheckBox checkBoxHR;
+        private System.Windows.Forms.CheckBox checkBoxLegal;
+        private System.Windows.Forms.Label label26;
+        private System.Windows.Forms.CheckBox checkBoxPersonal;
+        private System.Windows.Forms.CheckBox checkBoxFinance;
+        private System.Windows.Forms.CheckBox checkBoxSales;
+        private System.Windows.Forms.CheckBox checkBoxMarketing;
+        private System.Windows.Forms.GroupBox groupBox4;
+        private System.Windows.Forms.TabPage tabPageDisk;
+        private MetaDataControls.MetaDataCheckedTreeView tvcDisks;
+        private System.Windows.Forms.Label labelFileAutoSelectFailed;
+        private System.Windows.Forms.Label labelDirectoriesSelectedMessage;
+        private System.Windows.Forms.TabPage tabPageConfirm;
+        private System.Windows.Forms.CheckBox checkBoxSlowCPU;
+        private System.Windows.Forms.Label labelConfirmOutlook;
+        private System.Windows.Forms.Label labelConfirmFiles;
+        private System.Windows.Forms.Label label25;
+        private System.Windows.Forms.CheckBox checkBoxDemo;
+        private System.Windows.Forms.Label labelDemo;
+        private System.Windows.Forms.Label labelDemoRed;
+        private System.Windows.Forms.Label labelPaid;
+        private System.Windows.Forms.TabPage tabPageRescan;
+        private System.Windows.Forms.RadioButton radioButtonRerun;
+        private System.Windows.Forms.RadioButton radioButtonClear;
+        private System.Windows.Forms.RadioButton radioButtonAddData;
+        private System.Windows.Forms.Label label20;
+        private System.Windows.Forms.TabPage tabPageDiskOptions;
+        private System.Windows.Forms.CheckBox checkBoxZip;
+        private System.Windows.Forms.CheckBox checkBoxInternet;
+        private System.Windows.Forms.Label label15;
+        private System.Windows.Forms.TabPage tabPageOutlookOptions;
+        private System.Windows.Forms.Label label18;
+        private System.Windows.Forms.Label label17;
+        private System.Windows.Forms.Label label16;
+        private System.Windows.Forms.TabPage tabPageOutlook;
+        private MetaDataControls.MetaDataCheckedTreeView tvcOutlook;
+        private System.Windows.Forms.Label labelOutlookAutoSelectFailed;
+        private System.Windows.Forms.Label labelOutlookDirectoriesSelected;
+        private System.Windows.Forms.TabPage tabPageActOptions;
+        private System.Windows.Forms.TabPage tabPageResults;
+        private System.Windows.Forms.LinkLabel linkLabelStatus;
+        private System.Windows.Forms.TabPage tabPageMode;
+        private System.Windows.Forms.Label labelFullScan;
+        private System.Windows.Forms.Label labelQuickScan;
+        private System.Windows.Forms.RadioButton radioButtonFullMode;
+        private System.Windows.Forms.RadioButton radioButtonQuickMode;
+        private System.Windows.Forms.Label label23;
+        private System.Windows.Forms.Button buttonNext;
+        private System.Windows.Forms.Button buttonBack;
+        private System.Windows.Forms.ContextMenu contextMenu1;
+        private System.Windows.Forms.GroupBox groupBox1;
+        private System.Windows.Forms.Button buttonClose;
+        private System.Windows.Forms.Button buttonHelp;
+        private System.Windows.Forms.HelpProvider helpProviderScanner;
+
         /// <summary>
         /// Designer layout; SuspendLayout before and ResumeLayout after avoid relayout per control.
         /// </summary>
