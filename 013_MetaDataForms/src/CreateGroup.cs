@@ -143,7 +143,7 @@ namespace MetaDataForms
 				if (existingAttr != null && existingAttr.AttrType != groupType)
 				{
 					if (MessageBox.Show("\"" + groupName + "\" already exists as a " + existingAttr.AttrType + ". Change it to a " + this.comboBoxType.Text + "?",
-						"Create New", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No)
+						"Create New", MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
 						return;
 				}
 
