@@ -155,12 +155,12 @@ namespace MetaDataForms
 			// 
 			this.labelNewsInterval.Location = new System.Drawing.Point(12, 184);
 			this.labelNewsInterval.Name = "labelNewsInterval";
-			this.labelNewsInterval.Size = new System.Drawing.Size(150, 20);
+			this.labelNewsInterval.Size = new System.Drawing.Size(184, 20);
 			this.labelNewsInterval.Text = "Check the news every (min):";
 			// 
 			// numericUpDownNewsInterval
 			// 
-			this.numericUpDownNewsInterval.Location = new System.Drawing.Point(168, 180);
+			this.numericUpDownNewsInterval.Location = new System.Drawing.Point(200, 180);
 			this.numericUpDownNewsInterval.Maximum = new System.Decimal(1440);
 			this.numericUpDownNewsInterval.Minimum = new System.Decimal(1);
 			this.numericUpDownNewsInterval.Name = "numericUpDownNewsInterval";
@@ -180,13 +180,13 @@ namespace MetaDataForms
 			// 
 			this.checkBoxDeleteNews.Location = new System.Drawing.Point(12, 232);
 			this.checkBoxDeleteNews.Name = "checkBoxDeleteNews";
-			this.checkBoxDeleteNews.Size = new System.Drawing.Size(150, 20);
+			this.checkBoxDeleteNews.Size = new System.Drawing.Size(184, 20);
 			this.checkBoxDeleteNews.TabIndex = 8;
 			this.checkBoxDeleteNews.Text = "Delete news older than (days):";
 			// 
 			// numericUpDownDeleteDays
 			// 
-			this.numericUpDownDeleteDays.Location = new System.Drawing.Point(168, 232);
+			this.numericUpDownDeleteDays.Location = new System.Drawing.Point(200, 232);
 			this.numericUpDownDeleteDays.Maximum = new System.Decimal(365);
 			this.numericUpDownDeleteDays.Minimum = new System.Decimal(1);
 			this.numericUpDownDeleteDays.Name = "numericUpDownDeleteDays";
