@@ -296,6 +296,7 @@ namespace MetaDataForms
 						case "OS_Directory":
 						case "DIRECTORY":
 						case "ROOT":
+						case "MDSpecial_Start":
 						{
 							return (int)StandardIcons.FOLDER_ICON;
 						}

@@ -97,6 +97,10 @@ namespace MetaDataForms
 					this.CreateFileScanningThread();
 				if(this.checkBoxFolders.CheckState == System.Windows.Forms.CheckState.Checked)
 					this.CreateMetaDataScanningThread();
+				// Each chosen phase waits for the timer, to which Indeterminate means pending.
+				foreach(CheckBox phase in new CheckBox[] {this.checkBoxAct, this.checkBoxOutlook, this.checkBoxFiles, this.checkBoxFolders})
+					if(phase.CheckState == System.Windows.Forms.CheckState.Checked)
+						phase.CheckState = System.Windows.Forms.CheckState.Indeterminate;
 				
 				// A System.Timers.Timer without a SynchronizingObject raises Elapsed on a
 				// thread-pool thread, not on the UI thread.

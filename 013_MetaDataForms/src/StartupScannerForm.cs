@@ -56,6 +56,7 @@ namespace MetaDataForms
             tvcOutlook.ImageList = smallImageList;
             checkedNodesDisk = new Hashtable();
             checkedNodesOutlook = new Hashtable();
+            newDirectoryList = new Hashtable();
             directoryList = mdPref.GetPrefHashtable("SCANNED FILE FOLDERS");
             outlookFolderList = mdPref.GetPrefHashtable("SCANNED OUTLOOK FOLDERS");
             lastrescanoption = "none";
@@ -68,6 +69,12 @@ namespace MetaDataForms
                 PopulateTreeView();
             }
             PopulateTreeView_Disks(true);
+            // The first scan starts at the welcome page with neither rescan choice made; a later
+            // one (the database has folders) starts at the rescan page.
+            if (db.GetRootFolders().Count == 0)
+                radioButtonAddData.Checked = false;
+            else
+                tabControlWizard.SelectedTab = tabPageRescan;
         }
 
         protected override void Dispose(bool disposing)
