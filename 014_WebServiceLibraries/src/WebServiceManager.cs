@@ -45,6 +45,7 @@ namespace WebServiceLibraries
 			{
 				//----get xml from web service into string-----------										      
 				GetCustomNewsClass wsGetCustomNews = new GetCustomNewsClass();	
+				wsGetCustomNews.Url = webServiceURL;
 				string strWSResults;  //xml retrieved from web service
 				strWSResults = wsGetCustomNews.GetCustomNews(wsParameter);
 				
