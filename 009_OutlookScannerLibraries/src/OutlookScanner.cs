@@ -426,10 +426,10 @@ namespace OutlookScannerLibraries
 				itemCount = 0; // used for number of results retrieved (results found with some filters will be processed more than once)
 				dateList = new Hashtable();
 				MetaDataServices.MetaDataServiceController service = new MetaDataServices.MetaDataServiceController();
-				service.ServiceName = "Jalrolio Outlook Listener";
 
 				try
 				{
+					service.ServiceName = "Jalrolio Outlook Listener";
 					// The listener service is stopped only when it is set to start automatically,
 					// can stop, and is running. The wait is capped at five minutes.
 					if(service.StartMode == System.ServiceProcess.ServiceStartMode.Automatic
@@ -445,7 +445,7 @@ namespace OutlookScannerLibraries
 				{
 					// A missing service is not an error. The scan then runs without pausing
 					// anything.
-					if (!exc.Message.StartsWith("Service Jalrolio Outlook Listener was not found on computer"))
+					if (!(exc is NotImplementedException) && !exc.Message.StartsWith("Service Jalrolio Outlook Listener was not found on computer"))
 					{
 						ExceptionHandler.HandleMethodException("Error stopping Jalrolio Outlook Listener service", exc);
 						throw exc;
@@ -489,7 +489,7 @@ namespace OutlookScannerLibraries
 				}
 				catch (Exception exc)
 				{
-					if (!exc.Message.StartsWith("Service Jalrolio Outlook Listener was not found on computer"))
+					if (!(exc is NotImplementedException) && !exc.Message.StartsWith("Service Jalrolio Outlook Listener was not found on computer"))
 					{
 						ExceptionHandler.HandleMethodException("Error starting Jalrolio Outlook Listener service", exc);
 						throw exc;
@@ -2267,7 +2267,7 @@ namespace OutlookScannerLibraries
 				{
 					yearFolder = new DateFolderObject();
 					yearFolder.DateValue = year;
-					yearFolder.DateAttr = dataMgr.CreateAttr(year, MetaDataAttr.AttrTypes.CalendarYear, AttrIndexRelevance.Tertiary);
+					yearFolder.DateAttr = dataMgr.CreateAttr(year, MetaDataAttr.AttrTypes.Year, AttrIndexRelevance.Tertiary);
 					if(!sequence.Contains(year.ToUpper()))
 					{
 						sequence.Add(year.ToUpper(), yearFolder.DateAttr);
@@ -2305,7 +2305,7 @@ namespace OutlookScannerLibraries
 					{
 						monthFolder = new DateFolderObject();
 						monthFolder.DateValue = month;
-						monthFolder.DateAttr = dataMgr.CreateAttr(month, MetaDataAttr.AttrTypes.CalendarMonth, AttrIndexRelevance.Tertiary);
+						monthFolder.DateAttr = dataMgr.CreateAttr(month, MetaDataAttr.AttrTypes.Month, AttrIndexRelevance.Tertiary);
 						if(!sequence.Contains(month.ToUpper()))
 						{
 							sequence.Add(month.ToUpper(), monthFolder.DateAttr);
@@ -2334,7 +2334,7 @@ namespace OutlookScannerLibraries
 					{
 						dayFolder = new DateFolderObject();
 						dayFolder.DateValue = day;
-						dayFolder.DateAttr = dataMgr.CreateAttr(day, MetaDataAttr.AttrTypes.CalendarDay, AttrIndexRelevance.Tertiary);
+						dayFolder.DateAttr = dataMgr.CreateAttr(day, MetaDataAttr.AttrTypes.Day, AttrIndexRelevance.Tertiary);
 						if(!sequence.Contains(day.ToUpper()))
 						{
 							sequence.Add(day.ToUpper(), dayFolder.DateAttr);
