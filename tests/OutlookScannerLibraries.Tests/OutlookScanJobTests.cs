@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Data;
 using System.IO;
 using System.Text;
 using MetaDataServices;
@@ -125,6 +126,59 @@ namespace OutlookScannerLibraries.Tests
 						+ "      March (CalendarMonth): [Ann Lee]\n"
 						+ "        14 (CalendarDay): [Ann Lee]\n";
 					Assert.Equal(filed + filed, text.ToString());
+				});
+			}
+		}
+
+		// Job 4, as a mail dropped from the desktop search pane is filed: the mail is looked up by
+		// its entry ID and filed from its parent folder's information.
+		[Fact]
+		public void DroppedMailIsFiled()
+		{
+			FillStore();
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = OpenTree(server).Database;
+					OutlookConnection connection = new OutlookConnection();
+					connection.Open();
+					OutlookFolderInfo drafts = connection.GetSpecialFolder(OutlookSpecialFolders.Drafts);
+					OutlookReader reader = new OutlookReader(connection, drafts.EntryId, drafts.StoreId, new string[] { "Subject" });
+					reader.MoveNext();
+					OutlookItem mail = connection.GetOutlookItem((string)reader.CurrentRow["EntryID"], null);
+
+					DataTable table = mail.CreateTableFromSchema();
+					DataRow row = table.NewRow();
+					mail.FillDataRow(row);
+					OutlookFolderInfo parent = mail.GetParentFolderInfo();
+					OutlookItemChangedInfo info = new OutlookItemChangedInfo();
+					info.FolderStoreId = (string)row["StoreID"];
+					info.ItemChangeType = OutlookChangeType.Added;
+					info.ItemEntryId = (string)row["EntryID"];
+					info.ItemType = typeof(MailItem);
+					info.FolderName = parent.FolderName;
+					info.FolderEntryId = parent.EntryId;
+					OutlookSynchronizer synchronizer = new OutlookSynchronizer(connection, new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0));
+					synchronizer.LimitEmailsToContacts = false;
+					synchronizer.IncludeAttachments = true;
+					synchronizer.IncludeAllAddresses = false;
+					MetaDataItem[] filed = synchronizer.ProcessOutlookMailAdd(info);
+
+					Assert.Equal("Drafts", parent.FolderName);
+					StringBuilder text = new StringBuilder();
+					foreach (MetaDataItem item in filed)
+					{
+						text.Append("[" + item.ItemName + "]");
+					}
+					Assert.Equal("[Ann Lee]", text.ToString());
+					// Filed under its sender among the contacts, and under the sender's mail domain among the companies.
+					foreach (string path in new string[] { @"Jalrolio\Contacts\Lee, Ann", @"Jalrolio\Companies\Example\Contacts\Lee, Ann" })
+					{
+						text = new StringBuilder();
+						Dump(db, db.GetFolderByPath("ROOT", path), "", text);
+						Assert.StartsWith("Lee, Ann (MDFolder_OrganizationContacts): [Ann Lee]\n", text.ToString());
+					}
 				});
 			}
 		}
