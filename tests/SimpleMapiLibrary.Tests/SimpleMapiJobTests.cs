@@ -118,8 +118,8 @@ namespace SimpleMapiLibrary.Tests
 					db.Open();
 					for (int scan = 0; scan < 2; scan++)
 					{
-						// A manager that looks for what is filed already, as the Add Content wizard's is
-						// when it rescans (the MAPI Scanner menu's manager doesn't).
+						// A manager that looks for what is filed already, as the Add Content wizard's does
+						// when it adds data (the MAPI Scanner menu's manager doesn't).
 						MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer());
 						manager.QueryDatabaseForData = true;
 						SimpleMapiScanner scanner = new SimpleMapiScanner(new SimpleMapiConnection(new IntPtr(1), 2), manager);
