@@ -54,7 +54,8 @@ namespace MetaDataForms
 				foreach (object group in checkedListBoxGroups.CheckedItems)
 					groups.Add(group.ToString());
 
-				MetaDataManager dataMgr = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer());
+				// Unbuffered, so that the preset groups find the folders made just before them.
+				MetaDataManager dataMgr = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
 				folderMaker = new MetaDataFolderCreate(db, dataMgr, (string[])groups.ToArray(typeof(string)));
 				folderMaker.FolderScanStart += new MetaDataFolderCreate.FolderScanStartHandler(folderMaker_FolderScanStart);
 				folderMaker.FolderItemScanStart += new MetaDataFolderCreate.FolderItemScanStartHandler(folderMaker_FolderItemScanStart);
