@@ -2,6 +2,10 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using System.Configuration;
+using System.Threading;
+using MetaDataServices;
+using RssScannerLibraries;
 
 
 namespace MetaDataForms
@@ -11,6 +15,280 @@ namespace MetaDataForms
 	/// </summary>
 	public partial class MetaDataExplorerMain : System.Windows.Forms.Form
 	{
+		private static SplashScreen splash;
+		private MetaDatabase db;
+		private MetaDataRuleServer ruleServer;
+		private MetaDataPref mdPref;
+		private FileImageHandler imageHandler;
+		private TreeViewDataHandler treeViewHandler;
+		private ListViewHandler listViewHandler, listViewHandlerHold;
+		private GoogleListViewHandler glv;
+		private RssWatcher rssWatcher;
+		private System.Timers.Timer refreshTimer, checkListenersTimer, newsTimer;
+		private Thread holdingThread, googleThread;
+		private Point contextMenuPos;
+		private DragEventArgs dragDropArgs;
+		private int dragKeyState;
+		private bool getStarted, scanresult, googleAdvancedVisible, textBoxClear, useToolBarText;
+
+		/// <summary>
+		/// Opens the database of App.config, joins the tree and list handlers to the window and
+		/// fills the tree; on a first start, with no folders yet, it runs the Add Content wizard.
+		/// </summary>
+		public MetaDataExplorerMain()
+		{
+			InitializeComponent();
+			db = new MetaDatabase(ConfigurationSettings.AppSettings["Server"], ConfigurationSettings.AppSettings["Database"], ConfigurationSettings.AppSettings["DBType"]);
+			ruleServer = MetaDataRuleServer.GetRuleServer();
+			mdPref = MetaDataPref.GetMetaDataPref();
+			imageHandler = new FileImageHandler(smallImageList, largeImageList);
+			treeViewHandler = new TreeViewDataHandler(treeViewMain, db, imageHandler, ruleServer);
+			treeViewHandler.UpdateCaller = new TreeViewDataHandler.UpdateCallerHandler(TreeViewUpdateCaller);
+			listViewHandler = new MetaDataListViewDataHandler(listViewMain, db, ruleServer, imageHandler);
+			this.treeViewMain.MouseDown += new MouseEventHandler(this.treeViewMain_MouseDown);
+			this.treeViewMain.DragOver += new DragEventHandler(this.treeViewMain_DragOver);
+			this.treeViewMain.AfterSelect += new TreeViewEventHandler(this.treeViewMain_AfterSelect);
+			this.treeViewMain.BeforeSelect += new TreeViewCancelEventHandler(this.treeViewMain_BeforeSelect);
+			this.treeViewMain.BeforeExpand += new TreeViewCancelEventHandler(this.treeViewMain_BeforeExpand);
+			this.treeViewMain.DragEnter += new DragEventHandler(this.treeViewMain_DragEnter);
+			this.treeViewMain.ItemDrag += new ItemDragEventHandler(this.treeViewMain_ItemDrag);
+			this.treeViewMain.DragLeave += new EventHandler(this.treeViewMain_DragLeave);
+			this.treeViewMain.DragDrop += new DragEventHandler(this.treeViewMain_DragDrop);
+			this.treeViewMain.GiveFeedback += new GiveFeedbackEventHandler(this.treeViewMain_GiveFeedback);
+			this.treeViewMain.AfterLabelEdit += new NodeLabelEditEventHandler(this.treeViewMain_AfterLabelEdit);
+			this.treeViewMain.KeyDown += new KeyEventHandler(this.treeViewMain_KeyDown);
+			refreshTimer = new System.Timers.Timer(5000);
+			refreshTimer.Elapsed += new System.Timers.ElapsedEventHandler(refreshTimer_Elapsed);
+			checkListenersTimer = new System.Timers.Timer(60000);
+			checkListenersTimer.Elapsed += new System.Timers.ElapsedEventHandler(checkListenersTimer_Elapsed);
+			int activeFolders = mdPref.GetPrefInt("ACTIVE VIRTUAL FOLDERS");
+			if (activeFolders != 0)
+				treeViewHandler.ActiveVirtualFolders = (VirtualFolders)activeFolders;
+			SetViewMenu(treeViewHandler.ActiveVirtualFolders);
+			useToolBarText = mdPref.GetPrefBool("TURN ON TOOLBAR TEXT", true);
+			SetToolBarText(useToolBarText);
+			if (treeViewHandler.PopulateRootNodes() == 0)
+			{
+				getStarted = true;
+				scanresult = openStartupScanner();
+			}
+			refreshTimer.Start();
+			checkListenersTimer.Start();
+		}
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing && components != null)
+				components.Dispose();
+			base.Dispose(disposing);
+		}
+
+		private System.ComponentModel.IContainer components;
+		private System.Windows.Forms.MainMenu mainMenu1;
+		private System.Windows.Forms.MenuItem menuItem1;
+		private System.Windows.Forms.MenuItem menuItemNewGroup;
+		private System.Windows.Forms.MenuItem menuItemNew;
+		private System.Windows.Forms.MenuItem menuItemNewMetaFolder;
+		private System.Windows.Forms.MenuItem menuItemNewOutlookItem;
+		private System.Windows.Forms.MenuItem menuItemNewEmail;
+		private System.Windows.Forms.MenuItem menuItemNewAppt;
+		private System.Windows.Forms.MenuItem menuItemNewContact;
+		private System.Windows.Forms.MenuItem menuItemNewTask;
+		private System.Windows.Forms.MenuItem menuItemNewNote;
+		private System.Windows.Forms.MenuItem menuItem9;
+		private System.Windows.Forms.MenuItem menuItemExit;
+		private System.Windows.Forms.MenuItem menuItem2;
+		private System.Windows.Forms.MenuItem menuItemNodeLabelEdit;
+		private System.Windows.Forms.MenuItem menuItemCut;
+		private System.Windows.Forms.MenuItem menuItemCopy;
+		private System.Windows.Forms.MenuItem menuItemPaste;
+		private System.Windows.Forms.MenuItem menuItem3;
+		private System.Windows.Forms.MenuItem menuItemSelectAll;
+		private System.Windows.Forms.MenuItem menuItemDelete;
+		private System.Windows.Forms.MenuItem menuItemView;
+		private System.Windows.Forms.MenuItem menuItemViaFolders;
+		private System.Windows.Forms.MenuItem menuItemVCalendar;
+		private System.Windows.Forms.MenuItem menuItemVCompanies;
+		private System.Windows.Forms.MenuItem menuItemVContacts;
+		private System.Windows.Forms.MenuItem menuItemVEmail;
+		private System.Windows.Forms.MenuItem menuItemVWorkspace;
+		private System.Windows.Forms.MenuItem menuItemVGroupings;
+		private System.Windows.Forms.MenuItem menuItemVApplications;
+		private System.Windows.Forms.MenuItem menuItemVKeywords;
+		private System.Windows.Forms.MenuItem menuItemVProjects;
+		private System.Windows.Forms.MenuItem menuItemVFolders;
+		private System.Windows.Forms.MenuItem menuItemVWebsites;
+		private System.Windows.Forms.MenuItem menuItemVNews;
+		private System.Windows.Forms.MenuItem menuItem14;
+		private System.Windows.Forms.MenuItem menuItemLarge;
+		private System.Windows.Forms.MenuItem menuItemSmall;
+		private System.Windows.Forms.MenuItem menuItemList;
+		private System.Windows.Forms.MenuItem menuItemDetails;
+		private System.Windows.Forms.MenuItem menuItem7;
+		private System.Windows.Forms.MenuItem menuItemRefresh;
+		private System.Windows.Forms.MenuItem menuItemRefreshAll;
+		private System.Windows.Forms.MenuItem menuItemUnassigned;
+		private System.Windows.Forms.MenuItem menuItem4;
+		private System.Windows.Forms.MenuItem menuItemShowAll;
+		private System.Windows.Forms.MenuItem menuItem5;
+		private System.Windows.Forms.MenuItem menuItemWorkspace;
+		private System.Windows.Forms.MenuItem menuItemGoToFavs;
+		private System.Windows.Forms.MenuItem menuItemAddToFavs;
+		private System.Windows.Forms.MenuItem menuItemTools;
+		private System.Windows.Forms.MenuItem menuItemHome;
+		private System.Windows.Forms.MenuItem menuItemSetHome;
+		private System.Windows.Forms.MenuItem menuItemSendMail;
+		private System.Windows.Forms.MenuItem menuItem15;
+		private System.Windows.Forms.MenuItem menuItemFirstScan;
+		private System.Windows.Forms.MenuItem menuItem18;
+		private System.Windows.Forms.MenuItem menuItemScan;
+		private System.Windows.Forms.MenuItem menuItemActScanner;
+		private System.Windows.Forms.MenuItem menuItemOutlookScanner;
+		private System.Windows.Forms.MenuItem menuItemCreateMetaData;
+		private System.Windows.Forms.MenuItem menuItemMapiScanner;
+		private System.Windows.Forms.MenuItem menuItemOptions;
+		private System.Windows.Forms.MenuItem menuItemLinks;
+		private System.Windows.Forms.MenuItem menuItemWebService;
+		private System.Windows.Forms.MenuItem menuItemRefer;
+		private System.Windows.Forms.MenuItem menuItemGotoWeb;
+		private System.Windows.Forms.MenuItem menuItemHelp;
+		private System.Windows.Forms.MenuItem menuItemClearData;
+		private System.Windows.Forms.MenuItem menuItemReIndex;
+		private System.Windows.Forms.MenuItem menuItemDropIndexes;
+		private System.Windows.Forms.MenuItem menuItemClearRules;
+		private System.Windows.Forms.MenuItem menuItemCleanUpIndexes;
+		private System.Windows.Forms.MenuItem menuItemServices;
+		private System.Windows.Forms.MenuItem menuItem20;
+		private System.Windows.Forms.MenuItem menuItemOpenHelp;
+		private System.Windows.Forms.MenuItem menuItemHelpOnline;
+		private System.Windows.Forms.MenuItem menuItemNews;
+		private System.Windows.Forms.MenuItem menuItemGettingStarted;
+		private System.Windows.Forms.MenuItem menuItemTechSupport;
+		private System.Windows.Forms.MenuItem menuItem19;
+		private System.Windows.Forms.MenuItem menuItemAbout;
+		private System.Windows.Forms.MenuItem menuItemRegister;
+		private System.Windows.Forms.MenuItem menuItemShowContact;
+		private System.Windows.Forms.MenuItem menuItemListviewTips;
+		private System.Windows.Forms.StatusBar statusBar1;
+		private System.Windows.Forms.StatusBarPanel statusBarPanelTV;
+		private System.Windows.Forms.StatusBarPanel statusBarPanelLV;
+		private System.Windows.Forms.ToolBar tbTreeView;
+		private System.Windows.Forms.ToolBarButton tbBack;
+		private System.Windows.Forms.ToolBarButton tbForward;
+		private System.Windows.Forms.ToolBarButton tbHome;
+		private System.Windows.Forms.ToolBarButton tbGoTo;
+		private System.Windows.Forms.ContextMenu contextMenuGoTo;
+		private System.Windows.Forms.MenuItem menuItemContextGoToToday;
+		private System.Windows.Forms.MenuItem menuItemContextGoToCompanies;
+		private System.Windows.Forms.MenuItem menuItemContextGoToContacts;
+		private System.Windows.Forms.MenuItem menuItemContextGoToGroup;
+		private System.Windows.Forms.MenuItem menuItemContextGoToNews;
+		private System.Windows.Forms.MenuItem menuItemContextGoToProject;
+		private System.Windows.Forms.MenuItem menuItemContextGoToScan;
+		private System.Windows.Forms.MenuItem menuItemContextGoToTypes;
+		private System.Windows.Forms.MenuItem menuItemContextGoToWeb;
+		private System.Windows.Forms.MenuItem menuItemContextGoToFav;
+		private System.Windows.Forms.ToolBarButton tbSeparator1;
+		private System.Windows.Forms.ToolBarButton tbCreateNew;
+		private System.Windows.Forms.ToolBarButton tbShowAll;
+		private System.Windows.Forms.ToolBarButton tbWorkspace;
+		private System.Windows.Forms.ToolBarButton tbWebSearch;
+		private System.Windows.Forms.ToolBarButton tbSeparator2;
+		private System.Windows.Forms.ToolBarButton tbOrganize;
+		private System.Windows.Forms.ToolBarButton tbGoogle;
+		private System.Windows.Forms.ToolBarButton tbSeparator4;
+		private System.Windows.Forms.ToolBarButton tbCompanies;
+		private System.Windows.Forms.ToolBarButton tbContacts;
+		private System.Windows.Forms.ToolBarButton tbSeparator3;
+		private System.Windows.Forms.ToolBarButton tbCut;
+		private System.Windows.Forms.ToolBarButton tbCopy;
+		private System.Windows.Forms.ToolBarButton tbPaste;
+		private System.Windows.Forms.ToolBarButton tbMetaDataSearch;
+		private System.Windows.Forms.ToolBarButton tbWebService;
+		private System.Windows.Forms.ToolBarButton tbCheckNews;
+		private System.Windows.Forms.ToolBarButton tbAddNews;
+		private System.Windows.Forms.ToolBarButton tbBuyNow;
+		private System.Windows.Forms.ContextMenu contextMenuToolBar;
+		private System.Windows.Forms.MenuItem menuItemTBText;
+		private System.Windows.Forms.ImageList tbImageList;
+		private System.Windows.Forms.Panel panel1;
+		private System.Windows.Forms.TreeView treeViewMain;
+		private System.Windows.Forms.ContextMenu contextMenuTreeView;
+		private System.Windows.Forms.MenuItem menuItemContextTVOpen;
+		private System.Windows.Forms.MenuItem menuItem11;
+		private System.Windows.Forms.MenuItem menuItemContextTVDelete;
+		private System.Windows.Forms.MenuItem menuItemContextTVCopy;
+		private System.Windows.Forms.MenuItem menuItemContextTVPaste;
+		private System.Windows.Forms.MenuItem menuItem17;
+		private System.Windows.Forms.MenuItem menuItemContextTVShowAll;
+		private System.Windows.Forms.MenuItem menuItemContextTVSendEmail;
+		private System.Windows.Forms.MenuItem menuItemContextTVAttachNew;
+		private System.Windows.Forms.MenuItem menuItemContextTVNewAppt;
+		private System.Windows.Forms.MenuItem menuItemContextTVNewNote;
+		private System.Windows.Forms.MenuItem menuItemContextTVNewTask;
+		private System.Windows.Forms.MenuItem menuItemContextTVSearchWeb;
+		private System.Windows.Forms.MenuItem menuItem13;
+		private System.Windows.Forms.MenuItem menuItemContextTVGoTo;
+		private System.Windows.Forms.MenuItem menuItemContextTVAddNew;
+		private System.Windows.Forms.Label labelTreeView;
+		private System.Windows.Forms.ToolBar toolBarTreeView;
+		private System.Windows.Forms.ContextMenu contextMenuListview;
+		private System.Windows.Forms.MenuItem menuItemOpenItem;
+		private System.Windows.Forms.MenuItem menuItem6;
+		private System.Windows.Forms.MenuItem menuItemContextDelete;
+		private System.Windows.Forms.MenuItem menuItemContextCopy;
+		private System.Windows.Forms.MenuItem menuItemContextPaste;
+		private System.Windows.Forms.MenuItem menuItem8;
+		private System.Windows.Forms.MenuItem menuItemContextSendEmail;
+		private System.Windows.Forms.MenuItem menuItemContextSearchWeb;
+		private System.Windows.Forms.MenuItem menuItem16;
+		private System.Windows.Forms.MenuItem menuItemContextLVGoTo;
+		private System.Windows.Forms.Splitter splitter1;
+		private System.Windows.Forms.Panel panel2;
+		private System.Windows.Forms.Label labelItemType;
+		private System.Windows.Forms.Label labelFindbox;
+		private System.Windows.Forms.PictureBox pbMain;
+		private System.Windows.Forms.ComboBox comboBoxTypes;
+		private System.Windows.Forms.Label labelListViewMain;
+		private System.Windows.Forms.ListView listViewMain;
+		private System.Windows.Forms.TextBox textBoxFilter;
+		private System.Windows.Forms.Button buttonClear;
+		private System.Windows.Forms.ToolBar toolBarListViews;
+		private System.Windows.Forms.ToolBar toolBarListViewMain;
+		private System.Windows.Forms.Panel panelGoogle;
+		private GoogleSearchLibraries.GoogleSearchResultDataGrid dataGridGoogle;
+		private System.Windows.Forms.Panel panelGoogleTop;
+		private System.Windows.Forms.LinkLabel googleLinkLabel;
+		private System.Windows.Forms.PictureBox pictureBoxGoogle;
+		private System.Windows.Forms.TextBox textBoxGoogleFilter;
+		private System.Windows.Forms.Label labelGoogleType;
+		private MetaDataControls.IconComboBox comboBoxGoogleTypes;
+		private System.Windows.Forms.ImageList googleImageList;
+		private System.Windows.Forms.Button buttonGoogleClear;
+		private System.Windows.Forms.Label labelGoogleFind;
+		private System.Windows.Forms.Button buttonGoogleSearch;
+		private System.Windows.Forms.TextBox textBoxGoogle;
+		private System.Windows.Forms.PictureBox pbAdvGoogle;
+		private System.Windows.Forms.ImageList smallImageList;
+		private System.Windows.Forms.ImageList largeImageList;
+		private System.Windows.Forms.ContextMenu rightButtonDragMenu;
+		private System.Windows.Forms.MenuItem menuItemCopyHere;
+		private System.Windows.Forms.MenuItem menuItemMoveHere;
+		private System.Windows.Forms.MenuItem menuItem10;
+		private System.Windows.Forms.MenuItem menuItemDragCancel;
+		private System.Windows.Forms.MainMenu mainMenu2;
+		private System.Windows.Forms.Panel panelHold;
+		private System.Windows.Forms.Label labelHold;
+		private System.Windows.Forms.PictureBox pbHold;
+		private System.Windows.Forms.ListView listViewHold;
+		private System.Windows.Forms.ToolBar toolBarHold;
+		private System.Windows.Forms.ToolTip toolTipMain;
+		private System.Windows.Forms.TextBox textBox1;
+		private System.Windows.Forms.Panel panelListViews;
+		private System.Windows.Forms.Splitter splitter2;
+		private System.Windows.Forms.MenuItem menuItem12;
+		private System.Windows.Forms.HelpProvider helpProviderJalrolio;
+
 		/// <summary>
 		/// Builds every menu, toolbar and panel; docking order in Controls.AddRange sets the
 		/// layout, and the menu item Index values must match each item's position in its parent.
