@@ -1414,7 +1414,7 @@ namespace OutlookScannerLibraries{
 					{
 						// Releases the COM reference to the Outlook item right away instead of
 						// waiting for finalization. The wrapper has already been disposed above.
-						Marshal.ReleaseComObject(outlookObj);
+						OutlookUtilityLibrary.ReleaseComObject(outlookObj);
 						outlookObj = null;
 					}
 				}
@@ -1505,7 +1505,7 @@ namespace OutlookScannerLibraries{
 					}
 					if (outlookObj != null)
 					{
-						Marshal.ReleaseComObject(outlookObj);
+						OutlookUtilityLibrary.ReleaseComObject(outlookObj);
 						outlookObj = null;
 					}
 				}
@@ -1627,7 +1627,7 @@ namespace OutlookScannerLibraries{
 							{
 								System.Diagnostics.Trace.WriteLineIf(traceOn,"folder is not null");
 								AssignToDateIndex(item, categorizationAttributes);
-								MetaDataAttrIndex index = dataMgr.Database.GetIndexFromAttrs(categorizationAttributes, true);
+								MetaDataAttrIndex index = dataMgr.Database.GetIndexFromAttrs((MetaDataAttr[])new ArrayList(categorizationAttributes.Values).ToArray(typeof(MetaDataAttr)), true);
 								dataMgr.AttachItemToIndex(index.AttrIndexId, item);
 								if (this.includeAttachments && listenerItem.AttachmentItems != null && listenerItem.AttachmentItems.Count > 0)
 								{
