@@ -1,0 +1,156 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using MetaDataServices;
+using Xunit;
+
+namespace MetaDataForms.Tests
+{
+	public class StartJobTests
+	{
+		/// <summary>
+		/// Runs the program's Main under the display, the test acting as the user: it closes the
+		/// register dialog, takes a first start's Add Content wizard through with Next until it
+		/// can be finished, hands the main window to atMainWindow and closes it. Any other window
+		/// (an error message) fails the start.
+		/// </summary>
+		private static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
+		{
+			bool registerShown = false;
+			string failure = null;
+			Thread user = new Thread(delegate()
+			{
+				DateTime deadline = DateTime.Now.AddMinutes(3);
+				while (true)
+				{
+					Thread.Sleep(500);
+					Form[] forms = new Form[Application.OpenForms.Count];
+					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
+					catch (ArgumentException) { continue; }
+					foreach (Form form in forms)
+					{
+						if (form == null || !form.IsHandleCreated || !form.Visible)
+							continue;
+						Form shown = form;
+						try
+						{
+							if (DateTime.Now > deadline)
+							{
+								failure = "still open after 3 minutes: " + shown.Text;
+								shown.Invoke(new MethodInvoker(shown.Close));
+							}
+							else if (shown is MetaDataRegister)
+							{
+								registerShown = true;
+								shown.Invoke(new MethodInvoker(shown.Close));
+							}
+							else if (shown is StartupScannerForm)
+								shown.Invoke(new MethodInvoker(delegate() { NextOrFinish(shown); }));
+							else if (shown is MetaDataExplorerMain)
+							{
+								shown.Invoke(new MethodInvoker(delegate() { atMainWindow((MetaDataExplorerMain)shown); shown.Close(); }));
+								return;
+							}
+							else if (!(shown is SplashScreen) && !(shown is GettingStarted))
+							{
+								failure = "unexpected window " + shown.GetType().Name + " " + shown.Text;
+								shown.Invoke(new MethodInvoker(shown.Close));
+							}
+						}
+						catch (Exception e)
+						{
+							failure = e.ToString();
+							shown.BeginInvoke(new MethodInvoker(shown.Close));
+							return;
+						}
+					}
+				}
+			});
+			user.Start();
+			typeof(MetaDataExplorerMain).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+			user.Join();
+			Assert.Null(failure);
+			Assert.True(registerShown, "the licence stand-in refuses, so the register dialog shows");
+		}
+
+		private static void NextOrFinish(Form wizard)
+		{
+			Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
+			Button close = (Button)wizard.Controls.Find("buttonClose", true)[0];
+			if (close.Text == "Finished")
+				close.PerformClick();
+			else if (next.Enabled)
+				next.PerformClick();
+		}
+
+		private static TreeView Tree(Form main)
+		{
+			return (TreeView)main.Controls.Find("treeViewMain", true)[0];
+		}
+
+		private static List<string> Names(TreeNodeCollection nodes)
+		{
+			List<string> names = new List<string>();
+			foreach (TreeNode node in nodes)
+				names.Add(node.Text);
+			return names;
+		}
+
+		[Fact]
+		public void FirstStartCreatesTheDatabaseAndTheFolderTree()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					List<string> roots = null, folders = null;
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						roots = Names(Tree(main).Nodes);
+						folders = Names(Tree(main).Nodes[0].Nodes);
+					});
+					Assert.Equal(new string[] {"Jalrolio"}, roots);
+					foreach (string folder in new string[] {"Calendar", "Companies", "Contacts", "Keywords", "News Sites", "Projects", "Workspace"})
+						Assert.Contains(folder, folders);
+				});
+			}
+		}
+
+		[Fact]
+		public void WindowPlaceAndLastNodeComeBackOnTheNextStart()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						// Options' start folder choice "last folder"
+						MetaDataPref.GetMetaDataPref().SetPref("STARTUP NODE", "LASTNODE");
+						TreeView tree = Tree(main);
+						foreach (TreeNode node in tree.Nodes[0].Nodes)
+							if (node.Text == "Workspace")
+								tree.SelectedNode = node;
+						main.SetBounds(40, 30, 700, 500);
+					});
+					Hashtable place = MetaDataPref.GetMetaDataPref().GetPrefForm("MetaDataExplorerMain");
+					Assert.Equal("40 30 700 500 Normal", place["X"] + " " + place["Y"] + " " + place["Width"] + " " + place["Height"] + " " + place["WindowState"]);
+					Assert.Equal(@"Jalrolio\Workspace", MetaDataPref.GetMetaDataPref().GetPref("LAST NODE"));
+				});
+				sqlServer.Run(delegate(string server)
+				{
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						Assert.Equal(new Rectangle(40, 30, 700, 500), main.Bounds);
+						Assert.Equal(FormWindowState.Normal, main.WindowState);
+						Assert.Equal(@"Jalrolio\Workspace", Tree(main).SelectedNode.FullPath);
+					});
+				});
+			}
+		}
+	}
+}
