@@ -18,7 +18,7 @@ namespace MetaDataForms.Tests
 		/// can be finished, hands the main window to atMainWindow and closes it. Any other window
 		/// (an error message) fails the start.
 		/// </summary>
-		private static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
+		internal static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
 		{
 			bool registerShown = false;
 			string failure = null;
@@ -77,7 +77,7 @@ namespace MetaDataForms.Tests
 			Assert.True(registerShown, "the licence stand-in refuses, so the register dialog shows");
 		}
 
-		private static void NextOrFinish(Form wizard)
+		internal static void NextOrFinish(Form wizard)
 		{
 			Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
 			Button close = (Button)wizard.Controls.Find("buttonClose", true)[0];
@@ -87,12 +87,12 @@ namespace MetaDataForms.Tests
 				next.PerformClick();
 		}
 
-		private static TreeView Tree(Form main)
+		internal static TreeView Tree(Form main)
 		{
 			return (TreeView)main.Controls.Find("treeViewMain", true)[0];
 		}
 
-		private static List<string> Names(TreeNodeCollection nodes)
+		internal static List<string> Names(TreeNodeCollection nodes)
 		{
 			List<string> names = new List<string>();
 			foreach (TreeNode node in nodes)
