@@ -73,7 +73,7 @@ namespace MetaDataForms.Tests
 			user.Start();
 			typeof(MetaDataExplorerMain).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
 			user.Join();
-			Assert.Null(failure);
+			Assert.True(failure == null, failure);
 			Assert.True(registerShown, "the licence stand-in refuses, so the register dialog shows");
 		}
 
