@@ -395,6 +395,8 @@ namespace MetaDataForms
 					//  file types
 					case MetaDataFolderType.FileFolder:
 					case MetaDataFolderType.NoteFolder:
+					case MetaDataFolderType.OS_Directory:
+					case MetaDataFolderType.OS_Drive:
 					{
 						// The handler is only replaced when its runtime type differs. Moving
 						// between two file or note folders reuses the same instance and only

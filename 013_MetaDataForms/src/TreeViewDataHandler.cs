@@ -1087,7 +1087,7 @@ namespace MetaDataForms
                 #region How to get nodes with items assigned.
                 mdPref.RefreshIndex(node.indexId);
 
-                if (((int)node.nodeType) >= (int)MetaDataServices.MetaDataFolderType.MDFolder_Virtual) {                    
+                if (((int)node.nodeType) >= (int)MetaDataServices.MetaDataFolderType.MDSpecial_Start) {                    
                     switch (node.nodeType) {
                         case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:                            
                             isyeardatezero = true;
@@ -2003,7 +2003,7 @@ namespace MetaDataForms
                     node.nodeType == MetaDataFolderType.MDFolder_Website_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Year_Directory ||
                     node.nodeType == MetaDataFolderType.MDFolder_Type_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Month_Directory ||
                     node.nodeType == MetaDataFolderType.MDFolder_Calendar_Day_Directory || node.nodeType == MetaDataFolderType.MDFolder_News_Directory ||
-                    node.nodeType == MetaDataServices.MetaDataFolderType.MDType))
+                    node.nodeType == MetaDataServices.MetaDataFolderType.MDType || node.nodeType == MetaDataFolderType.MDFolder_SubDirectories))
                 {
                     ClearSubNodes(node);
                     AddSubDirectories(node);

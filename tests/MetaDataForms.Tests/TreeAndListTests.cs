@@ -1,0 +1,156 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using MetaDataServices;
+using Xunit;
+
+namespace MetaDataForms.Tests
+{
+	/// <summary>
+	/// Jobs 2 to 8 run from the main window: the folder tree and the item list.
+	/// </summary>
+	public class TreeAndListTests
+	{
+		const BindingFlags Any = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
+
+		internal static object Field(object o, string name)
+		{
+			return o.GetType().GetField(name, Any).GetValue(o);
+		}
+
+		internal static object Call(object o, string name, params object[] args)
+		{
+			return o.GetType().GetMethod(name, Any).Invoke(o, args);
+		}
+
+		static void Click(Form main, string menuItem)
+		{
+			((MenuItem)Field(main, menuItem)).PerformClick();
+			Application.DoEvents();
+		}
+
+		static void Toolbar(Form main, string button)
+		{
+			Call(main, "tbTreeView_ButtonClick", Field(main, "tbTreeView"), new ToolBarButtonClickEventArgs((ToolBarButton)Field(main, button)));
+		}
+
+		static string Selected(Form main)
+		{
+			return StartJobTests.Tree(main).SelectedNode.FullPath;
+		}
+
+		static TreeNode Node(Form main, string path)
+		{
+			TreeNodeCollection nodes = StartJobTests.Tree(main).Nodes;
+			TreeNode found = null;
+			foreach (string part in path.Split('\\'))
+			{
+				found = null;
+				foreach (TreeNode node in nodes)
+					if (node.Text == part)
+						found = node;
+				Assert.True(found != null, path + ": no " + part);
+				found.Expand();
+				nodes = found.Nodes;
+			}
+			return found;
+		}
+
+		static void Select(Form main, string path)
+		{
+			StartJobTests.Tree(main).SelectedNode = Node(main, path);
+			Application.DoEvents();
+		}
+
+		static ListView List(Form main)
+		{
+			return (ListView)main.Controls.Find("listViewMain", true)[0];
+		}
+
+		static List<string> Items(Form main)
+		{
+			List<string> names = new List<string>();
+			foreach (ListViewItem item in List(main).Items)
+				names.Add(item.Text);
+			names.Sort();
+			return names;
+		}
+
+		/// <summary>
+		/// Puts a folder of three files (one in a sub-folder) in through the program's file
+		/// scanner, as the File Scanner window does, and refreshes the tree; returns the folder.
+		/// </summary>
+		static string ScanFolder(Form main)
+		{
+			string dir = Path.Combine(Path.GetTempPath(), "scan" + Guid.NewGuid().ToString("N").Substring(0, 8));
+			Directory.CreateDirectory(Path.Combine(dir, "Letters"));
+			File.WriteAllText(Path.Combine(dir, "budget.txt"), "numbers");
+			File.WriteAllText(Path.Combine(dir, "notes.doc"), "words");
+			File.WriteAllText(Path.Combine(dir, "Letters", "dear.txt"), "hello");
+			MetaDatabase db = (MetaDatabase)Field(main, "db");
+			new MetaFileScanner(new MetaDataManager(db, (MetaDataRuleServer)Field(main, "ruleServer")), dir,
+				new MetaUtilityLibrary.CommonFileExtensions().GetAllKnownExtensions(), null, true).Scan();
+			Click(main, "menuItemRefreshAll");
+			return Path.GetFileName(dir);
+		}
+
+		/// <summary>Runs a job (a static method: it crosses into the program's AppDomain) on a fresh SQL Server stand-in.</summary>
+		static void Run(Action<string> job)
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+				sqlServer.Run(job);
+		}
+
+		[Fact]
+		public void NavigateStartNodeBackForwardHomeAndGoTo()
+		{
+			Run(NavigateStartNodeBackForwardHomeAndGoToJob);
+		}
+
+		static void NavigateStartNodeBackForwardHomeAndGoToJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				// the default start folder is the calendar's Today
+				Assert.Equal(@"Jalrolio\Calendar\Today", Selected(main));
+				Select(main, @"Jalrolio\Projects");
+				Select(main, @"Jalrolio\Groupings\Family");
+				Toolbar(main, "tbBack");
+				Assert.Equal(@"Jalrolio\Projects", Selected(main));
+				Toolbar(main, "tbForward");
+				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
+				Call(Field(main, "treeViewHandler"), "SetHome");
+				Click(main, "menuItemContextGoToContacts");
+				Assert.Equal(@"Jalrolio\Contacts", Selected(main));
+				Toolbar(main, "tbHome");
+				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
+				Click(main, "menuItemContextGoToToday");
+				Assert.Equal(@"Jalrolio\Calendar\Today", Selected(main));
+			});
+		}
+
+		[Fact]
+		public void BrowseCalendarShortcutsAndDiskFolders()
+		{
+			Run(BrowseCalendarShortcutsAndDiskFoldersJob);
+		}
+
+		static void BrowseCalendarShortcutsAndDiskFoldersJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				string folder = ScanFolder(main);
+				Select(main, @"Jalrolio\Calendar\Today");
+				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
+				Select(main, @"Jalrolio\Calendar\Last Month");
+				Assert.Empty(Items(main));
+				Select(main, folder + @"\Letters");
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+				Select(main, folder);
+				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
+			});
+		}
+	}
+}
