@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Reflection;
@@ -150,6 +151,58 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 				Select(main, folder);
 				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
+			});
+		}
+
+		[Fact]
+		public void FilterByTypeAndFindTextThenClear()
+		{
+			Run(FilterByTypeAndFindTextThenClearJob);
+		}
+
+		static void FilterByTypeAndFindTextThenClearJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				Select(main, @"Jalrolio\Calendar\Today");
+				ComboBox types = (ComboBox)Field(main, "comboBoxTypes");
+				Assert.Equal(new object[] {"All Types", "All Office Documents", ".DOC File", ".TXT File"}, new ArrayList(types.Items).ToArray());
+				types.SelectedItem = ".DOC File";
+				Application.DoEvents();
+				Assert.Equal(new string[] {"notes.doc"}, Items(main));
+				Call(main, "buttonClear_Click", null, EventArgs.Empty);
+				Assert.Equal(3, Items(main).Count);
+				((TextBox)Field(main, "textBoxFilter")).Text = "DEA";
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+				Call(main, "buttonClear_Click", null, EventArgs.Empty);
+				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
+			});
+		}
+
+		[Fact]
+		public void OpenFileThroughTheShellAndFolderRow()
+		{
+			Run(OpenFileThroughTheShellAndFolderRowJob);
+		}
+
+		static void OpenFileThroughTheShellAndFolderRowJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				string folder = ScanFolder(main);
+				Select(main, @"Jalrolio\Calendar\Today");
+				ListView list = List(main);
+				foreach (ListViewItem item in list.Items)
+					item.Selected = item.Text == "budget.txt";
+				// Mono's shell open of a document fails: the program's own path hands the file on and reports it
+				Exception opened = Assert.Throws<TargetInvocationException>(delegate() { Call(Field(main, "listViewHandler"), "DoubleClick", list, EventArgs.Empty); }).InnerException;
+				Assert.Equal("Error opening file " + Path.Combine(Path.Combine(Path.GetTempPath(), folder), "budget.txt"), opened.Message);
+				Select(main, "Jalrolio");
+				foreach (ListViewItem item in list.Items)
+					item.Selected = item.Text == "Projects";
+				Call(main, "listViewMain_DoubleClick", list, EventArgs.Empty);
+				Assert.Equal(@"Jalrolio\Projects", Selected(main));
 			});
 		}
 	}
