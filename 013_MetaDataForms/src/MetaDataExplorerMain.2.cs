@@ -44,6 +44,7 @@ namespace MetaDataForms
 				// The MSDE server has to be started before any code that opens the database,
 				// including the preference lookup below.
 				if(dbtype == "MSDE"){MetaUtilityLibrary.startDatabase(server);}
+				SmtpMail.SmtpServer = ConfigurationSettings.AppSettings["SmtpServer"];
 
 				Application.EnableVisualStyles();
 				// Pending messages are pumped after visual styles are enabled and before the
@@ -905,6 +906,8 @@ namespace MetaDataForms
 						// mapi is not standard on all platforms. (Terminal Server)
 						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", exxx);
 						System.Web.Mail.MailMessage msg = new System.Web.Mail.MailMessage();
+						msg.From = ConfigurationSettings.AppSettings["MailFrom"];
+						msg.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = ConfigurationSettings.AppSettings["SmtpServerPort"];
 						msg.Subject = subject;
 						msg.To = toAddress;
 						msg.Body = messageToSend;

@@ -316,6 +316,8 @@ namespace MetaDataForms
                     {
                         ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", eX);
                         System.Web.Mail.MailMessage mailMsg = new System.Web.Mail.MailMessage();
+                        mailMsg.From = System.Configuration.ConfigurationSettings.AppSettings["MailFrom"];
+                        mailMsg.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = System.Configuration.ConfigurationSettings.AppSettings["SmtpServerPort"];
                         mailMsg.Subject = subject;
                         mailMsg.To = to;
                         mailMsg.Body = body;
@@ -632,6 +634,8 @@ namespace MetaDataForms
                     {
                         ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", eX);
                         System.Web.Mail.MailMessage mailMsg = new System.Web.Mail.MailMessage();
+                        mailMsg.From = System.Configuration.ConfigurationSettings.AppSettings["MailFrom"];
+                        mailMsg.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = System.Configuration.ConfigurationSettings.AppSettings["SmtpServerPort"];
                         mailMsg.Subject = subject;
                         mailMsg.To = to;
                         mailMsg.Body = body;

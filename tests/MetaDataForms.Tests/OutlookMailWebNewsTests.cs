@@ -1,0 +1,267 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using MetaDataExceptionManagement;
+using Xunit;
+
+namespace MetaDataForms.Tests
+{
+	/// <summary>
+	/// Jobs 10-14 from the main window: new Outlook items, e-mail, web, desktop search and news,
+	/// through the stand-ins. Each start gets a Mono registry of its own (MONO_REGISTRY_PATH, read
+	/// by the program's application domain when it first opens the registry): the Outlook
+	/// stand-in is installed into it by running its program, as the README says, or left out.
+	/// </summary>
+	public class OutlookMailWebNewsTests
+	{
+		private static string NewFolder(string name)
+		{
+			string folder = Path.Combine(Path.GetTempPath(), name + "-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(folder);
+			return folder;
+		}
+
+		/// <summary>
+		/// Starts the program on a fresh SQL Server stand-in, with a registry and an Outlook store of
+		/// its own, and runs atMainWindow (a static method: it crosses into the program's domain,
+		/// where it asserts) on the main window.
+		/// </summary>
+		private static void Start(Action<MetaDataExplorerMain> atMainWindow)
+		{
+			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", NewFolder("registry"));
+			Environment.SetEnvironmentVariable("OUTLOOK_STORE", NewFolder("outlook-store"));
+			try
+			{
+				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+				{
+					sqlServer.Run(new AtMainWindow(atMainWindow).Run);
+				}
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", null);
+			}
+		}
+
+		[Serializable]
+		private class AtMainWindow
+		{
+			private Action<MetaDataExplorerMain> job;
+
+			public AtMainWindow(Action<MetaDataExplorerMain> job)
+			{
+				this.job = job;
+			}
+
+			public void Run(string server)
+			{
+				Exception failure = null;
+				StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+				{
+					try { job(main); }
+					catch (Exception e) { failure = e; }
+				});
+				if (failure != null)
+					throw new Exception(failure.ToString());
+			}
+		}
+
+		/// <summary>Installs the Outlook stand-in into the registry of this start, by running its program.</summary>
+		private static void InstallOutlook()
+		{
+			ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Microsoft.Office.Interop.Outlook.exe") + "\"");
+			start.UseShellExecute = false;
+			start.RedirectStandardOutput = true;
+			Process install = Process.Start(start);
+			install.StandardOutput.ReadToEnd();
+			install.WaitForExit();
+			Assert.True(OutlookLibraries.OutlookUtilityLibrary.IsOutlookInstalled());
+		}
+
+		private static object Member(MetaDataExplorerMain main, string name)
+		{
+			return typeof(MetaDataExplorerMain).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(main);
+		}
+
+		private static void Click(MetaDataExplorerMain main, string menuItem)
+		{
+			((MenuItem)Member(main, menuItem)).PerformClick();
+		}
+
+		/// <summary>
+		/// Runs a job on the window's thread while another thread answers the windows it opens:
+		/// answer gets each new window (on the window's thread) and says whether it answered it;
+		/// other windows are closed. Returns each window's type and title, and a message box's text.
+		/// </summary>
+		private static List<string> Answering(Action job, Func<Form, bool> answer)
+		{
+			List<string> seen = new List<string>();
+			bool done = false;
+			Thread user = new Thread(delegate()
+			{
+				List<Form> handled = new List<Form>();
+				while (!done)
+				{
+					Thread.Sleep(300);
+					Form[] forms = new Form[Application.OpenForms.Count];
+					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
+					catch (ArgumentException) { continue; }
+					foreach (Form form in forms)
+					{
+						if (form == null || form is MetaDataExplorerMain || form is GettingStarted || handled.Contains(form) || !form.IsHandleCreated || !form.Visible)
+							continue;
+						handled.Add(form);
+						Form shown = form;
+						FieldInfo text = shown.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
+						lock (seen)
+							seen.Add(shown.GetType().Name + ": " + shown.Text + (text == null ? "" : ": " + text.GetValue(shown)));
+						shown.BeginInvoke(new MethodInvoker(delegate() { if (!answer(shown)) shown.Close(); }));
+					}
+				}
+			});
+			user.Start();
+			try
+			{
+				job();
+			}
+			finally
+			{
+				DateTime end = DateTime.Now.AddSeconds(2);
+				while (DateTime.Now < end)
+					Application.DoEvents();
+				done = true;
+				user.Join();
+			}
+			return seen;
+		}
+
+		private static List<string> Answering(Action job)
+		{
+			return Answering(job, delegate(Form form) { return false; });
+		}
+
+		// Job 10: File > New > Outlook Item > Mail, Appointment, Contact, Task, Note each make an
+		// item in Outlook and show it.
+		[Fact]
+		public void NewOutlookItemsAreCreatedAndShownInOutlook()
+		{
+			Start(NewOutlookItems);
+		}
+
+		private static void NewOutlookItems(MetaDataExplorerMain main)
+		{
+			InstallOutlook();
+			List<string> windows = Answering(delegate()
+			{
+				foreach (string item in new string[] {"menuItemNewEmail", "menuItemNewAppt", "menuItemNewContact", "menuItemNewTask", "menuItemNewNote"})
+					Click(main, item);
+			});
+			Assert.Equal(new string[] {"Form: IPM.Note", "Form: IPM.Appointment", "Form: IPM.Contact", "Form: IPM.Task", "Form: IPM.StickyNote"}, windows);
+		}
+	
+		// Job 11, through Outlook: Help > Technical Support makes a mail to support with the log
+		// file attached and shows it.
+		[Fact]
+		public void TechnicalSupportMailsTheLogFileThroughOutlook()
+		{
+			Start(TechnicalSupportThroughOutlook);
+		}
+
+		private static void TechnicalSupportThroughOutlook(MetaDataExplorerMain main)
+		{
+			InstallOutlook();
+			List<string> windows = Answering(delegate() { Click(main, "menuItemTechSupport"); });
+			Assert.Equal(new string[] {"Form: Jalrolio Organizer Support Request"}, windows);
+			string[] drafts = Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Drafts"), "*.item");
+			Assert.Single(drafts);
+			string mail = File.ReadAllText(drafts[0]);
+			Assert.Contains("support@organizer.example", mail);
+			Assert.Contains(ExceptionHandler.LogFile, mail);
+		}
+
+		// Job 11 without Outlook: the mail goes through Simple MAPI (the MAPI32 stand-in's mail
+		// folder); where Simple MAPI can't log on (its mail folder can't be made), through the SMTP
+		// server that the settings name.
+		[Fact]
+		public void WithoutOutlookMailGoesThroughSimpleMapiThenSmtp()
+		{
+			Start(TechnicalSupportWithoutOutlook);
+		}
+
+		private static void TechnicalSupportWithoutOutlook(MetaDataExplorerMain main)
+		{
+			Assert.False(OutlookLibraries.OutlookUtilityLibrary.IsOutlookInstalled());
+			File.AppendAllText(ExceptionHandler.LogFile, "");
+			string mailFolder = NewFolder("mapi-mail");
+			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mailFolder);
+			Assert.Empty(Answering(delegate() { Click(main, "menuItemTechSupport"); }));
+			string[] sent = Directory.GetFiles(mailFolder, "*.eml");
+			Assert.Single(sent);
+			string mapiMail = File.ReadAllText(sent[0]);
+			Assert.Contains("To: <support@organizer.example>", mapiMail);
+			Assert.Contains("filename=\"Jalrolio.log\"", mapiMail);
+
+			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", Path.Combine(sent[0], "unmade"));
+			TcpListener listener = new TcpListener(IPAddress.Loopback, int.Parse(System.Configuration.ConfigurationSettings.AppSettings["SmtpServerPort"]));
+			listener.Start();
+			string smtpMail = null;
+			Thread server = new Thread(delegate() { smtpMail = Receive(listener); });
+			server.Start();
+			Assert.Empty(Answering(delegate() { Click(main, "menuItemTechSupport"); }));
+			server.Join();
+			listener.Stop();
+			Assert.Contains("MAIL FROM: <organizer@localhost>", smtpMail);
+			Assert.Contains("RCPT TO: <support@organizer.example>", smtpMail);
+			Assert.Contains("Subject: Jalrolio Organizer Support Request", smtpMail);
+			Assert.Contains("Jalrolio.log", smtpMail);
+			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
+		}
+
+		/// <summary>An SMTP server for one mail: returns what the client said.</summary>
+		private static string Receive(TcpListener listener)
+		{
+			using (TcpClient client = listener.AcceptTcpClient())
+			{
+				StreamReader reader = new StreamReader(client.GetStream());
+				StreamWriter writer = new StreamWriter(client.GetStream());
+				writer.AutoFlush = true;
+				writer.Write("220 test\r\n");
+				System.Text.StringBuilder said = new System.Text.StringBuilder();
+				bool data = false;
+				string line;
+				while ((line = reader.ReadLine()) != null)
+				{
+					said.Append(line + "\n");
+					if (data)
+					{
+						if (line == ".")
+						{
+							data = false;
+							writer.Write("250 OK\r\n");
+						}
+					}
+					else if (line.StartsWith("DATA"))
+					{
+						data = true;
+						writer.Write("354 go on\r\n");
+					}
+					else if (line.StartsWith("QUIT"))
+					{
+						writer.Write("221 bye\r\n");
+						break;
+					}
+					else
+						writer.Write("250 OK\r\n");
+				}
+				return said.ToString();
+			}
+		}
+	}
+}
