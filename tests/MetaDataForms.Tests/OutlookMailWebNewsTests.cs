@@ -263,5 +263,66 @@ namespace MetaDataForms.Tests
 				return said.ToString();
 			}
 		}
+	
+		/// <summary>An executable at path (made with its folders) that, run, writes its name to the file ran beside the folder given.</summary>
+		private static string Browser(string folder, string path)
+		{
+			string file = Path.Combine(folder, path);
+			Directory.CreateDirectory(Path.GetDirectoryName(file));
+			File.WriteAllText(file, "#!/bin/sh\necho \"$0\" >> '" + Path.Combine(folder, "ran") + "'\n");
+			Process.Start("chmod", "+x '" + file + "'").WaitForExit();
+			return file;
+		}
+
+		private static string[] Ran(string folder, int count)
+		{
+			string ran = Path.Combine(folder, "ran");
+			for (int wait = 0; wait < 50 && (!File.Exists(ran) || File.ReadAllLines(ran).Length < count); wait++)
+				Thread.Sleep(100);
+			return File.Exists(ran) ? File.ReadAllLines(ran) : new string[0];
+		}
+
+		// Job 12: the Web Search button opens the web search site of the preferences; Search the Web
+		// on a folder hands the search URL for the folder and its parent to the shell; Online
+		// Documentation hands on its address, which Mono's shell can't open: the error is shown.
+		// The shell starts an executable: here one that stands at the site's path, or, for the
+		// search URL, at its path below the current folder.
+		[Fact]
+		public void WebSearchesAndOnlineHelpGoToTheShell()
+		{
+			Start(Web);
+		}
+
+		private static void Web(MetaDataExplorerMain main)
+		{
+			string folder = NewFolder("browser");
+			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("WEB SEARCH SITE", Browser(folder, "search-site"));
+			string searchUrl = "www.google.com/search?hl=en&lr=&ie=UTF-8&oe=UTF-8&q=%22Workspace%22+%22Jalrolio%22";
+			Browser(folder, searchUrl);
+			string current = Environment.CurrentDirectory;
+			Environment.CurrentDirectory = folder;
+			List<string> windows;
+			try
+			{
+				windows = Answering(delegate()
+				{
+					ToolBar toolBar = (ToolBar)Member(main, "tbTreeView");
+					typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
+						.Invoke(main, new object[] {toolBar, new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbWebSearch"))});
+					TreeView tree = StartJobTests.Tree(main);
+					foreach (TreeNode node in tree.Nodes[0].Nodes)
+						if (node.Text == "Workspace")
+							typeof(MetaDataExplorerMain).GetField("contextMenuPos", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, node.Bounds.Location);
+					Click(main, "menuItemContextTVSearchWeb");
+					Click(main, "menuItemHelpOnline");
+				});
+			}
+			finally
+			{
+				Environment.CurrentDirectory = current;
+			}
+			Assert.Equal(new string[] {Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl)}, Ran(folder, 2));
+			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
+		}
 	}
 }
