@@ -324,5 +324,36 @@ namespace MetaDataForms.Tests
 			Assert.Equal(new string[] {Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl)}, Ran(folder, 2));
 			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
 		}
+	
+		// Job 14: Receive News checks the subscribed sites on a thread of its own and files a
+		// loopback feed's items (read through a file URL) under its folder in News Sites.
+		[Fact]
+		public void ReceiveNewsFilesTheSubscribedFeed()
+		{
+			Start(ReceiveNews);
+		}
+
+		private static void ReceiveNews(MetaDataExplorerMain main)
+		{
+			string feed = Path.Combine(NewFolder("feed"), "feed.xml");
+			File.WriteAllText(feed, "<?xml version=\"1.0\"?><rss version=\"2.0\"><channel><title>Loopback News</title><link>http://news.invalid/</link>"
+				+ "<item><title>First</title><link>http://news.invalid/1</link><pubDate>Tue, 10 Jun 2003 04:00:00 GMT</pubDate></item>"
+				+ "<item><title>Second</title><link>http://news.invalid/2</link><pubDate>Wed, 11 Jun 2003 04:00:00 GMT</pubDate></item></channel></rss>");
+			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
+			MetaDataServices.MetaDataManager manager = new MetaDataServices.MetaDataManager(db, MetaDataServices.MetaDataRuleServer.GetRuleServer(), 0);
+			RssScannerLibraries.RssWatcher.SubscribeToRssFeed(new RssScannerLibraries.RssFeedInfo("Loopback News", new Uri(feed).AbsoluteUri, null, null, false), MetaDataServices.MetaDataPref.GetMetaDataPref(), manager);
+			Assert.Empty(Answering(delegate()
+			{
+				typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
+					.Invoke(main, new object[] {Member(main, "tbTreeView"), new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbCheckNews"))});
+				((Thread)Member(main, "holdingThread")).Join();
+			}));
+			MetaDataServices.MetaDataFolder newsSites = db.GetSubFolderByName(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, "News Sites");
+			List<string> items = new List<string>();
+			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetSubFolderByName(newsSites.FolderId, "Loopback News").IndexId))
+				items.Add(item.ItemName);
+			items.Sort();
+			Assert.Equal(new string[] {"First", "Second"}, items);
+		}
 	}
 }
