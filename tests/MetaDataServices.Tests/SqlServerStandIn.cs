@@ -26,7 +26,7 @@ namespace MetaDataServices.Tests
 			Directory.CreateDirectory(dataDir);
 			if (Environment.GetEnvironmentVariable("NTLM_USER_FILE") == null)
 			{
-				string userFile = Path.Combine(Path.GetTempPath(), "sqlserver-standin-ntlm");
+				string userFile = Path.Combine(Path.GetTempPath(), "sqlserver-standin-ntlm-" + Process.GetCurrentProcess().Id);
 				File.WriteAllText(userFile, "LOCAL:tester:any\n");
 				Environment.SetEnvironmentVariable("NTLM_USER_FILE", userFile);
 			}
