@@ -102,9 +102,10 @@ namespace MetaDataForms
 					if(phase.CheckState == System.Windows.Forms.CheckState.Checked)
 						phase.CheckState = System.Windows.Forms.CheckState.Indeterminate;
 				
-				// A System.Timers.Timer without a SynchronizingObject raises Elapsed on a
-				// thread-pool thread, not on the UI thread.
+				// The timer's ticks run on the wizard's own thread, as the state machine changes its
+				// controls.
 				this.scantimer = new System.Timers.Timer(500);
+				this.scantimer.SynchronizingObject = this;
 				this.scantimer.Elapsed += new ElapsedEventHandler(this.scantimer_Elapsed);
 				this.scantimer.Start();
 				this.scanStart = System.DateTime.Now;
@@ -397,10 +398,13 @@ namespace MetaDataForms
 			{
 				string desktopPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Desktop);
 				DiskNode desktopNode = new DiskNode("Desktop", desktopPath, desktopPath, true, false);
+				DirectoryInfo dir = null;
+				// A special folder that this machine lacks (on Linux Favorites has no path) is left out.
+				if (Directory.Exists(desktopPath)) {
 				this.tvcDisks.Nodes.Add(desktopNode);
 				desktopNode.ImageIndex = this.sysImageList.IconIndex(desktopPath, true);
 				desktopNode.SelectedImageIndex = desktopNode.ImageIndex;
-				DirectoryInfo dir = new DirectoryInfo(desktopPath);
+				dir = new DirectoryInfo(desktopPath);
 				if (dir.GetDirectories().GetLength(0) > 0)
 				{
 					// The "$CHILD$" placeholder makes the node expandable without reading its
@@ -408,12 +412,14 @@ namespace MetaDataForms
 					// AfterCheck and check helpers ignore it.
 					desktopNode.Nodes.Add(new TreeNode("$CHILD$"));
 				}
+				}
 				if (this.rerun)
 				{
 					// On a rerun the meaning of autoselect is inverted, so the defaults are only
 					// auto-checked in the opposite case.
 					autoselect = !autoselect;
 				}
+				if (Directory.Exists(desktopPath)) {
 				if (autoselect)
 				{
 					desktopNode.Checked = true;
@@ -431,9 +437,11 @@ namespace MetaDataForms
 						desktopNode.IncludeSubFoldersInScan = Boolean.Parse((string)(this.directoryList[desktopNode.EntryID]));
 					}
 				}
+				}
 
 				string myDocumentsPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyDocuments);
 				DiskNode myDocumentsNode = new DiskNode("My Documents", myDocumentsPath, myDocumentsPath, true, false);
+				if (Directory.Exists(myDocumentsPath)) {
 				this.tvcDisks.Nodes.Add(myDocumentsNode);
 				myDocumentsNode.ImageIndex = this.sysImageList.IconIndex(myDocumentsPath, true);
 				myDocumentsNode.SelectedImageIndex = myDocumentsNode.ImageIndex;
@@ -457,9 +465,11 @@ namespace MetaDataForms
 						myDocumentsNode.IncludeSubFoldersInScan = Boolean.Parse((string)(this.directoryList[myDocumentsNode.EntryID]));
 					}
 				}
+				}
 
                 string favoritesPath = System.Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
                 DiskNode favoritesNode = new DiskNode("Favorites", favoritesPath, favoritesPath, true, false);
+                if (Directory.Exists(favoritesPath)) {
                 this.tvcDisks.Nodes.Add(favoritesNode);
                 favoritesNode.ImageIndex = this.sysImageList.IconIndex(favoritesPath, true);
                 favoritesNode.SelectedImageIndex = favoritesNode.ImageIndex;
@@ -483,6 +493,7 @@ namespace MetaDataForms
                         favoritesNode.Checked = true;
                         favoritesNode.IncludeSubFoldersInScan = Boolean.Parse((string)(this.directoryList[favoritesNode.EntryID]));
                     }
+                }
                 }
 
 				string[] drives = Directory.GetLogicalDrives();
@@ -613,7 +624,7 @@ namespace MetaDataForms
 							(folderlist[i].Attributes & System.IO.FileAttributes.Temporary) == System.IO.FileAttributes.Temporary
 							)
 							continue;
-						DiskNode node = new DiskNode(folderlist[i].ToString(), folderlist[i].FullName, folderlist[i].FullName, true, false);
+						DiskNode node = new DiskNode(folderlist[i].Name, folderlist[i].FullName, folderlist[i].FullName, true, false);
 						nodeExpanding.Nodes.Add(node);
 						if(!this.radioButtonAddData.Checked)
 							node.Checked = nodeExpanding.Checked;
@@ -843,7 +854,7 @@ namespace MetaDataForms
 				string firstlevelpath = "";
 				int cindex = 0;
 				int pindex = 0;
-				cindex = specialnode.EntryID.IndexOf("\\");
+				cindex = pindex = specialnode.EntryID.IndexOf(Path.DirectorySeparatorChar);
 				while(pindex >= 0)
 				{
 					firstlevelpath = specialnode.EntryID.Substring(0,cindex);
@@ -869,7 +880,7 @@ namespace MetaDataForms
 					cindex = cindex + 1;
 					if(cindex <= specialnode.EntryID.Length)
 					{
-						pindex = specialnode.EntryID.Substring(cindex).IndexOf("\\");
+						pindex = specialnode.EntryID.Substring(cindex).IndexOf(Path.DirectorySeparatorChar);
 					}
 					cindex = cindex + pindex;
 
@@ -936,18 +947,20 @@ namespace MetaDataForms
 			try
             {
 				string searchPath = dNode.EntryID;
+				// The path's own separator: "\\" on Windows, "/" on Linux, where the root "/" comes first.
+				string sep = Path.DirectorySeparatorChar.ToString();
 
 				MetaFileScannerNode metaNode = null;
 
 				Hashtable tempNodes = tree.Nodes;
 				string directory = System.IO.Path.GetPathRoot(dNode.EntryID);
 				string tempDirectory = directory;
-				// A path without a backslash after its first character, or of length one, has no
-				// segments below the root, so the root node is the target itself.
-				if (searchPath != null && searchPath.Trim().Length > 1 && searchPath.IndexOf("\\") > 0)
+				// A path without a separator, or of length one, has no segments below the root, so
+				// the root node is the target itself.
+				if (searchPath != null && searchPath.Trim().Length > 1 && searchPath.IndexOf(sep) >= 0)
 				{
-					searchPath = searchPath.Substring(searchPath.IndexOf("\\") + 1);
-					if (searchPath.StartsWith("\\"))
+					searchPath = searchPath.Substring(searchPath.IndexOf(sep) + 1);
+					if (searchPath.StartsWith(sep))
 					{
 						searchPath = searchPath.Substring(1);
 					}
@@ -997,13 +1010,13 @@ namespace MetaDataForms
 							newdirectorylist.Add(dNode.EntryID, subDirectories.ToString());
 						}
 					}
-					else if (searchPath.IndexOf("\\") > 1)
+					else if (searchPath.IndexOf(sep) > 1)
 					{
-						directory = searchPath.Substring(0, searchPath.IndexOf("\\"));
+						directory = searchPath.Substring(0, searchPath.IndexOf(sep));
 
-						tempDirectory += "\\" + directory;
-						searchPath = searchPath.Substring(searchPath.IndexOf("\\") + 1);
-						if (searchPath.StartsWith("\\"))
+						tempDirectory += (tempDirectory.EndsWith(sep) ? "" : sep) + directory;
+						searchPath = searchPath.Substring(searchPath.IndexOf(sep) + 1);
+						if (searchPath.StartsWith(sep))
 						{
 							searchPath = searchPath.Substring(1);
 						}
@@ -1013,13 +1026,13 @@ namespace MetaDataForms
 						// This is the last segment. The EndsWith check avoids a doubled separator
 						// after a root such as "C:\".
 						directory = searchPath;
-						if(tempDirectory.EndsWith("\\"))
+						if(tempDirectory.EndsWith(sep))
 						{
 							tempDirectory = tempDirectory + directory;
 						}
 						else
 						{
-							tempDirectory = tempDirectory + "\\" + directory;
+							tempDirectory = tempDirectory + sep + directory;
 						}
 						searchPath = null;
 					}

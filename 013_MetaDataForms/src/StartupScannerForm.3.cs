@@ -655,6 +655,8 @@ namespace MetaDataForms
 		//Standard method to display errors received from threads
 		private void ThreadError(object sender, ThreadErrorArgs e)
 		{
+			// The scanner threads raise this; the wizard's controls are changed on its own thread.
+			if (InvokeRequired) { BeginInvoke(new ThreadErrorHandler(ThreadError), sender, e); return; }
 			// While cancelling, errors from dying threads are expected and suppressed.
 			if(canceling)
 				return;
@@ -691,6 +693,7 @@ namespace MetaDataForms
 		/// </summary>
 		private void ActScanStart(object sender, MetaActScanner.ActScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaActScanner.ActScanStartHandler(ActScanStart), sender, e); return; }
 			try
 			{
 				progressBarOverall.Minimum = 0;
@@ -715,6 +718,7 @@ namespace MetaDataForms
 		}
 		public void ActContactScanStart(object sender, MetaActScanner.ActContactScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaActScanner.ActContactScanStartHandler(ActContactScanStart), sender, e); return; }
 			try
 			{
 				label_OverallStatus.Text = "Scanning " + e.ContactName;
@@ -727,6 +731,7 @@ namespace MetaDataForms
 		}
 		private void ActItemScanStart(object sender, MetaActScanner.ActItemScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaActScanner.ActItemScanStartHandler(ActItemScanStart), sender, e); return; }
 			try
 			{
 				label_Item.Text = "Scanning " + e.ItemName;
@@ -740,6 +745,7 @@ namespace MetaDataForms
 
 		private void ActContactItemsScanStart(object sender, MetaActScanner.ActContactItemsScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaActScanner.ActContactItemsScanStartHandler(ActContactItemsScanStart), sender, e); return; }
 			try
 			{
 				//Setup up smooth progress
@@ -766,6 +772,7 @@ namespace MetaDataForms
 
 		private void ActFinishedScan(object sender, MetaActScanner.ActFinishedScanArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaActScanner.ActFinishedScanHandler(ActFinishedScan), sender, e); return; }
 			try
 			{
 				progressBarOverall.Value = progressBarOverall.Maximum;
@@ -782,6 +789,7 @@ namespace MetaDataForms
 
 		public void outlookScanStart(object sender, OutlookScanner.OutlookScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookScanStartHandler(outlookScanStart), sender, e); return; }
 			try
 			{
 				//Setup up smooth progress
@@ -817,6 +825,7 @@ namespace MetaDataForms
 
 		public void outlookItemScanStart(object sender, OutlookScanner.OutlookItemScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookItemScanStartHandler(outlookItemScanStart), sender, e); return; }
 			try
 			{
 				string truncatedItemName = e.ItemName;

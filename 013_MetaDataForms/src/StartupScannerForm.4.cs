@@ -15,6 +15,7 @@ namespace MetaDataForms
 	{
 		private void outlookFolderScanFinish(object sender, OutlookScannerLibraries.OutlookScanner.OutlookFolderScanFinishArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookFolderScanFinishHandler(outlookFolderScanFinish), sender, e); return; }
 			
 			try
 			{
@@ -134,6 +135,7 @@ namespace MetaDataForms
 		}
         public void outlookFolderScanStart(object sender, OutlookScannerLibraries.OutlookScanner.OutlookFolderScanStartArgs e)
         {
+        	if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookFolderScanStartHandler(outlookFolderScanStart), sender, e); return; }
             try
             {
                 if (radioButtonQuickMode.Checked)
@@ -194,6 +196,7 @@ namespace MetaDataForms
 		
 		private void outlookDatabaseInsert(object sender, EventArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookDatabaseInsertHandler(outlookDatabaseInsert), sender, e); return; }
 			
 			try
 			{
@@ -208,6 +211,7 @@ namespace MetaDataForms
 		
 		public void outlookFinishedScan(object sender, OutlookScannerLibraries.OutlookScanner.OutlookFinishedScanArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new OutlookScanner.OutlookFinishedScanHandler(outlookFinishedScan), sender, e); return; }
 			
 			try
 			{
@@ -231,6 +235,7 @@ namespace MetaDataForms
 		
 		public void ScanFile_FileScanStart(object sender, FileScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new FileScanStartHandler(ScanFile_FileScanStart), sender, e); return; }
 			try
 			{
 				progressBarOverall.PerformStep();
@@ -245,6 +250,7 @@ namespace MetaDataForms
 		
 		public void fileDirectoryScanEvent(object sender, DirectoryScanStartArgs e )
 		{
+			if (InvokeRequired) { BeginInvoke(new DirectoryScanStartHandler(fileDirectoryScanEvent), sender, e); return; }
 			
 			try
 			{
@@ -281,6 +287,7 @@ namespace MetaDataForms
 		
 		public void fileFinishedScanEvent(object sender, FileScanFinishedArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new FileScanFinishedHandler(fileFinishedScanEvent), sender, e); return; }
 			
 			try
 			{
@@ -299,6 +306,7 @@ namespace MetaDataForms
 		//metadata folder creator event handlers
 		private void MetaDataFolderItemGroupScanFinish(object sender, System.EventArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.FolderItemGroupScanFinishHandler(MetaDataFolderItemGroupScanFinish), sender, e); return; }
 			try
 			{
 				progressBarOverall.PerformStep();			
@@ -313,6 +321,7 @@ namespace MetaDataForms
 
 		private void MetaDataFolderItemGroupScanStart(object sender, MetaDataServices.MetaDataFolderCreate.FolderItemGroupScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.FolderItemGroupScanStartHandler(MetaDataFolderItemGroupScanStart), sender, e); return; }
 			try
 			{
 				// Maximum is set before Value is reset. A group with fewer items than the current
@@ -332,6 +341,7 @@ namespace MetaDataForms
 
 		private void MetaDataFolderScanStart(object sender, MetaDataServices.MetaDataFolderCreate.FolderStartScanArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.FolderScanStartHandler(MetaDataFolderScanStart), sender, e); return; }
 			try
 			{
 				label_OverallStatus.Text = "Creating Jalrolio Folders...";
@@ -362,6 +372,7 @@ namespace MetaDataForms
 		}
 		private void MetaDataFolderScanFinish(object sender, MetaDataServices.MetaDataFolderCreate.FolderFinishedScanArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.FolderFinishedScanHandler(MetaDataFolderScanFinish), sender, e); return; }
 			try
 			{
 				labelViaFolderIndicator.ImageIndex = 3;
@@ -381,6 +392,7 @@ namespace MetaDataForms
 		
 		private void MetaDataFolderItemScan(object sender, MetaDataServices.MetaDataFolderCreate.FolderItemScanStartArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.FolderItemScanStartHandler(MetaDataFolderItemScan), sender, e); return; }
 			try
 			{
 				progressBarItems.PerformStep();
@@ -395,6 +407,7 @@ namespace MetaDataForms
 
 		private void MetaDataScanMessage(object sender, MetaDataServices.MetaDataFolderCreate.ScanMessageArgs e)
 		{
+			if (InvokeRequired) { BeginInvoke(new MetaDataServices.MetaDataFolderCreate.ScanMessageHandler(MetaDataScanMessage), sender, e); return; }
 			try
 			{
 				label_Item.Text = e.Message;

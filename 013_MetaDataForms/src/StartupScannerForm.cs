@@ -63,18 +63,22 @@ namespace MetaDataForms
             openFileActDB = new OpenFileDialog();
             openFileActDB.FileOk += new CancelEventHandler(openFileDialog_FileOk);
             outlookInstalled = OutlookUtilityLibrary.IsOutlookInstalled();
+            // The first scan (no folders yet) starts at the welcome page as a new scan that clears;
+            // a later one starts at the rescan page, adding data as its default choice says.
+            bool firstScan = db.GetRootFolders().Count == 0;
+            if (firstScan)
+                radioButtonClear.Checked = true;
+            else
+            {
+                radioButtonAddData_CheckedChanged(this, EventArgs.Empty);
+                tabControlWizard.SelectedTab = tabPageRescan;
+            }
             if (outlookInstalled)
             {
                 outlookConn = new OutlookConnection();
                 PopulateTreeView();
             }
-            PopulateTreeView_Disks(true);
-            // The first scan starts at the welcome page with neither rescan choice made; a later
-            // one (the database has folders) starts at the rescan page.
-            if (db.GetRootFolders().Count == 0)
-                radioButtonAddData.Checked = false;
-            else
-                tabControlWizard.SelectedTab = tabPageRescan;
+            PopulateTreeView_Disks(firstScan);
         }
 
         protected override void Dispose(bool disposing)

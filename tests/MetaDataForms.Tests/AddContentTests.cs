@@ -1,0 +1,199 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Reflection;
+using System.Text;
+using System.Threading;
+using System.Windows.Forms;
+using MetaDataServices;
+using ApplicationClass = Microsoft.Office.Interop.Outlook.ApplicationClass;
+using ContactItemClass = Microsoft.Office.Interop.Outlook.ContactItemClass;
+using OlItemType = Microsoft.Office.Interop.Outlook.OlItemType;
+using Xunit;
+
+// Each window test runs the whole program in this process, whose open forms the tests read: one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace MetaDataForms.Tests
+{
+	/// <summary>
+	/// Job 9, Tools → Add Content: the wizard taken through by its own buttons and timer, over a
+	/// disk folder and an Outlook store that the test fills. One class, so that no two tests share
+	/// the store setting at once.
+	/// </summary>
+	public class AddContentTests
+	{
+		/// <summary>A fresh Outlook store with a contact, installed as the stand-in's start installs it.</summary>
+		private static void FillOutlook()
+		{
+			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
+			typeof(ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
+			ContactItemClass contact = (ContactItemClass)new ApplicationClass().CreateItem(OlItemType.olContactItem);
+			contact.FirstName = "Ann";
+			contact.LastName = "Lee";
+			contact.FullName = "Ann Lee";
+			contact.Email1Address = "ann@example.org";
+			contact.CompanyName = "Lee Ltd";
+			contact.Save();
+		}
+
+		/// <summary>A disk folder with documents in sub folders.</summary>
+		private static string FillFolder(params string[] files)
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N"));
+			foreach (string file in files)
+			{
+				Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(folder, file)));
+				File.WriteAllText(Path.Combine(folder, file), "text of " + file);
+			}
+			return folder;
+		}
+
+		private static object Field(object owner, string name)
+		{
+			return owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+		}
+
+		private static TreeNode Find(TreeNodeCollection nodes, string text)
+		{
+			foreach (TreeNode node in nodes)
+				if (node.Text == text)
+					return node;
+			return null;
+		}
+
+		/// <summary>
+		/// Tools → Add Content from the main window, the user acting on each page of the wizard
+		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
+		/// Any other window (an error message) fails the test.
+		/// </summary>
+		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage)
+		{
+			string failure = null;
+			bool done = false;
+			Thread user = new Thread(delegate()
+			{
+				while (!done)
+				{
+					Thread.Sleep(300);
+					Form[] forms = new Form[Application.OpenForms.Count];
+					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
+					catch (ArgumentException) { continue; }
+					foreach (Form form in forms)
+					{
+						if (form == null || form == main || form is GettingStarted || !form.IsHandleCreated || !form.Visible)
+							continue;
+						Form shown = form;
+						shown.Invoke(new MethodInvoker(delegate()
+						{
+							try
+							{
+								if (!(shown is StartupScannerForm))
+									throw new InvalidOperationException(shown.Text + ": " + string.Join(" ", Array.ConvertAll(new ArrayList(shown.Controls).ToArray(), c => ((Control)c).Text)));
+								atPage(shown, ((TabControl)shown.Controls.Find("tabControlWizard", true)[0]).SelectedTab.Name);
+								StartJobTests.NextOrFinish(shown);
+							}
+							catch (Exception e)
+							{
+								failure = failure ?? e.ToString();
+								shown.Dispose();
+							}
+						}));
+					}
+				}
+			});
+			user.Start();
+			((MenuItem)Field(main, "menuItemFirstScan")).PerformClick();
+			done = true;
+			user.Join();
+			Assert.True(failure == null, failure);
+		}
+
+		/// <summary>The disk page: only the given folder, found from the root drive down, is ticked.</summary>
+		private static void TickFolder(Form wizard, string folder)
+		{
+			TreeView disks = (TreeView)wizard.Controls.Find("tvcDisks", true)[0];
+			foreach (TreeNode node in disks.Nodes)
+				node.Checked = false;
+			TreeNode at = Find(disks.Nodes, "/");
+			foreach (string part in folder.Trim('/').Split('/'))
+			{
+				at.Expand();
+				at = Find(at.Nodes, part);
+			}
+			at.Checked = true;
+		}
+
+		/// <summary>The Outlook page: the stores are opened, which ticks their contact folders.</summary>
+		private static void OpenStores(Form wizard)
+		{
+			foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+				store.Expand();
+		}
+
+		/// <summary>The folder tree of the database under path, with the items of each folder.</summary>
+		private static string Dump(MetaDatabase db, string path)
+		{
+			StringBuilder text = new StringBuilder();
+			Dump(db, db.GetFolderByPath("ROOT", path), "", text);
+			return text.ToString();
+		}
+
+		private static void Dump(MetaDatabase db, MetaDataFolder folder, string indent, StringBuilder text)
+		{
+			text.Append(indent + folder.FolderName + ":");
+			foreach (MetaDataItem item in db.GetAllIndexItems(folder.IndexId))
+				text.Append(" [" + item.ItemName + "]");
+			text.Append("\n");
+			foreach (MetaDataFolder sub in db.GetSubFolders(folder.FolderId))
+				Dump(db, sub, indent + "  ", text);
+		}
+
+		/// <summary>Add Content with "clear data", over the chosen disk folder and the Outlook contacts.</summary>
+		private static void ClearAndScan(MetaDataExplorerMain main, string folder)
+		{
+			AddContent(main, delegate(Form wizard, string page)
+			{
+				if (page == "tabPageRescan")
+					((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
+				else if (page == "tabPageDisk")
+					TickFolder(wizard, folder);
+				else if (page == "tabPageOutlook")
+					OpenStores(wizard);
+			});
+		}
+
+		[Fact]
+		public void ClearDataScansTheChosenFolderAndOutlookContactsAndDropsTheOldItems()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					FillOutlook();
+					string old = FillFolder("old.txt");
+					string folder = FillFolder("notes.txt", "Reports/report.txt", "Letters/letter.doc");
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						MetaDatabase db = (MetaDatabase)Field(main, "db");
+						ClearAndScan(main, old);
+						Assert.Contains("[old.txt]", Dump(db, @"Jalrolio\Scanned Content"));
+						ClearAndScan(main, folder);
+						string scanned = Dump(db, @"Jalrolio\Scanned Content");
+						Assert.Equal("Scanned Content:\n  /: [letter.doc] [notes.txt] [report.txt]\n    tmp: [letter.doc] [notes.txt] [report.txt]\n"
+							+ "      " + Path.GetFileName(folder) + ": [letter.doc] [notes.txt] [report.txt]\n        Letters: [letter.doc]\n        Reports: [report.txt]\n", scanned);
+						Assert.Equal("Contacts: [Lee, Ann]\n  Lee, Ann: [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items\Contacts"));
+						// The window shows the one root again, at the calendar.
+						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+						Assert.StartsWith(@"Jalrolio\Calendar", StartJobTests.Tree(main).SelectedNode.FullPath);
+					});
+				});
+			}
+		}
+
+		private static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
+		{
+			StartJobTests.StartProgram(atMainWindow);
+		}
+	}
+}
