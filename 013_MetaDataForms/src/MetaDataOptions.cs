@@ -35,6 +35,11 @@ namespace MetaDataForms
 		private System.Windows.Forms.CheckBox checkBoxDeleteNews;
 		private System.Windows.Forms.NumericUpDown numericUpDownDeleteDays;
 		private System.Windows.Forms.CheckBox checkBoxOutlookAttachments;
+		private System.Windows.Forms.CheckBox checkBoxLicensePrompt;
+		private System.Windows.Forms.Label labelHelpUrl;
+		private System.Windows.Forms.TextBox textBoxHelpUrl;
+		private System.Windows.Forms.Label labelNewsletterUrl;
+		private System.Windows.Forms.TextBox textBoxNewsletterUrl;
 		private System.Windows.Forms.Button buttonClearData;
 		private System.Windows.Forms.Button buttonOK;
 		private System.Windows.Forms.Button buttonCancel;
@@ -59,6 +64,11 @@ namespace MetaDataForms
 			int deleteDays = mdPref.GetPrefInt("NUMBER OF DAYS BEFORE DELETE NEWS");
 			this.numericUpDownDeleteDays.Value = deleteDays > 0 ? Math.Min(deleteDays, 365) : 30;
 			this.checkBoxOutlookAttachments.Checked = mdPref.GetPrefBool("INCLUDE OUTLOOK ATTACHMENTS", true);
+			// Main skips the register dialog for "NEVER", and only for a licence of 10 characters or more.
+			this.checkBoxLicensePrompt.Checked = mdPref.GetPref("LICENSE PROMPT") != "NEVER";
+			// Left empty, the Help menu opens its built-in addresses.
+			this.textBoxHelpUrl.Text = mdPref.GetPref("JALROLIO ONLINE HELP URL");
+			this.textBoxNewsletterUrl.Text = mdPref.GetPref("JALROLIO NEWSLETTER URL");
 		}
 
 		private void InitializeComponent()
@@ -78,6 +88,11 @@ namespace MetaDataForms
 			this.checkBoxDeleteNews = new System.Windows.Forms.CheckBox();
 			this.numericUpDownDeleteDays = new System.Windows.Forms.NumericUpDown();
 			this.checkBoxOutlookAttachments = new System.Windows.Forms.CheckBox();
+			this.checkBoxLicensePrompt = new System.Windows.Forms.CheckBox();
+			this.labelHelpUrl = new System.Windows.Forms.Label();
+			this.textBoxHelpUrl = new System.Windows.Forms.TextBox();
+			this.labelNewsletterUrl = new System.Windows.Forms.Label();
+			this.textBoxNewsletterUrl = new System.Windows.Forms.TextBox();
 			this.buttonClearData = new System.Windows.Forms.Button();
 			this.buttonOK = new System.Windows.Forms.Button();
 			this.buttonCancel = new System.Windows.Forms.Button();
@@ -202,41 +217,82 @@ namespace MetaDataForms
 			this.checkBoxOutlookAttachments.TabIndex = 10;
 			this.checkBoxOutlookAttachments.Text = "Include the attachments of dropped Outlook mail";
 			// 
+			// checkBoxLicensePrompt
+			// 
+			this.checkBoxLicensePrompt.Location = new System.Drawing.Point(12, 284);
+			this.checkBoxLicensePrompt.Name = "checkBoxLicensePrompt";
+			this.checkBoxLicensePrompt.Size = new System.Drawing.Size(356, 20);
+			this.checkBoxLicensePrompt.TabIndex = 11;
+			this.checkBoxLicensePrompt.Text = "Remind me to register when Jalrolio starts";
+			// 
+			// labelHelpUrl
+			// 
+			this.labelHelpUrl.Location = new System.Drawing.Point(12, 316);
+			this.labelHelpUrl.Name = "labelHelpUrl";
+			this.labelHelpUrl.Size = new System.Drawing.Size(150, 20);
+			this.labelHelpUrl.Text = "Online help address:";
+			// 
+			// textBoxHelpUrl
+			// 
+			this.textBoxHelpUrl.Location = new System.Drawing.Point(168, 312);
+			this.textBoxHelpUrl.Name = "textBoxHelpUrl";
+			this.textBoxHelpUrl.Size = new System.Drawing.Size(200, 20);
+			this.textBoxHelpUrl.TabIndex = 12;
+			// 
+			// labelNewsletterUrl
+			// 
+			this.labelNewsletterUrl.Location = new System.Drawing.Point(12, 344);
+			this.labelNewsletterUrl.Name = "labelNewsletterUrl";
+			this.labelNewsletterUrl.Size = new System.Drawing.Size(150, 20);
+			this.labelNewsletterUrl.Text = "Newsletter address:";
+			// 
+			// textBoxNewsletterUrl
+			// 
+			this.textBoxNewsletterUrl.Location = new System.Drawing.Point(168, 340);
+			this.textBoxNewsletterUrl.Name = "textBoxNewsletterUrl";
+			this.textBoxNewsletterUrl.Size = new System.Drawing.Size(200, 20);
+			this.textBoxNewsletterUrl.TabIndex = 13;
+			// 
 			// buttonClearData
 			// 
-			this.buttonClearData.Location = new System.Drawing.Point(12, 300);
+			this.buttonClearData.Location = new System.Drawing.Point(12, 376);
 			this.buttonClearData.Name = "buttonClearData";
 			this.buttonClearData.Size = new System.Drawing.Size(110, 23);
-			this.buttonClearData.TabIndex = 11;
+			this.buttonClearData.TabIndex = 14;
 			this.buttonClearData.Text = "Clear All Data...";
 			this.buttonClearData.Click += new System.EventHandler(this.buttonClearData_Click);
 			// 
 			// buttonOK
 			// 
 			this.buttonOK.DialogResult = System.Windows.Forms.DialogResult.OK;
-			this.buttonOK.Location = new System.Drawing.Point(212, 300);
+			this.buttonOK.Location = new System.Drawing.Point(212, 376);
 			this.buttonOK.Name = "buttonOK";
-			this.buttonOK.TabIndex = 12;
+			this.buttonOK.TabIndex = 15;
 			this.buttonOK.Text = "OK";
 			this.buttonOK.Click += new System.EventHandler(this.buttonOK_Click);
 			// 
 			// buttonCancel
 			// 
 			this.buttonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel;
-			this.buttonCancel.Location = new System.Drawing.Point(293, 300);
+			this.buttonCancel.Location = new System.Drawing.Point(293, 376);
 			this.buttonCancel.Name = "buttonCancel";
-			this.buttonCancel.TabIndex = 13;
+			this.buttonCancel.TabIndex = 16;
 			this.buttonCancel.Text = "Cancel";
 			// 
 			// MetaDataOptions
 			// 
 			this.AcceptButton = this.buttonOK;
 			this.CancelButton = this.buttonCancel;
-			this.ClientSize = new System.Drawing.Size(380, 336);
+			this.ClientSize = new System.Drawing.Size(380, 412);
 			this.Controls.AddRange(new System.Windows.Forms.Control[] {
 																		  this.buttonCancel,
 																		  this.buttonOK,
 																		  this.buttonClearData,
+																		  this.textBoxNewsletterUrl,
+																		  this.labelNewsletterUrl,
+																		  this.textBoxHelpUrl,
+																		  this.labelHelpUrl,
+																		  this.checkBoxLicensePrompt,
 																		  this.checkBoxOutlookAttachments,
 																		  this.numericUpDownDeleteDays,
 																		  this.checkBoxDeleteNews,
@@ -276,6 +332,9 @@ namespace MetaDataForms
 				mdPref.SetPref("DELETE OLD NEWS ITEMS", this.checkBoxDeleteNews.Checked);
 				mdPref.SetPref("NUMBER OF DAYS BEFORE DELETE NEWS", (int)this.numericUpDownDeleteDays.Value);
 				mdPref.SetPref("INCLUDE OUTLOOK ATTACHMENTS", this.checkBoxOutlookAttachments.Checked);
+				mdPref.SetPref("LICENSE PROMPT", this.checkBoxLicensePrompt.Checked ? "" : "NEVER");
+				mdPref.SetPref("JALROLIO ONLINE HELP URL", this.textBoxHelpUrl.Text.Trim());
+				mdPref.SetPref("JALROLIO NEWSLETTER URL", this.textBoxNewsletterUrl.Text.Trim());
 			}
 			catch (Exception ex)
 			{

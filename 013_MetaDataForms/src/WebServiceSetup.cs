@@ -1,14 +1,15 @@
 using System;
+using System.Configuration;
 using System.Windows.Forms;
 using MetaDataServices;
 using MetaDataExceptionManagement;
-using WebServiceLibraries.com.xmlme.www;
 
 namespace MetaDataForms
 {
 	/// <summary>
 	/// Sets the address of the news web service that WebServiceResultsForm asks, kept in the
-	/// preference "WEB SERVICE URL"; the proxy's own address is the default.
+	/// preference "WEB SERVICE URL"; the default is App.config's "Web Service URL", the service on
+	/// this machine.
 	/// </summary>
 	public class WebServiceSetup : System.Windows.Forms.Form
 	{
@@ -27,7 +28,7 @@ namespace MetaDataForms
 
 		public static string GetServiceUrl()
 		{
-			return MetaDataPref.GetMetaDataPref().GetPref(UrlPreference, new GetCustomNewsClass().Url);
+			return MetaDataPref.GetMetaDataPref().GetPref(UrlPreference, ConfigurationSettings.AppSettings["Web Service URL"]);
 		}
 
 		private void buttonOK_Click(object sender, System.EventArgs e)

@@ -1,0 +1,414 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Configuration;
+using System.Data;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using MetaDataExceptionManagement;
+using MetaDataServices;
+using RssScannerLibraries;
+using Xunit;
+
+namespace MetaDataForms.Tests
+{
+	/// <summary>
+	/// Jobs 15 to 18: Options, the Help menu, the timers and the hidden commands, run from the
+	/// main window of a started program on the SQL Server stand-in.
+	/// </summary>
+	public class OptionsHelpCommandsTests
+	{
+		private const BindingFlags Members = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
+
+		private static T Field<T>(object owner, string name)
+		{
+			return (T)owner.GetType().GetField(name, Members).GetValue(owner);
+		}
+
+		private static T Control<T>(Form form, string name) where T : Control
+		{
+			return (T)form.Controls.Find(name, true)[0];
+		}
+
+		private static void Call(object owner, string method, params object[] args)
+		{
+			owner.GetType().GetMethod(method, Members).Invoke(owner, args);
+		}
+
+		private static Form[] OpenForms()
+		{
+			while (true)
+			{
+				Form[] forms = new Form[Application.OpenForms.Count];
+				try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); return forms; }
+				catch (ArgumentException) { }
+			}
+		}
+
+		private static Form Find(string typeName)
+		{
+			foreach (Form form in OpenForms())
+				if (form != null && form.Visible && form.GetType().Name == typeName)
+					return form;
+			return null;
+		}
+
+		/// <summary>
+		/// Runs a command on the window's thread while the user, on another thread, answers the
+		/// dialog of the given type and closes every message box (pressing Yes where there is
+		/// one). Gives back the texts of the message boxes.
+		/// </summary>
+		private static List<string> Run(Action command, string dialog, Action<Form> answer)
+		{
+			List<string> messages = new List<string>();
+			List<Form> seen = new List<Form>();
+			bool done = false;
+			string failure = null;
+			Thread user = new Thread(delegate()
+			{
+				while (!done)
+				{
+					Thread.Sleep(200);
+					foreach (Form form in OpenForms())
+					{
+						if (form == null || seen.Contains(form) || !form.IsHandleCreated || !form.Visible)
+							continue;
+						string type = form.GetType().Name;
+						if (type != dialog && type != "MessageBoxForm")
+							continue;
+						seen.Add(form);
+						// Not waited for: the answer may open a message box that this thread closes.
+						form.BeginInvoke(new MethodInvoker(delegate()
+						{
+							try
+							{
+								if (type == dialog)
+									answer(form);
+								else
+								{
+									messages.Add((string)form.GetType().GetField("msgbox_text", Members).GetValue(form));
+									foreach (Button button in (Button[])form.GetType().GetField("buttons", Members).GetValue(form))
+										if (button != null && button.Text.Replace("&", "") == "Yes")
+											button.PerformClick();
+									form.Close();
+								}
+							}
+							catch (Exception e)
+							{
+								failure = e.ToString();
+							}
+						}));
+					}
+				}
+			});
+			user.Start();
+			try
+			{
+				command();
+			}
+			finally
+			{
+				done = true;
+				while (user.IsAlive)
+				{
+					Application.DoEvents();
+					Thread.Sleep(20);
+				}
+			}
+			Assert.Null(failure);
+			return messages;
+		}
+
+		private static void Click(MetaDataExplorerMain main, string menuItem)
+		{
+			Field<MenuItem>(main, menuItem).PerformClick();
+		}
+
+		private static TreeNode Select(MetaDataExplorerMain main, string folder)
+		{
+			TreeView tree = StartJobTests.Tree(main);
+			foreach (TreeNode node in tree.Nodes[0].Nodes)
+				if (node.Text == folder)
+					tree.SelectedNode = node;
+			Assert.Equal(folder, tree.SelectedNode.Text);
+			return tree.SelectedNode;
+		}
+
+		private static bool WaitFor(Func<bool> condition)
+		{
+			DateTime deadline = DateTime.Now.AddSeconds(20);
+			while (!condition() && DateTime.Now < deadline)
+			{
+				Application.DoEvents();
+				Thread.Sleep(100);
+			}
+			return condition();
+		}
+
+		private static List<string> ListNames(MetaDataExplorerMain main)
+		{
+			List<string> names = new List<string>();
+			foreach (ListViewItem item in Field<ListView>(main, "listViewMain").Items)
+				names.Add(item.Text);
+			return names;
+		}
+
+		// Job 15: Options shows the saved preferences, saves the changes, the toolbar labels
+		// follow at once and the right-click menu turns them back on, the online help address is
+		// the one opened, Clear All Data refills the tree, and the next start uses the start
+		// folder and news interval chosen; the licence prompt setting lets no start pass the
+		// licence check.
+		[Fact]
+		public void OptionsAreSavedAndTakeEffect()
+		{
+			string helpProgram = Path.Combine(Path.GetTempPath(), "help-" + Guid.NewGuid().ToString("N"));
+			File.WriteAllText(helpProgram, "#!/bin/sh\ntouch \"$0.opened\"\n");
+			Process.Start("chmod", "+x " + helpProgram).WaitForExit();
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						bool textShown = false;
+						Run(delegate() { Click(main, "menuItemOptions"); }, "MetaDataOptions", delegate(Form options)
+						{
+							textShown = Control<CheckBox>(options, "checkBoxToolbarText").Checked;
+							Control<CheckBox>(options, "checkBoxToolbarText").Checked = false;
+							Control<ComboBox>(options, "comboBoxStartup").SelectedIndex = 3;
+							Control<NumericUpDown>(options, "numericUpDownNewsInterval").Value = 45;
+							Control<CheckBox>(options, "checkBoxLicensePrompt").Checked = false;
+							Control<TextBox>(options, "textBoxHelpUrl").Text = helpProgram;
+							Control<Button>(options, "buttonOK").PerformClick();
+						});
+						Assert.True(textShown);
+						Assert.Equal("", Field<ToolBarButton>(main, "tbCreateNew").Text);
+						Assert.Equal("NEVER", MetaDataPref.GetMetaDataPref().GetPref("LICENSE PROMPT"));
+
+						Call(main, "contextMenuToolBar_Popup", null, EventArgs.Empty);
+						Assert.Equal("Show Text Labels", Field<MenuItem>(main, "menuItemTBText").Text);
+						Click(main, "menuItemTBText");
+						Assert.Equal("New Folder", Field<ToolBarButton>(main, "tbCreateNew").Text);
+						Assert.True(MetaDataPref.GetMetaDataPref().GetPrefBool("TURN ON TOOLBAR TEXT", false));
+
+						Assert.Empty(Run(delegate() { Click(main, "menuItemHelpOnline"); }, null, null));
+						Assert.True(WaitFor(delegate() { return File.Exists(helpProgram + ".opened"); }));
+
+						List<string> messages = Run(delegate() { Click(main, "menuItemOptions"); }, "MetaDataOptions", delegate(Form options)
+						{
+							Control<Button>(options, "buttonClearData").PerformClick();
+							Control<Button>(options, "buttonOK").PerformClick();
+						});
+						Assert.Equal(1, messages.Count);
+						Assert.Empty(StartJobTests.Tree(main).Nodes);
+					});
+				});
+				sqlServer.Run(delegate(string server)
+				{
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						Assert.Equal("Jalrolio", StartJobTests.Tree(main).SelectedNode.FullPath);
+						Assert.Equal(45, Field<RssWatcher>(main, "rssWatcher").MinsBetweenChecks);
+					});
+				});
+			}
+			File.Delete(helpProgram);
+			File.Delete(helpProgram + ".opened");
+		}
+
+		// Job 16: the Help menu. The help file is missing here, Online Documentation's shell open
+		// fails under Mono, About and Register show the refused licence, and Getting Started opens
+		// the news feed wizard on the selected folder, which subscribes to a feed into it.
+		[Fact]
+		public void HelpMenuWindowsWork()
+		{
+			string feed = Path.Combine(Path.GetTempPath(), "garden-" + Guid.NewGuid().ToString("N") + ".rss");
+			File.WriteAllText(feed, "<rss version=\"2.0\"><channel><title>Garden News</title><link>http://news.test/</link>" +
+				"<item><title>Roses</title><link>http://news.test/roses</link><description>Roses in spring.</description></item></channel></rss>");
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						List<string> messages = Run(delegate() { Click(main, "menuItemOpenHelp"); }, null, null);
+						Assert.StartsWith("Error opening help file: ", Assert.Single(messages));
+						messages = Run(delegate() { Click(main, "menuItemHelpOnline"); }, null, null);
+						Assert.StartsWith("Error opening online help", Assert.Single(messages));
+
+						Click(main, "menuItemAbout");
+						Form about = Find("AboutScreen");
+						Assert.Equal("Unregistered copy", Control<Label>(about, "labelLicense").Text);
+						about.Close();
+
+						Click(main, "menuItemRegister");
+						Form register = Find("MetaDataRegister");
+						Control<TextBox>(register, "textBoxKey").Text = "JAL0-1234-5678-9ABC";
+						messages = Run(delegate() { Control<Button>(register, "buttonRegister").PerformClick(); }, null, null);
+						Assert.Equal(new string[] {"The registration key was not accepted."}, messages);
+						register.Close();
+
+						TreeNode workspace = Select(main, "Workspace");
+						Click(main, "menuItemGettingStarted");
+						Form gettingStarted = Find("GettingStarted");
+						string feedName = null;
+						Assert.Empty(Run(delegate() { Control<Button>(gettingStarted, "buttonRSSWizard").PerformClick(); }, "RSSWizard", delegate(Form wizard)
+						{
+							Control<TextBox>(wizard, "textBoxUrl").Text = new Uri(feed).AbsoluteUri;
+							Control<Button>(wizard, "buttonNext").PerformClick();
+							feedName = Control<TextBox>(wizard, "textBoxName").Text;
+							Control<Button>(wizard, "buttonFinish").PerformClick();
+						}));
+						gettingStarted.Close();
+						Assert.Equal("Garden News", feedName);
+						Assert.NotNull(Field<MetaDatabase>(main, "db").GetSubFolderByName(Field<string>(workspace, "uniqueId"), "Garden News"));
+					});
+				});
+			}
+			File.Delete(feed);
+		}
+
+		// Job 17: the refresh timer shows what was filed into the shown folder once its index is
+		// marked for refresh; the listener check runs with no service manager and logs no error.
+		[Fact]
+		public void TimersRefreshTheListAndCheckTheListeners()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						TreeNode workspace = Select(main, "Workspace");
+						string indexId = Field<string>(workspace, "indexId");
+						MetaDataManager manager = new MetaDataManager(Field<MetaDatabase>(main, "db"), MetaDataRuleServer.GetRuleServer(), 0);
+						manager.AttachItemToIndex(indexId, manager.CreateItem("/tmp/report.txt", "report.txt", 10, new DateTime(2020, 3, 10), "Text Document"));
+						Assert.DoesNotContain("report.txt", ListNames(main));
+						MetaDataPref.GetMetaDataPref().AddRefreshIndex(indexId);
+						Assert.True(WaitFor(delegate() { return ListNames(main).Contains("report.txt"); }));
+
+						long logged = File.Exists(ExceptionHandler.LogFile) ? new FileInfo(ExceptionHandler.LogFile).Length : 0;
+						MetaDataPref.GetMetaDataPref().SetPref("OUTLOOK LISTENER STATUS", "ERROR");
+						Call(main, "checkListenersTimer_Elapsed", null, null);
+						Assert.Equal(logged, File.Exists(ExceptionHandler.LogFile) ? new FileInfo(ExceptionHandler.LogFile).Length : 0);
+					});
+				});
+			}
+		}
+
+		// Job 18: the hidden maintenance commands, each through its handler: Manage Services, the
+		// index commands, Clear Rules, the date filter, editing a search folder and Clear Data.
+		[Fact]
+		public void HiddenCommandsRunThroughTheirHandlers()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						Click(main, "menuItemServices");
+						Form services = Find("JalrolioServices");
+						foreach (ListViewItem service in Control<ListView>(services, "listViewServices").Items)
+							Assert.StartsWith("Not available", service.SubItems[1].Text);
+						Assert.Equal(3, Control<ListView>(services, "listViewServices").Items.Count);
+						services.Close();
+
+						Assert.Empty(Run(delegate() { Click(main, "menuItemDropIndexes"); Click(main, "menuItemReIndex"); Click(main, "menuItemClearRules"); }, null, null));
+						Assert.Equal(new string[] {"No duplicate indexes found."}, Run(delegate() { Click(main, "menuItemCleanUpIndexes"); }, null, null));
+
+						TreeNode workspace = Select(main, "Workspace");
+						MetaDataManager manager = new MetaDataManager(Field<MetaDatabase>(main, "db"), MetaDataRuleServer.GetRuleServer(), 0);
+						manager.AttachItemToIndex(Field<string>(workspace, "indexId"), manager.CreateItem("/tmp/report.txt", "report.txt", 10, new DateTime(2020, 3, 10), "Text Document"));
+						Click(main, "menuItemRefresh");
+						Assert.Contains("report.txt", ListNames(main));
+						ComboBox dates = new ComboBox();
+						dates.Text = "Custom";
+						Run(delegate() { Call(main, "comboBoxDate_SelectedIndexChanged", dates, EventArgs.Empty); }, "DateFilter", delegate(Form filter)
+						{
+							Control<DateTimePicker>(filter, "dateTimePickerStart").Value = new DateTime(2021, 1, 1);
+							Control<DateTimePicker>(filter, "dateTimePickerEnd").Value = new DateTime(2021, 12, 31);
+							Control<Button>(filter, "buttonOK").PerformClick();
+						});
+						Assert.DoesNotContain("report.txt", ListNames(main));
+
+						ToolBar toolBar = Field<ToolBar>(main, "tbTreeView");
+						Assert.Empty(Run(delegate() { Call(main, "tbTreeView_ButtonClick", toolBar, new ToolBarButtonClickEventArgs(Field<ToolBarButton>(main, "tbMetaDataSearch"))); }, "MetaDataSearchFolderForm", delegate(Form edit)
+						{
+							Control<TextBox>(edit, "textBoxName").Text = "Reports";
+							Control<Button>(edit, "buttonOK").PerformClick();
+						}));
+						Assert.Contains("Reports", StartJobTests.Names(workspace.Nodes));
+
+						Assert.Empty(Run(delegate() { Click(main, "menuItemClearData"); }, null, null));
+						Assert.Empty(StartJobTests.Tree(main).Nodes);
+					});
+				});
+			}
+		}
+
+		// Job 18, Web Service: the setup keeps the address of the news service (the stand-in on
+		// this machine), and the hidden Web Service button asks it for the selected folder's name
+		// and shows the news found in WebServiceResultsForm.
+		[Fact]
+		public void WebServiceShowsTheNewsForTheSelectedFolder()
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "NewsService" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(folder);
+			File.WriteAllText(Path.Combine(folder, "office.rss"), "<rss version=\"2.0\"><channel><title>Office Daily</title>" +
+				"<item><title>A tidy workspace</title><link>http://news.test/desk</link><description>Keep the Workspace clear.</description></item>" +
+				"<item><title>Garden tips</title><link>http://news.test/garden</link><description>Roses in spring.</description></item></channel></rss>");
+			TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+			free.Start();
+			int port = ((IPEndPoint)free.LocalEndpoint).Port;
+			free.Stop();
+			ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NewsService.exe") + "\" \"" + folder + "\" " + port);
+			start.UseShellExecute = false;
+			start.RedirectStandardOutput = true;
+			Process newsService = Process.Start(start);
+			newsService.StandardOutput.ReadLine();
+			try
+			{
+				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+				{
+					sqlServer.Run(delegate(string server)
+					{
+						StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+						{
+							Click(main, "menuItemWebService");
+							Form setup = Find("WebServiceSetup");
+							Control<TextBox>(setup, "textBoxUrl").Text = "http://127.0.0.1:" + port + "/WSCustNews.asmx";
+							Control<Button>(setup, "buttonOK").PerformClick();
+
+							Select(main, "Workspace");
+							// Under Mono the SOAP client's first use replaces the settings of an
+							// application domain that has its own settings file (as the tests run
+							// the program) with the web settings; the program's own domain keeps
+							// them. They are put back for the rest of the run.
+							FieldInfo settings = typeof(ConfigurationManager).GetField("configSystem", BindingFlags.Static | BindingFlags.NonPublic);
+							object programSettings = settings.GetValue(null);
+							Call(main, "tbTreeView_ButtonClick", Field<ToolBar>(main, "tbTreeView"), new ToolBarButtonClickEventArgs(Field<ToolBarButton>(main, "tbWebService")));
+							settings.SetValue(null, programSettings);
+
+							Form results = Find("WebServiceResultsForm");
+							Assert.Equal("News for Workspace", results.Text);
+							DataTable items = ((DataSet)Control<DataGrid>(results, "dataGridResults").DataSource).Tables["Item"];
+							Assert.Equal("A tidy workspace", Assert.Single(items.Select())["Title"]);
+							results.Close();
+						});
+					});
+				}
+			}
+			finally
+			{
+				newsService.Kill();
+				Directory.Delete(folder, true);
+			}
+		}
+	}
+}
