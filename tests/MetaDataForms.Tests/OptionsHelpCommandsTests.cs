@@ -25,14 +25,13 @@ namespace MetaDataForms.Tests
 	{
 		private const BindingFlags Members = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
 
+		// The same in the test's and the program's application domains, which share no objects.
+		private static readonly string HelpProgram = Path.Combine(Path.GetTempPath(), "jalrolio-help-" + Process.GetCurrentProcess().Id);
+		private static readonly string FeedFile = Path.Combine(Path.GetTempPath(), "jalrolio-feed-" + Process.GetCurrentProcess().Id + ".rss");
+
 		private static T Field<T>(object owner, string name)
 		{
 			return (T)owner.GetType().GetField(name, Members).GetValue(owner);
-		}
-
-		private static T Control<T>(Form form, string name) where T : Control
-		{
-			return (T)form.Controls.Find(name, true)[0];
 		}
 
 		private static void Call(object owner, string method, params object[] args)
@@ -124,6 +123,19 @@ namespace MetaDataForms.Tests
 			return messages;
 		}
 
+		/// <summary>
+		/// The program's start, without the news check of the start: that asks the public feed
+		/// sites that the wizard subscribes to, and a run left waiting on them holds up the next.
+		/// </summary>
+		private static void Start(Action<MetaDataExplorerMain> atMainWindow)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				Field<System.Timers.Timer>(main, "newsTimer").Stop();
+				atMainWindow(main);
+			});
+		}
+
 		private static void Click(MetaDataExplorerMain main, string menuItem)
 		{
 			Field<MenuItem>(main, menuItem).PerformClick();
@@ -166,25 +178,24 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void OptionsAreSavedAndTakeEffect()
 		{
-			string helpProgram = Path.Combine(Path.GetTempPath(), "help-" + Guid.NewGuid().ToString("N"));
-			File.WriteAllText(helpProgram, "#!/bin/sh\ntouch \"$0.opened\"\n");
-			Process.Start("chmod", "+x " + helpProgram).WaitForExit();
+			File.WriteAllText(HelpProgram, "#!/bin/sh\ntouch \"$0.opened\"\n");
+			Process.Start("chmod", "+x " + HelpProgram).WaitForExit();
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					Start(delegate(MetaDataExplorerMain main)
 					{
 						bool textShown = false;
 						Run(delegate() { Click(main, "menuItemOptions"); }, "MetaDataOptions", delegate(Form options)
 						{
-							textShown = Control<CheckBox>(options, "checkBoxToolbarText").Checked;
-							Control<CheckBox>(options, "checkBoxToolbarText").Checked = false;
-							Control<ComboBox>(options, "comboBoxStartup").SelectedIndex = 3;
-							Control<NumericUpDown>(options, "numericUpDownNewsInterval").Value = 45;
-							Control<CheckBox>(options, "checkBoxLicensePrompt").Checked = false;
-							Control<TextBox>(options, "textBoxHelpUrl").Text = helpProgram;
-							Control<Button>(options, "buttonOK").PerformClick();
+							textShown = Field<CheckBox>(options, "checkBoxToolbarText").Checked;
+							Field<CheckBox>(options, "checkBoxToolbarText").Checked = false;
+							Field<ComboBox>(options, "comboBoxStartup").SelectedIndex = 3;
+							Field<NumericUpDown>(options, "numericUpDownNewsInterval").Value = 45;
+							Field<CheckBox>(options, "checkBoxLicensePrompt").Checked = false;
+							Field<TextBox>(options, "textBoxHelpUrl").Text = HelpProgram;
+							Field<Button>(options, "buttonOK").PerformClick();
 						});
 						Assert.True(textShown);
 						Assert.Equal("", Field<ToolBarButton>(main, "tbCreateNew").Text);
@@ -197,12 +208,12 @@ namespace MetaDataForms.Tests
 						Assert.True(MetaDataPref.GetMetaDataPref().GetPrefBool("TURN ON TOOLBAR TEXT", false));
 
 						Assert.Empty(Run(delegate() { Click(main, "menuItemHelpOnline"); }, null, null));
-						Assert.True(WaitFor(delegate() { return File.Exists(helpProgram + ".opened"); }));
+						Assert.True(WaitFor(delegate() { return File.Exists(HelpProgram + ".opened"); }));
 
 						List<string> messages = Run(delegate() { Click(main, "menuItemOptions"); }, "MetaDataOptions", delegate(Form options)
 						{
-							Control<Button>(options, "buttonClearData").PerformClick();
-							Control<Button>(options, "buttonOK").PerformClick();
+							Field<Button>(options, "buttonClearData").PerformClick();
+							Field<Button>(options, "buttonOK").PerformClick();
 						});
 						Assert.Equal(1, messages.Count);
 						Assert.Empty(StartJobTests.Tree(main).Nodes);
@@ -210,15 +221,15 @@ namespace MetaDataForms.Tests
 				});
 				sqlServer.Run(delegate(string server)
 				{
-					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					Start(delegate(MetaDataExplorerMain main)
 					{
 						Assert.Equal("Jalrolio", StartJobTests.Tree(main).SelectedNode.FullPath);
 						Assert.Equal(45, Field<RssWatcher>(main, "rssWatcher").MinsBetweenChecks);
 					});
 				});
 			}
-			File.Delete(helpProgram);
-			File.Delete(helpProgram + ".opened");
+			File.Delete(HelpProgram);
+			File.Delete(HelpProgram + ".opened");
 		}
 
 		// Job 16: the Help menu. The help file is missing here, Online Documentation's shell open
@@ -227,14 +238,13 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void HelpMenuWindowsWork()
 		{
-			string feed = Path.Combine(Path.GetTempPath(), "garden-" + Guid.NewGuid().ToString("N") + ".rss");
-			File.WriteAllText(feed, "<rss version=\"2.0\"><channel><title>Garden News</title><link>http://news.test/</link>" +
+			File.WriteAllText(FeedFile, "<rss version=\"2.0\"><channel><title>Garden News</title><link>http://news.test/</link>" +
 				"<item><title>Roses</title><link>http://news.test/roses</link><description>Roses in spring.</description></item></channel></rss>");
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					Start(delegate(MetaDataExplorerMain main)
 					{
 						List<string> messages = Run(delegate() { Click(main, "menuItemOpenHelp"); }, null, null);
 						Assert.StartsWith("Error opening help file: ", Assert.Single(messages));
@@ -243,13 +253,13 @@ namespace MetaDataForms.Tests
 
 						Click(main, "menuItemAbout");
 						Form about = Find("AboutScreen");
-						Assert.Equal("Unregistered copy", Control<Label>(about, "labelLicense").Text);
+						Assert.Equal("Unregistered copy", Field<Label>(about, "labelLicense").Text);
 						about.Close();
 
 						Click(main, "menuItemRegister");
 						Form register = Find("MetaDataRegister");
-						Control<TextBox>(register, "textBoxKey").Text = "JAL0-1234-5678-9ABC";
-						messages = Run(delegate() { Control<Button>(register, "buttonRegister").PerformClick(); }, null, null);
+						Field<TextBox>(register, "textBoxKey").Text = "JAL0-1234-5678-9ABC";
+						messages = Run(delegate() { Field<Button>(register, "buttonRegister").PerformClick(); }, null, null);
 						Assert.Equal(new string[] {"The registration key was not accepted."}, messages);
 						register.Close();
 
@@ -257,12 +267,12 @@ namespace MetaDataForms.Tests
 						Click(main, "menuItemGettingStarted");
 						Form gettingStarted = Find("GettingStarted");
 						string feedName = null;
-						Assert.Empty(Run(delegate() { Control<Button>(gettingStarted, "buttonRSSWizard").PerformClick(); }, "RSSWizard", delegate(Form wizard)
+						Assert.Empty(Run(delegate() { Field<Button>(gettingStarted, "buttonRSSWizard").PerformClick(); }, "RSSWizard", delegate(Form wizard)
 						{
-							Control<TextBox>(wizard, "textBoxUrl").Text = new Uri(feed).AbsoluteUri;
-							Control<Button>(wizard, "buttonNext").PerformClick();
-							feedName = Control<TextBox>(wizard, "textBoxName").Text;
-							Control<Button>(wizard, "buttonFinish").PerformClick();
+							Field<TextBox>(wizard, "textBoxUrl").Text = new Uri(FeedFile).AbsoluteUri;
+							Field<Button>(wizard, "buttonNext").PerformClick();
+							feedName = Field<TextBox>(wizard, "textBoxName").Text;
+							Field<Button>(wizard, "buttonFinish").PerformClick();
 						}));
 						gettingStarted.Close();
 						Assert.Equal("Garden News", feedName);
@@ -270,7 +280,7 @@ namespace MetaDataForms.Tests
 					});
 				});
 			}
-			File.Delete(feed);
+			File.Delete(FeedFile);
 		}
 
 		// Job 17: the refresh timer shows what was filed into the shown folder once its index is
@@ -282,7 +292,7 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					Start(delegate(MetaDataExplorerMain main)
 					{
 						TreeNode workspace = Select(main, "Workspace");
 						string indexId = Field<string>(workspace, "indexId");
@@ -310,13 +320,13 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+					Start(delegate(MetaDataExplorerMain main)
 					{
 						Click(main, "menuItemServices");
 						Form services = Find("JalrolioServices");
-						foreach (ListViewItem service in Control<ListView>(services, "listViewServices").Items)
+						foreach (ListViewItem service in Field<ListView>(services, "listViewServices").Items)
 							Assert.StartsWith("Not available", service.SubItems[1].Text);
-						Assert.Equal(3, Control<ListView>(services, "listViewServices").Items.Count);
+						Assert.Equal(3, Field<ListView>(services, "listViewServices").Items.Count);
 						services.Close();
 
 						Assert.Empty(Run(delegate() { Click(main, "menuItemDropIndexes"); Click(main, "menuItemReIndex"); Click(main, "menuItemClearRules"); }, null, null));
@@ -331,17 +341,17 @@ namespace MetaDataForms.Tests
 						dates.Text = "Custom";
 						Run(delegate() { Call(main, "comboBoxDate_SelectedIndexChanged", dates, EventArgs.Empty); }, "DateFilter", delegate(Form filter)
 						{
-							Control<DateTimePicker>(filter, "dateTimePickerStart").Value = new DateTime(2021, 1, 1);
-							Control<DateTimePicker>(filter, "dateTimePickerEnd").Value = new DateTime(2021, 12, 31);
-							Control<Button>(filter, "buttonOK").PerformClick();
+							Field<DateTimePicker>(filter, "dateTimePickerStart").Value = new DateTime(2021, 1, 1);
+							Field<DateTimePicker>(filter, "dateTimePickerEnd").Value = new DateTime(2021, 12, 31);
+							Field<Button>(filter, "buttonOK").PerformClick();
 						});
 						Assert.DoesNotContain("report.txt", ListNames(main));
 
 						ToolBar toolBar = Field<ToolBar>(main, "tbTreeView");
 						Assert.Empty(Run(delegate() { Call(main, "tbTreeView_ButtonClick", toolBar, new ToolBarButtonClickEventArgs(Field<ToolBarButton>(main, "tbMetaDataSearch"))); }, "MetaDataSearchFolderForm", delegate(Form edit)
 						{
-							Control<TextBox>(edit, "textBoxName").Text = "Reports";
-							Control<Button>(edit, "buttonOK").PerformClick();
+							Field<TextBox>(edit, "textBoxName").Text = "Reports";
+							Field<Button>(edit, "buttonOK").PerformClick();
 						}));
 						Assert.Contains("Reports", StartJobTests.Names(workspace.Nodes));
 
@@ -358,32 +368,32 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void WebServiceShowsTheNewsForTheSelectedFolder()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), "NewsService" + Guid.NewGuid().ToString("N"));
-			Directory.CreateDirectory(folder);
-			File.WriteAllText(Path.Combine(folder, "office.rss"), "<rss version=\"2.0\"><channel><title>Office Daily</title>" +
-				"<item><title>A tidy workspace</title><link>http://news.test/desk</link><description>Keep the Workspace clear.</description></item>" +
-				"<item><title>Garden tips</title><link>http://news.test/garden</link><description>Roses in spring.</description></item></channel></rss>");
-			TcpListener free = new TcpListener(IPAddress.Loopback, 0);
-			free.Start();
-			int port = ((IPEndPoint)free.LocalEndpoint).Port;
-			free.Stop();
-			ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NewsService.exe") + "\" \"" + folder + "\" " + port);
-			start.UseShellExecute = false;
-			start.RedirectStandardOutput = true;
-			Process newsService = Process.Start(start);
-			newsService.StandardOutput.ReadLine();
-			try
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
 			{
-				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+				sqlServer.Run(delegate(string server)
 				{
-					sqlServer.Run(delegate(string server)
+					string folder = Path.Combine(Path.GetTempPath(), "NewsService" + Guid.NewGuid().ToString("N"));
+					Directory.CreateDirectory(folder);
+					File.WriteAllText(Path.Combine(folder, "office.rss"), "<rss version=\"2.0\"><channel><title>Office Daily</title>" +
+						"<item><title>A tidy workspace</title><link>http://news.test/desk</link><description>Keep the Workspace clear.</description></item>" +
+						"<item><title>Garden tips</title><link>http://news.test/garden</link><description>Roses in spring.</description></item></channel></rss>");
+					TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+					free.Start();
+					int port = ((IPEndPoint)free.LocalEndpoint).Port;
+					free.Stop();
+					ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NewsService.exe") + "\" \"" + folder + "\" " + port);
+					start.UseShellExecute = false;
+					start.RedirectStandardOutput = true;
+					Process newsService = Process.Start(start);
+					newsService.StandardOutput.ReadLine();
+					try
 					{
-						StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+						Start(delegate(MetaDataExplorerMain main)
 						{
 							Click(main, "menuItemWebService");
 							Form setup = Find("WebServiceSetup");
-							Control<TextBox>(setup, "textBoxUrl").Text = "http://127.0.0.1:" + port + "/WSCustNews.asmx";
-							Control<Button>(setup, "buttonOK").PerformClick();
+							Field<TextBox>(setup, "textBoxUrl").Text = "http://127.0.0.1:" + port + "/WSCustNews.asmx";
+							Field<Button>(setup, "buttonOK").PerformClick();
 
 							Select(main, "Workspace");
 							// Under Mono the SOAP client's first use replaces the settings of an
@@ -397,17 +407,17 @@ namespace MetaDataForms.Tests
 
 							Form results = Find("WebServiceResultsForm");
 							Assert.Equal("News for Workspace", results.Text);
-							DataTable items = ((DataSet)Control<DataGrid>(results, "dataGridResults").DataSource).Tables["Item"];
+							DataTable items = ((DataSet)Field<DataGrid>(results, "dataGridResults").DataSource).Tables["Item"];
 							Assert.Equal("A tidy workspace", Assert.Single(items.Select())["Title"]);
 							results.Close();
 						});
-					});
-				}
-			}
-			finally
-			{
-				newsService.Kill();
-				Directory.Delete(folder, true);
+					}
+					finally
+					{
+						newsService.Kill();
+						Directory.Delete(folder, true);
+					}
+				});
 			}
 		}
 	}
