@@ -11,9 +11,6 @@ using ContactItemClass = Microsoft.Office.Interop.Outlook.ContactItemClass;
 using OlItemType = Microsoft.Office.Interop.Outlook.OlItemType;
 using Xunit;
 
-// Each window test runs the whole program in this process, whose open forms the tests read: one at a time.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace MetaDataForms.Tests
 {
 	/// <summary>

@@ -11,10 +11,6 @@ using System.Windows.Forms;
 using MetaDataExceptionManagement;
 using Xunit;
 
-// Two programs started at once in one process, each in its own application domain, bring the
-// window system down: the test classes of the main window take turns.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace MetaDataForms.Tests
 {
 	/// <summary>

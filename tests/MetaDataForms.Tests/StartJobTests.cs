@@ -8,6 +8,10 @@ using System.Windows.Forms;
 using MetaDataServices;
 using Xunit;
 
+// Two programs started at once in one process, each in its own application domain, bring the
+// window system down: the test classes of the main window take turns.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace MetaDataForms.Tests
 {
 	public class StartJobTests
