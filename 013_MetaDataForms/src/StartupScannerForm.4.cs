@@ -591,6 +591,8 @@ namespace MetaDataForms
 				    && tabControlWizard.SelectedTab != tabPageConfirm)
 				{
 					tabControlWizard.SelectedTab = tabPageConfirm;
+					// the simple scan's groups, as the welcome page's case sets them
+					checkBoxPersonal.Checked = true;
 					//mode selection - only modes in this scan type are quick and slow, so set the appropiate message before showing the confirm page.
 					setModeText();
 					buttonBack.Enabled = true;
