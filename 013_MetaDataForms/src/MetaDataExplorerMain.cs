@@ -62,9 +62,11 @@ namespace MetaDataForms
 			checkListenersTimer = new System.Timers.Timer(60000);
 			checkListenersTimer.Elapsed += new System.Timers.ElapsedEventHandler(checkListenersTimer_Elapsed);
 			int activeFolders = mdPref.GetPrefInt("ACTIVE VIRTUAL FOLDERS");
+			// a first start takes the View menu's checks as they are
 			if (activeFolders != 0)
-				treeViewHandler.ActiveVirtualFolders = (VirtualFolders)activeFolders;
-			SetViewMenu(treeViewHandler.ActiveVirtualFolders);
+				SetViewMenu((VirtualFolders)activeFolders);
+			else
+				UpdateVirtualFoldersToDisplay();
 			useToolBarText = mdPref.GetPrefBool("TURN ON TOOLBAR TEXT", true);
 			SetToolBarText(useToolBarText);
 			if (treeViewHandler.PopulateRootNodes() == 0)

@@ -437,7 +437,7 @@ namespace MetaDataForms
                     VirtualFolders subView = node.subNodesView;
                     // Only virtual folder types get the per-view filtering below. Lower, physical
                     // types fall to the SECTOR or plain branches at the end.
-                    if ((int)fldr.FolderType >= (int)MetaDataServices.MetaDataFolderType.MDFolder_Virtual) {
+                    if ((int)fldr.FolderType >= (int)MetaDataServices.MetaDataFolderType.MDSpecial_Start) {
                         switch (fldr.FolderType) {
                             case MetaDataServices.MetaDataFolderType.MDFolder_Project_Attributes:
                             case MetaDataServices.MetaDataFolderType.MDFolder_Project_Folder:
@@ -765,6 +765,7 @@ namespace MetaDataForms
                             case MetaDataServices.MetaDataFolderType.MDFolder_Type_Attributes:
                             case MetaDataServices.MetaDataFolderType.MDType:
                             case MetaDataServices.MetaDataFolderType.MDFolder_Types:                                
+                            case MetaDataServices.MetaDataFolderType.MDFolder_SubDirectories:
                                 // Type folders are routed by display name, compared
                                 // case-insensitively through ToUpper. Each name is tied to its own
                                 // view flag.
@@ -962,7 +963,7 @@ namespace MetaDataForms
 
                             default:
                                 // Shortcut folders get no expand placeholder.
-                                if (fldr.FolderType > MetaDataServices.MetaDataFolderType.MDFolder_Virtual && fldr.FolderType != MetaDataServices.MetaDataFolderType.MDFolder_Shortcuts)
+                                if (fldr.FolderType > MetaDataServices.MetaDataFolderType.MDSpecial_Start && fldr.FolderType != MetaDataServices.MetaDataFolderType.MDFolder_Shortcuts)
                                 {
                                     eNode.Nodes.Add(new System.Windows.Forms.TreeNode("$CHILD$"));
                                 }

@@ -205,5 +205,40 @@ namespace MetaDataForms.Tests
 				Assert.Equal(@"Jalrolio\Projects", Selected(main));
 			});
 		}
+
+		[Fact]
+		public void ViewFoldersHideAndShowKeptForTheNextStart()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(HideGroupingsJob);
+				sqlServer.Run(GroupingsHiddenAtStartJob);
+			}
+		}
+
+		static void HideGroupingsJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				Click(main, "menuItemVProjects");
+				Assert.DoesNotContain("Projects", StartJobTests.Names(Node(main, "Jalrolio").Nodes));
+				Click(main, "menuItemVProjects");
+				Click(main, "menuItemVGroupings");
+				List<string> shown = StartJobTests.Names(Node(main, "Jalrolio").Nodes);
+				Assert.Contains("Projects", shown);
+				Assert.DoesNotContain("Groupings", shown);
+				Assert.False(((MenuItem)Field(main, "menuItemContextGoToGroup")).Visible);
+			});
+		}
+
+		static void GroupingsHiddenAtStartJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				Assert.False(((MenuItem)Field(main, "menuItemVGroupings")).Checked);
+				Assert.True(((MenuItem)Field(main, "menuItemVProjects")).Checked);
+				Assert.DoesNotContain("Groupings", StartJobTests.Names(Node(main, "Jalrolio").Nodes));
+			});
+		}
 	}
 }
