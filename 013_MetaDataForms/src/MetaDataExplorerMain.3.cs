@@ -687,7 +687,7 @@ namespace MetaDataForms
 				if(tempNode != null && tempNode.GetType().Equals(typeof(MetaDataForms.ExplorerNode)))
 				{
 					ExplorerNode node = (ExplorerNode)tempNode;
-					if(node.nodeType == MetaDataFolderType.Folder)
+					if(node.nodeType == MetaDataFolderType.MDFolder_SubDirectories)
 						{
 							// Category folders are recognised by their display text. Companies and
 							// Contacts open the group dialog preset to that kind, and Groupings

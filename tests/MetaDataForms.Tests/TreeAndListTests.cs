@@ -97,6 +97,34 @@ namespace MetaDataForms.Tests
 			return Path.GetFileName(dir);
 		}
 
+		/// <summary>Runs a command that opens a dialog of the given type, which answer fills in and closes.</summary>
+		static void Answering(string dialog, Action<Form> answer, MethodInvoker command)
+		{
+			bool answered = false;
+			Timer timer = new Timer();
+			timer.Interval = 200;
+			timer.Tick += delegate(object sender, EventArgs e)
+			{
+				foreach (Form form in Application.OpenForms)
+					if (form.Visible && form.GetType().Name == dialog && !answered)
+					{
+						answered = true;
+						answer(form);
+						return;
+					}
+			};
+			timer.Start();
+			command();
+			timer.Dispose();
+			Assert.True(answered, dialog + " not shown");
+		}
+
+		static void Fill(Form dialog, string name, string button)
+		{
+			dialog.Controls.Find("textBoxName", true)[0].Text = name;
+			((Button)dialog.Controls.Find(button, true)[0]).PerformClick();
+		}
+
 		/// <summary>Runs a job (a static method: it crosses into the program's AppDomain) on a fresh SQL Server stand-in.</summary>
 		static void Run(Action<string> job)
 		{
@@ -203,6 +231,37 @@ namespace MetaDataForms.Tests
 					item.Selected = item.Text == "Projects";
 				Call(main, "listViewMain_DoubleClick", list, EventArgs.Empty);
 				Assert.Equal(@"Jalrolio\Projects", Selected(main));
+			});
+		}
+
+		[Fact]
+		public void CreateFoldersFromFileNewToolbarAndTreeAddNew()
+		{
+			Run(CreateFoldersFromFileNewToolbarAndTreeAddNewJob);
+		}
+
+		static void CreateFoldersFromFileNewToolbarAndTreeAddNewJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Hobbies", "buttonOK"); }, delegate() { Click(main, "menuItemNewMetaFolder"); });
+				Assert.Contains("Hobbies", StartJobTests.Names(Node(main, @"Jalrolio\Groupings").Nodes));
+				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Chess", "buttonOK"); }, delegate() { Toolbar(main, "tbCreateNew"); });
+				Assert.Contains("Chess", StartJobTests.Names(Node(main, @"Jalrolio\Groupings").Nodes));
+				// the tree's context menu on Companies, then on Projects
+				TreeNode companies = Node(main, @"Jalrolio\Companies");
+				Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, companies.Bounds.X + 2, companies.Bounds.Y + 2, 0));
+				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Acme", "buttonOK"); }, delegate() { Click(main, "menuItemContextTVAddNew"); });
+				Assert.Contains("Acme", StartJobTests.Names(Node(main, @"Jalrolio\Companies").Nodes));
+				TreeNode projects = Node(main, @"Jalrolio\Projects");
+				Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, projects.Bounds.X + 2, projects.Bounds.Y + 2, 0));
+				Answering("FolderWizard", delegate(Form dialog)
+				{
+					((RadioButton)dialog.Controls.Find("radioButtonProject", true)[0]).Checked = true;
+					Fill(dialog, "Launch", "buttonFinish");
+				}, delegate() { Click(main, "menuItemContextTVAddNew"); });
+				Click(main, "menuItemRefreshAll");
+				Assert.Contains("Launch", StartJobTests.Names(Node(main, @"Jalrolio\Projects").Nodes));
 			});
 		}
 
