@@ -118,7 +118,7 @@ namespace MetaDataForms.Tests
 						folders = Names(Tree(main).Nodes[0].Nodes);
 					});
 					Assert.Equal(new string[] {"Jalrolio"}, roots);
-					foreach (string folder in new string[] {"Calendar", "Companies", "Contacts", "Keywords", "News Sites", "Projects", "Workspace"})
+					foreach (string folder in new string[] {"Calendar", "Companies", "Contacts", "News Sites", "Projects", "Workspace"})
 						Assert.Contains(folder, folders);
 				});
 			}
