@@ -8,7 +8,8 @@ namespace MetaDataServices
 	/// Brings folders that were scanned before up to date in the database: it scans them again
 	/// with MetaFileScanner, which reuses the items already stored and adds the new files.
 	/// FullSyncFolders reads every file, FastSyncFolders only those changed since LastSyncDate.
-	/// The scanner's events are raised through this object's events.
+	/// The scanner's events are raised through this object's events; before FinishedScan the new
+	/// top folders are filed under Scanned Content, where MetaDataFolderCreate puts them.
 	/// </summary>
 	public class MetaFileSynchronizer
 	{
@@ -66,7 +67,19 @@ namespace MetaDataServices
 				: new MetaFileScanner(dataMgr, tree, fileExtensions, null);
 			scanner.FileScanStart += this.FileScanStart;
 			scanner.DirectoryScanStart += this.DirectoryScanStart;
-			scanner.FinishedScan += this.FinishedScan;
+			scanner.FinishedScan += delegate(object sender, FileScanFinishedArgs e)
+			{
+				MetaDataFolder scanned = dataMgr.Database.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content");
+				foreach (MetaDataFolder folder in dataMgr.Database.GetRootFolders())
+					if (scanned != null && (folder.FolderType == MetaDataFolderType.OS_Drive || folder.FolderType == MetaDataFolderType.OS_Directory))
+					{
+						dataMgr.Database.UpdateFolderRoot(folder.FolderId, false);
+						dataMgr.AttachSubFolderToFolder(scanned.FolderId, folder.FolderId);
+					}
+				dataMgr.FlushAll();
+				if (FinishedScan != null)
+					FinishedScan(sender, e);
+			};
 			scanner.ThreadError += this.ThreadError;
 			scanner.Scan();
 		}

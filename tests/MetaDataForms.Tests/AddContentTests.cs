@@ -188,6 +188,36 @@ namespace MetaDataForms.Tests
 			}
 		}
 
+		[Fact]
+		public void AddDataFilesTheNewFolderUnderScannedContentBesideTheOldItems()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					FillOutlook();
+					string old = FillFolder("old.txt");
+					string folder = FillFolder("notes.txt", "Reports/report.txt");
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						MetaDatabase db = (MetaDatabase)Field(main, "db");
+						ClearAndScan(main, old);
+						AddContent(main, delegate(Form wizard, string page)
+						{
+							if (page == "tabPageRescan")
+								Assert.True(((RadioButton)wizard.Controls.Find("radioButtonAddData", true)[0]).Checked);
+							else if (page == "tabPageDisk")
+								TickFolder(wizard, folder);
+						});
+						string scanned = Dump(db, @"Jalrolio\Scanned Content");
+						Assert.Contains("[old.txt]", scanned);
+						Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
+						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					});
+				});
+			}
+		}
+
 		private static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
 		{
 			StartJobTests.StartProgram(atMainWindow);
