@@ -288,6 +288,9 @@ namespace MetaDataForms
 		public void fileFinishedScanEvent(object sender, FileScanFinishedArgs e)
 		{
 			if (InvokeRequired) { BeginInvoke(new FileScanFinishedHandler(fileFinishedScanEvent), sender, e); return; }
+			// A cancelled scan's thread reports as it dies: the selection stays for the rescan.
+			if (buttonNext.Text == "Rescan")
+				return;
 			
 			try
 			{

@@ -62,9 +62,9 @@ namespace MetaDataForms.Tests
 		/// <summary>
 		/// Tools → Add Content from the main window, the user acting on each page of the wizard
 		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
-		/// Any other window (an error message) fails the test.
+		/// Any other window (an error message) fails the test, but for a question titled answerYesTo.
 		/// </summary>
-		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage)
+		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage, string answerYesTo = null)
 		{
 			string failure = null;
 			bool done = false;
@@ -85,6 +85,13 @@ namespace MetaDataForms.Tests
 						{
 							try
 							{
+								if (shown.Text == answerYesTo)
+								{
+									foreach (Control button in shown.Controls)
+										if (button.Text == "Yes")
+											((Button)button).PerformClick();
+									return;
+								}
 								if (!(shown is StartupScannerForm))
 									throw new InvalidOperationException(shown.Text + ": " + string.Join(" ", Array.ConvertAll(new ArrayList(shown.Controls).ToArray(), c => ((Control)c).Text)));
 								atPage(shown, ((TabControl)shown.Controls.Find("tabControlWizard", true)[0]).SelectedTab.Name);
@@ -212,6 +219,46 @@ namespace MetaDataForms.Tests
 						string scanned = Dump(db, @"Jalrolio\Scanned Content");
 						Assert.Contains("[old.txt]", scanned);
 						Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
+						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					});
+				});
+			}
+		}
+
+		[Fact]
+		public void CancelInMidScanStopsTheFileThreadAndARescanFinishes()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					string[] files = new string[2000];
+					for (int i = 0; i < files.Length; i++)
+						files[i] = "Many/file" + i + ".txt";
+					string folder = FillFolder(files);
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						Thread cancelled = null;
+						string afterCancel = null;
+						AddContent(main, delegate(Form wizard, string page)
+						{
+							Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
+							Thread scan = (Thread)Field(wizard, "fileThread");
+							if (page == "tabPageRescan")
+								((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
+							else if (page == "tabPageDisk")
+								TickFolder(wizard, folder);
+							else if (cancelled == null && scan != null && scan.IsAlive)
+							{
+								cancelled = scan;
+								wizard.BeginInvoke(new MethodInvoker(((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick));
+							}
+							else if (cancelled != null && afterCancel == null && next.Text == "Rescan")
+								afterCancel = cancelled.Join(5000) + " " + wizard.Controls.Find("labelPhase", true)[0].Text;
+						}, "Cancel Scan");
+						Assert.Equal("True Scan cancelled by user.", afterCancel);
+						MetaDatabase db = (MetaDatabase)Field(main, "db");
+						Assert.Contains("    Many: [file0.txt] ", Dump(db, @"Jalrolio\Scanned Content"));
 						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 					});
 				});
