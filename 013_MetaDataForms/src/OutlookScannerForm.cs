@@ -148,7 +148,8 @@ namespace MetaDataForms
 
 		private void scanner_OutlookFinishedScan(object sender, OutlookScanner.OutlookFinishedScanArgs e)
 		{
-			SetStatus("Finished: " + e.FilesProcessed + " items scanned.", true);
+			// The scanner reports the count times 10000, as the Add Content wizard reads it.
+			SetStatus("Finished: " + e.FilesProcessed / 10000 + " items scanned.", true);
 		}
 
 		private void scanner_ThreadError(object sender, ThreadErrorArgs e)

@@ -48,7 +48,8 @@ namespace MetaDataForms.Tests
 
 		private static object Field(object owner, string name)
 		{
-			return owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+			FieldInfo field = owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance);
+			return field == null ? null : field.GetValue(owner);
 		}
 
 		private static TreeNode Find(TreeNodeCollection nodes, string text)
@@ -260,6 +261,99 @@ namespace MetaDataForms.Tests
 						MetaDatabase db = (MetaDatabase)Field(main, "db");
 						Assert.Contains("    Many: [file0.txt] ", Dump(db, @"Jalrolio\Scanned Content"));
 						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					});
+				});
+			}
+		}
+
+		/// <summary>
+		/// A hidden Tools item, its scanner window run from its menu handler: the user fills it in
+		/// and starts it (Scan, or Create), and closes it when it is done. Returns its status line.
+		/// </summary>
+		private static string RunScannerForm(MetaDataExplorerMain main, string menuItem, Action<Form> fill)
+		{
+			string status = null, failure = null;
+			bool started = false;
+			Thread user = new Thread(delegate()
+			{
+				while (status == null && failure == null)
+				{
+					Thread.Sleep(300);
+					Form[] forms = new Form[Application.OpenForms.Count];
+					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
+					catch (ArgumentException) { continue; }
+					foreach (Form form in forms)
+						if (form != null && form != main && !(form is GettingStarted) && form.IsHandleCreated && form.Visible)
+							form.Invoke(new MethodInvoker(delegate()
+							{
+								try
+								{
+									Button close = (Button)((Control)Field(form, "buttonClose"));
+									if (!started)
+									{
+										fill(form);
+										started = true;
+										((Button)(Field(form, "buttonScan") ?? Field(form, "buttonCreate"))).PerformClick();
+									}
+									else if (close.Enabled && close.Text == "Close")
+									{
+										status = ((Control)Field(form, "labelStatus")).Text;
+										close.PerformClick();
+									}
+								}
+								catch (Exception e)
+								{
+									failure = form.Text + ": " + e;
+									form.Close();
+								}
+							}));
+				}
+			});
+			user.Start();
+			((MenuItem)Field(main, menuItem)).PerformClick();
+			user.Join();
+			Assert.True(failure == null, failure);
+			return status;
+		}
+
+		[Fact]
+		public void HiddenScannerFormsFileWhatTheirScannersFind()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					FillOutlook();
+					string folder = FillFolder("plan.txt", "Drafts/draft.doc");
+					string mail = FillFolder("m1.eml");
+					File.WriteAllText(Path.Combine(mail, "m1.eml"), "From: Bob <bob@example.org>\nTo: ann@example.org\nSubject: Invoice\nDate: Wed, 2 Jul 2003 16:30:00 +0000\n\nDue soon.\n");
+					Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mail);
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						MetaDatabase db = (MetaDatabase)Field(main, "db");
+						Assert.Equal("Finished: 2 files scanned.", RunScannerForm(main, "menuItemScan", delegate(Form form) { ((Control)Field(form, "textBoxFolder")).Text = folder; }));
+						Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, Path.GetFileName(folder)));
+						Assert.Equal("Finished: 3 records scanned.", RunScannerForm(main, "menuItemActScanner", delegate(Form form) { ((Control)Field(form, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml"); }));
+						Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, "ACT! Data"));
+						Assert.Equal("Finished: 1 items scanned.", RunScannerForm(main, "menuItemOutlookScanner", delegate(Form form)
+						{
+							foreach (TreeNode store in ((TreeView)Field(form, "treeViewFolders")).Nodes)
+							{
+								store.Expand();
+								foreach (TreeNode sub in store.Nodes)
+									sub.Checked = sub.Text == "Contacts";
+							}
+						}));
+						Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, "Outlook Items"));
+						Assert.Equal("Finished: 1 messages scanned.", RunScannerForm(main, "menuItemMapiScanner", delegate(Form form) { }));
+						string client = Win32Library.MapiLibrary.GetMapiDefaultClientName();
+						Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
+						Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
+						// The folders made anew take in the roots of the scans.
+						Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
+						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+						Assert.NotNull(db.GetFolderByPath("ROOT", @"Jalrolio\" + client));
+						Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
 					});
 				});
 			}
