@@ -266,6 +266,36 @@ namespace MetaDataForms.Tests
 			}
 		}
 
+		[Fact]
+		public void TheHiddenActBranchFilesTheActDatabase()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					string folder = FillFolder("notes.txt");
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						AddContent(main, delegate(Form wizard, string page)
+						{
+							if (page == "tabPageRescan")
+								((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
+							else if (page == "tabPageDisk")
+								TickFolder(wizard, folder);
+							else if (page == "tabPageConfirm")
+							{
+								// The ACT! page's file box and the check box it sets, both out of the user's reach.
+								wizard.Controls.Find("tb_FileName", true)[0].Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+								((CheckBox)wizard.Controls.Find("checkBoxAct", true)[0]).Checked = true;
+							}
+						});
+						Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
+						Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
+					});
+				});
+			}
+		}
+
 		/// <summary>
 		/// A hidden Tools item, its scanner window run from its menu handler: the user fills it in
 		/// and starts it (Scan, or Create), and closes it when it is done. Returns its status line.
