@@ -31,10 +31,10 @@ namespace RssScannerLibraries
 		/// </summary>
 		private bool checkingNews = false;
 		/// <summary>
-		/// Starts true so a watcher that was never started does not scan the list from
-		/// CheckNewsSites; Start clears it and Stop sets it.
+		/// Stop sets it and Start clears it; a watcher that was never started checks its sites
+		/// when asked, as the scan wizard's right after subscribing.
 		/// </summary>
-		private bool stopped = true;
+		private bool stopped = false;
 
 
 		/// <summary>

@@ -1,6 +1,9 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using System.Reflection;
 using System.Text;
 using System.Threading;
@@ -291,6 +294,71 @@ namespace MetaDataForms.Tests
 						});
 						Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
 						Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
+					});
+				});
+			}
+		}
+
+		/// <summary>
+		/// A web proxy on this machine that answers every request with a feed of one item named
+		/// after the host asked for, and notes the addresses, so that feed sites are read from here.
+		/// </summary>
+		private static List<string> ServeFeeds()
+		{
+			List<string> asked = new List<string>();
+			TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + ((IPEndPoint)listener.LocalEndpoint).Port);
+			Thread server = new Thread(delegate()
+			{
+				while (true)
+					using (TcpClient client = listener.AcceptTcpClient())
+					{
+						StreamReader request = new StreamReader(client.GetStream());
+						Uri url = new Uri(request.ReadLine().Split(' ')[1]);
+						lock (asked)
+							asked.Add(url.AbsoluteUri);
+						while (request.ReadLine().Length > 0) { }
+						byte[] body = Encoding.UTF8.GetBytes("<?xml version=\"1.0\"?><rss version=\"2.0\"><channel><title>Loopback News</title><link>" + url + "</link><item><title>"
+							+ url.Host + "</title><link>" + url + "#1</link><pubDate>" + DateTime.UtcNow.ToString("r") + "</pubDate></item></channel></rss>");
+						byte[] head = Encoding.ASCII.GetBytes("HTTP/1.0 200 OK\r\nContent-Type: text/xml\r\nContent-Length: " + body.Length + "\r\nConnection: close\r\n\r\n");
+						client.GetStream().Write(head, 0, head.Length);
+						client.GetStream().Write(body, 0, body.Length);
+					}
+			});
+			server.IsBackground = true;
+			server.Start();
+			return asked;
+		}
+
+		[Fact]
+		public void TheNewsPageSubscribesTheChosenFeeds()
+		{
+			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			{
+				sqlServer.Run(delegate(string server)
+				{
+					string folder = FillFolder("notes.txt");
+					StartProgram(delegate(MetaDataExplorerMain main)
+					{
+						List<string> asked = ServeFeeds();
+						// Clear Data, so that Add Content starts anew at its first page, where the
+						// advanced scan leads through the news page.
+						((MenuItem)Field(main, "menuItemClearData")).PerformClick();
+						AddContent(main, delegate(Form wizard, string page)
+						{
+							if (page == "tabPageWelcome")
+								((RadioButton)wizard.Controls.Find("radioButtonAdvancedScan", true)[0]).Checked = true;
+							else if (page == "tabPageDisk")
+								TickFolder(wizard, folder);
+							else if (page == "tabPageGroups")
+								foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
+									((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
+						}, "Continue?");
+						WebRequest.DefaultWebProxy = null;
+						lock (asked)
+							Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
+						Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
 					});
 				});
 			}
