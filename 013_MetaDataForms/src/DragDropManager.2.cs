@@ -102,6 +102,7 @@ namespace MetaDataForms
                         // Folder case does nothing further.
                         break;
                     case MetaDataFolderType.UnsortedFolder:
+                    case MetaDataFolderType.MDSpecial_Workspace:
                         // ResultType is a plain integer code. The same code groups appear in every
                         // folder-type branch below.
                         switch (gItem.ResultType)

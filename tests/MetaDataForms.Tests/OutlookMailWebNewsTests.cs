@@ -325,6 +325,126 @@ namespace MetaDataForms.Tests
 			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
 		}
 	
+		// Job 13: the toolbar's desktop search starts the stand-in, which isn't running, once the
+		// user says OK; searches page by page; filters by type and by text; a double-click opens
+		// the current result (an executable here, which the shell runs); the selected results
+		// dropped on Workspace are filed in its index.
+		[Fact]
+		public void DesktopSearchPaneFindsFiltersOpensAndFilesResults()
+		{
+			Start(DesktopSearch);
+		}
+
+		/// <summary>Runs the desktop search stand-in over folder on port, as the README says: it writes the registry values the program reads.</summary>
+		private static void StartDesktopSearch(string folder, int port)
+		{
+			ProcessStartInfo server = new ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GoogleDesktop.exe"), "\"" + folder + "\" " + port);
+			server.UseShellExecute = false;
+			server.RedirectStandardOutput = true;
+			Process.Start(server).StandardOutput.ReadLine();
+		}
+
+		private static void DesktopSearch(MetaDataExplorerMain main)
+		{
+			string folder = NewFolder("desktop");
+			File.WriteAllText(Path.Combine(folder, "budget.txt"), "The acme budget.");
+			File.WriteAllText(Path.Combine(folder, "minutes.doc"), "The budget was approved.");
+			string open = Browser(folder, "open-budget");
+			TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+			free.Start();
+			int port = ((IPEndPoint)free.LocalEndpoint).Port;
+			free.Stop();
+			StartDesktopSearch(folder, port);
+			StopDesktopSearch();
+			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("GOOGLE RESULT CHUNK SIZE", 2);
+			GoogleSearchLibraries.GoogleSearchResultDataGrid grid = (GoogleSearchLibraries.GoogleSearchResultDataGrid)Member(main, "dataGridGoogle");
+			Label label = (Label)Member(main, "labelHold");
+			List<string> labels = new List<string>();
+			try
+			{
+				Assert.Equal(new string[] {"MessageBoxForm: Google Desktop Not Running: Google Desktop does not appear to be running.  Jalrolio will try and start it before proceeding."}, Answering(delegate()
+				{
+					typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
+						.Invoke(main, new object[] {Member(main, "tbTreeView"), new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbGoogle"))});
+				}, delegate(Form form)
+				{
+					form.DialogResult = DialogResult.OK;
+					return true;
+				}));
+				// The program started the server over the user's documents; the test's folder is searched instead.
+				for (int wait = 0; wait < 100 && Process.GetProcessesByName("GoogleDesktop").Length == 0; wait++)
+					Thread.Sleep(100);
+				Thread.Sleep(1000);
+				StopDesktopSearch();
+				StartDesktopSearch(folder, port);
+				((TextBox)Member(main, "textBoxGoogle")).Text = "budget";
+				typeof(MetaDataExplorerMain).GetMethod("buttonGoogleSearch_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(main, new object[] {main, EventArgs.Empty});
+				for (DateTime end = DateTime.Now.AddSeconds(30); Member(main, "googleThread") != null && DateTime.Now < end; )
+					Application.DoEvents();
+				Application.DoEvents();
+				labels.Add(label.Text);
+				ComboBox types = (ComboBox)Member(main, "comboBoxGoogleTypes");
+				types.SelectedIndex = 5;
+				labels.Add(label.Text);
+				types.SelectedIndex = 4;
+				labels.Add(label.Text);
+				((TextBox)Member(main, "textBoxGoogleFilter")).Text = "open";
+				labels.Add(label.Text);
+				grid.CurrentRowIndex = 0;
+				typeof(GoogleSearchLibraries.GoogleSearchResultDataGrid).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {EventArgs.Empty});
+				((TextBox)Member(main, "textBoxGoogleFilter")).Text = "";
+			}
+			finally
+			{
+				StopDesktopSearch();
+			}
+			Assert.Equal(new string[] {"Results from Google Desktop Search - 3 items", "Results from Google Desktop Search - 0 items", "Results from Google Desktop Search - 3 items", "Results from Google Desktop Search - 1 items"}, labels);
+			Assert.Equal(new string[] {open}, Ran(folder, 1));
+			foreach (System.Data.DataRow row in ((System.Data.DataTable)grid.DataSource).Rows)
+				Assert.InRange((int)row["ResultIcon"], 0, grid.GridImageList.Images.Count - 1);
+
+			TreeView tree = StartJobTests.Tree(main);
+			TreeNode workspace = null;
+			foreach (TreeNode node in tree.Nodes[0].Nodes)
+				if (node.Text == "Workspace")
+					workspace = node;
+			MethodInfo mouse = typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance);
+			System.Drawing.Rectangle cell = grid.GetCellBounds(1, 1);
+			mouse.Invoke(grid, new object[] {new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)});
+			typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)});
+			DataObject data = new DataObject();
+			GoogleSelectedClipboardCollection selection = new GoogleSelectedClipboardCollection();
+			selection.SelectedRows = (GoogleSearchLibraries.GoogleResults.GoogleResultRow[])new ArrayList(grid.GetSelectedRows()).ToArray(typeof(GoogleSearchLibraries.GoogleResults.GoogleResultRow));
+			data.SetData(selection.GetType(), selection);
+			System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(workspace.Bounds.X + 2, workspace.Bounds.Y + 2));
+			Answering(delegate()
+			{
+				typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
+					.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
+			});
+			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
+			List<string> filed = new List<string>();
+			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetSubFolderByName(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, "Workspace").IndexId))
+				filed.Add(item.ItemName);
+			filed.Sort();
+			List<string> selected = new List<string>();
+			foreach (GoogleSearchLibraries.GoogleResults.GoogleResultRow row in selection.SelectedRows)
+				selected.Add(row.ResultTitle);
+			selected.Sort();
+			Assert.Single(selected);
+			Assert.Equal(selected, filed);
+		}
+
+		/// <summary>Ends the desktop search servers of this start: those that run with its registry.</summary>
+		private static void StopDesktopSearch()
+		{
+			foreach (Process server in Process.GetProcessesByName("GoogleDesktop"))
+				if (File.ReadAllText("/proc/" + server.Id + "/environ").Contains(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH")))
+					server.Kill();
+			for (int wait = 0; wait < 100 && Process.GetProcessesByName("GoogleDesktop").Length > 0; wait++)
+				Thread.Sleep(100);
+		}
+
 		// Job 14: Receive News checks the subscribed sites on a thread of its own and files a
 		// loopback feed's items (read through a file URL) under its folder in News Sites.
 		[Fact]
