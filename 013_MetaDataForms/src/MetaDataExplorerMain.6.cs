@@ -40,6 +40,10 @@ namespace MetaDataForms
                     case MetaDataFolderType.SentContacts:
                     case MetaDataFolderType.UnsortedContacts:
                     case MetaDataFolderType.DisplayedContacts:
+                    case MetaDataFolderType.MDAttr_Grouping:
+                    case MetaDataFolderType.MDAttr_Grouping_Directory:
+                    case MetaDataFolderType.MDAttr_Project:
+                    case MetaDataFolderType.MDAttr_Project_Directory:
                         {
                             ArrayList childEmails = new ArrayList();
                             ArrayList childVEmailAttr = new ArrayList();
@@ -63,6 +67,7 @@ namespace MetaDataForms
                                     // their text alone, with no "@" test.
                                     case MetaDataFolderType.WebMail:
                                     case MetaDataFolderType.Proposal:
+                                    case MetaDataFolderType.MDAttr_EmailAddress:
                                         {
                                             childEmails.Add(childNode.Text);
                                             break;
@@ -79,11 +84,13 @@ namespace MetaDataForms
                                     case MetaDataFolderType.Grouping:
                                     case MetaDataFolderType.Faq:
                                     case MetaDataFolderType.Application:
+                                    case MetaDataFolderType.MDAttr_Company:
+                                    case MetaDataFolderType.MDAttr_Person:
                                         {
-                                            // A child's VEmail attributes take the place of its
+                                            // A child's EmailAddress attributes take the place of its
                                             // text. The text is used only when the child has none
                                             // and contains "@" after its first character.
-                                            ArrayList vEmailAttrs = db.GetSubAttrsByType(childNode.indexId, MetaDataAttr.AttrTypes.VEmail, AttrIndexRelevance.Displayed);
+                                            ArrayList vEmailAttrs = db.GetSubAttrsByType(childNode.indexId, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.High);
                                             if (vEmailAttrs.Count > 0)
                                             {
                                                 for (int x = 0; x < vEmailAttrs.Count; x++)
@@ -106,7 +113,7 @@ namespace MetaDataForms
                                 }
                             }
 
-                            // The "continue?" prompt depends only on VEmail attributes. Children
+                            // The "continue?" prompt depends only on EmailAddress attributes. Children
                             // found by text alone still show it, but they are kept in the list if
                             // the user says yes.
                             if (childVEmailAttr.Count > 0)
@@ -195,15 +202,20 @@ namespace MetaDataForms
                     case MetaDataFolderType.Proposal:
                     case MetaDataFolderType.Faq:
                     case MetaDataFolderType.Keyword:
+                    case MetaDataFolderType.MDAttr_Company:
+                    case MetaDataFolderType.MDAttr_Company_Directory:
+                    case MetaDataFolderType.MDAttr_Person:
+                    case MetaDataFolderType.MDAttr_Person_Directory:
+                    case MetaDataFolderType.MDAttr_EmailAddress:
                         {
                             subject = "";
                             body = "";
                             htmlBody = "";
                             attachmentFilename = null;
 
-                            // For these node types the node's own VEmail attributes are the
+                            // For these node types the node's own EmailAddress attributes are the
                             // address source, and children are not scanned.
-                            ArrayList vEmailAttr = db.GetSubAttrsByType(node.indexId, MetaDataAttr.AttrTypes.VEmail, AttrIndexRelevance.Displayed);
+                            ArrayList vEmailAttr = db.GetSubAttrsByType(node.indexId, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.High);
 
                             int count = vEmailAttr.Count;
                             // One stored address goes straight into TO, with no picker.
@@ -369,7 +381,7 @@ namespace MetaDataForms
 
                 // ItemType strings pick the address source: groupings and projects scan their
                 // sub-folders, while companies, people and e-mail address items use their own
-                // VEmail attributes. Any other type returns without sending.
+                // EmailAddress attributes. Any other type returns without sending.
                 string itemType = listViewItem.ItemType;
                 switch (itemType)
                 {
@@ -396,7 +408,7 @@ namespace MetaDataForms
                             {
                                 // This loop follows the same rules as the tree overload. WebMail
                                 // and Proposal folders count by name, and the other listed types
-                                // give their VEmail attributes, or their name if it has an "@"
+                                // give their EmailAddress attributes, or their name if it has an "@"
                                 // after its first character.
                                 MetaDataFolder mFolder = (MetaDataFolder)subFolders[i];
 
@@ -421,7 +433,7 @@ namespace MetaDataForms
                                     case MetaDataFolderType.Faq:
                                     case MetaDataFolderType.Application:
                                         {
-                                            ArrayList vEmailAttrs = db.GetSubAttrsByType(mFolder.IndexId, MetaDataAttr.AttrTypes.VEmail, AttrIndexRelevance.Displayed);
+                                            ArrayList vEmailAttrs = db.GetSubAttrsByType(mFolder.IndexId, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.High);
                                             if (vEmailAttrs.Count > 0)
                                             {
                                                 for (int x = 0; x < vEmailAttrs.Count; x++)
@@ -441,7 +453,7 @@ namespace MetaDataForms
                                 }
                             }
 
-                            // The prompt depends only on VEmail attributes, as in the tree
+                            // The prompt depends only on EmailAddress attributes, as in the tree
                             // overload.
                             if (childVEmailAttr.Count > 0)
                             {
@@ -528,7 +540,7 @@ namespace MetaDataForms
 
                             // The address lookup is keyed by UniqueApplicationId, while the
                             // grouping branch keys sub-folders by UniqueId.
-                            ArrayList vEmailAttr = db.GetSubAttrsByType(listViewItem.UniqueApplicationId, MetaDataAttr.AttrTypes.VEmail, AttrIndexRelevance.Displayed);
+                            ArrayList vEmailAttr = db.GetSubAttrsByType(listViewItem.UniqueApplicationId, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.High);
 
                             int count = vEmailAttr.Count;
                             if (count == 1)

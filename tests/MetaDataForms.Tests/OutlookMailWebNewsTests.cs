@@ -224,6 +224,61 @@ namespace MetaDataForms.Tests
 			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
 		}
 
+		// Job 11: Tools > Send Email on a company, made with File > New > Folder and known by two
+		// addresses from the mail that was filed with it (as the Outlook scan files a sender's
+		// company and address): both are offered in Select Email, ticked; the one left ticked goes
+		// into a new Outlook mail.
+		[Fact]
+		public void SendEmailToACompanyOffersItsAddressesAndMailsTheChosenOne()
+		{
+			Start(SendEmailToCompany);
+		}
+
+		private static void SendEmailToCompany(MetaDataExplorerMain main)
+		{
+			InstallOutlook();
+			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form)
+			{
+				((TextBox)form.Controls.Find("textBoxName", true)[0]).Text = "Acme";
+				((ComboBox)form.Controls.Find("comboBoxType", true)[0]).SelectedIndex = 0;
+				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+				return true;
+			});
+			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
+			MetaDataServices.MetaDataManager manager = new MetaDataServices.MetaDataManager(db, MetaDataServices.MetaDataRuleServer.GetRuleServer(), 0);
+			MetaDataServices.MetaDataAttr company = manager.CreateAttr("Acme", MetaDataServices.MetaDataAttr.AttrTypes.Company, MetaDataServices.AttrIndexRelevance.High);
+			foreach (string address in new string[] {"info@acme.example", "sales@acme.example"})
+			{
+				MetaDataServices.MetaDataItem mail = new MetaDataServices.MetaDataItem(Guid.NewGuid().ToString(), "mail:" + address, "From " + address, 0, DateTime.Now, "MAIL", null);
+				db.InsertObject(mail);
+				manager.AttachItemToIndex(db.GetIndexFromAttrs(new MetaDataServices.MetaDataAttr[] {company, manager.CreateAttr(address, MetaDataServices.MetaDataAttr.AttrTypes.EmailAddress, MetaDataServices.AttrIndexRelevance.Normal)}, true), mail);
+			}
+			TreeView tree = StartJobTests.Tree(main);
+			TreeNode companies = null;
+			foreach (TreeNode node in tree.Nodes[0].Nodes)
+				if (node.Text == "Companies")
+					companies = node;
+			companies.Expand();
+			Assert.Equal(new string[] {"Acme"}, StartJobTests.Names(companies.Nodes));
+			tree.SelectedNode = companies.Nodes[0];
+			List<string> windows = Answering(delegate() { Click(main, "menuItemSendMail"); }, delegate(Form form)
+			{
+				if (!(form is SelectEmail))
+					return false;
+				CheckedListBox list = (CheckedListBox)form.Controls.Find("checkedListBoxEmail", true)[0];
+				list.SetItemChecked(list.Items.IndexOf("info@acme.example"), false);
+				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+				return true;
+			});
+			Assert.Equal(2, windows.Count);
+			Assert.StartsWith("SelectEmail: ", windows[0]);
+			Assert.StartsWith("Form: ", windows[1]);
+			string[] drafts = Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Drafts"), "*.item");
+			Assert.Single(drafts);
+			Assert.Contains("sales@acme.example", File.ReadAllText(drafts[0]));
+			Assert.DoesNotContain("info@acme.example", File.ReadAllText(drafts[0]));
+		}
+
 		/// <summary>An SMTP server for one mail: returns what the client said.</summary>
 		private static string Receive(TcpListener listener)
 		{
