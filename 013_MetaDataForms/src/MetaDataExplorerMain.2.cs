@@ -796,9 +796,10 @@ namespace MetaDataForms
 						//Send Mail directly through mail server
 						// mapi is not standard on all platforms. (Terminal Server)
 						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", exxx);
-						// SMTP is the last fallback. No server is set here, so SmtpMail uses its
-						// own default.
+						// SMTP is the last fallback, to the server that Main set from the settings.
 						System.Web.Mail.MailMessage msg = new System.Web.Mail.MailMessage();
+						msg.From = ConfigurationSettings.AppSettings["MailFrom"];
+						msg.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = ConfigurationSettings.AppSettings["SmtpServerPort"];
 						msg.Subject = subject;
 						msg.To = toAddress;
 						msg.Body = messageToSend;

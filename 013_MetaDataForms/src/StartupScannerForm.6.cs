@@ -375,6 +375,8 @@ namespace MetaDataForms
                         ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", ex);
                         //fall back to System.Web.Mail
                         MailMessage emailMessage = new MailMessage();
+                        emailMessage.From = System.Configuration.ConfigurationSettings.AppSettings["MailFrom"];
+                        emailMessage.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = System.Configuration.ConfigurationSettings.AppSettings["SmtpServerPort"];
                         emailMessage.Subject = strSubject;
                         emailMessage.To = strTo;
                         emailMessage.Body = strBody;
@@ -383,9 +385,8 @@ namespace MetaDataForms
                             MailAttachment attachment = new MailAttachment(strAttachFiles);
                             emailMessage.Attachments.Add(attachment);
                         }
-                        // The fallback message sets no From address and no server, so it relies on
-                        // the SmtpMail defaults. If it throws, the outer catch reports the failure
-                        // and the wait cursor is not reset.
+                        // If it throws, the outer catch reports the failure and the wait cursor is
+                        // not reset.
                         SmtpMail.Send(emailMessage);
                     }
                 }
