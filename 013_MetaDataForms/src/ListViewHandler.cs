@@ -1335,6 +1335,7 @@ namespace MetaDataForms
 							cItem.UniqueApplicationId = item.UniqueApplicationId;
 						}
 						cItem.UniqueId = item.UniqueId;
+						cItem.Text = item.Text;
 						selectedItems[i] = cItem;
 					}
 					ListViewClipboardCollection cCollection = new ListViewClipboardCollection();
@@ -1342,7 +1343,8 @@ namespace MetaDataForms
 					// The source folder is stored as a window handle and is only valid while the
 					// same tree view and the same node still exist.
 					cCollection.NodeHandle = currentNode.Handle;
-                    Clipboard.SetDataObject(cCollection);
+                    // in a DataObject under its type's name, as Mono stores no bare struct
+                    Clipboard.SetDataObject(new DataObject(typeof(ListViewClipboardCollection).FullName, cCollection));
 				}
 			}
 			catch(Exception err)
@@ -1396,9 +1398,7 @@ namespace MetaDataForms
 										break;
 									}
 									ExplorerNode selectedNode = (ExplorerNode)tNode;
-									// Items are always pasted into currentNode. The
-									// destinationNode argument does not change the target.
-									dropManager.DragDropListViewItem(currentNode, selectedNode, objMetaData);
+									dropManager.DragDropListViewItem(destinationNode, selectedNode, objMetaData);
 									break;
 								case "MetaDataForms.FileListViewItem":
 									FileListViewItem objFile = new FileListViewItem(item.Text, item.UniqueId, item.UniqueApplicationId);
@@ -1418,7 +1418,7 @@ namespace MetaDataForms
 										break;
 									}
 									ExplorerNode selectedNode2 = (ExplorerNode)tNode2;
-									dropManager.DragDropListViewItem(currentNode, selectedNode2, objFile);
+									dropManager.DragDropListViewItem(destinationNode, selectedNode2, objFile);
 									break;
 								case "MetaDataForms.OutlookListViewItem":
 									OutlookListViewItem objOutlook = new OutlookListViewItem(item.Text, item.UniqueId, item.UniqueApplicationId, item.StoreId);
@@ -1438,7 +1438,7 @@ namespace MetaDataForms
 										break;
 									}
 									ExplorerNode selectedNode3 = (ExplorerNode)tNode3;
-									dropManager.DragDropListViewItem(currentNode, selectedNode3, objOutlook);
+									dropManager.DragDropListViewItem(destinationNode, selectedNode3, objOutlook);
 									break;
 								case "MetaDataForms.SimpleMapiListViewItem":
 									SimpleMapiListViewItem objSimple = new SimpleMapiListViewItem(item.Text, item.UniqueId, item.UniqueApplicationId);
@@ -1458,7 +1458,7 @@ namespace MetaDataForms
 										break;
 									}
 									ExplorerNode selectedNode4 = (ExplorerNode)tNode4;
-									dropManager.DragDropListViewItem(currentNode, selectedNode4, objSimple);
+									dropManager.DragDropListViewItem(destinationNode, selectedNode4, objSimple);
 									break;
 							}
 						}

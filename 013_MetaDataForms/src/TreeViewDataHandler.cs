@@ -2326,7 +2326,7 @@ namespace MetaDataForms
                 // back with TreeNode.FromHandle, so it works only while this node still exists in
                 // this tree and process.
                 clipBoardItem.nodeHandle = eNode.Handle;
-                Clipboard.SetDataObject(clipBoardItem);
+                Clipboard.SetDataObject(new System.Windows.Forms.DataObject(typeof(TreeViewClipboardItem).FullName, clipBoardItem));
             }
             catch (Exception ex)             {
                 ExceptionHandler.HandleMethodException("Error copying tree node to clipboard"

@@ -266,6 +266,59 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
+		public void OrganizeSelectAllCopyPasteDeleteWorkspaceAndRename()
+		{
+			Run(OrganizeSelectAllCopyPasteDeleteWorkspaceAndRenameJob);
+		}
+
+		static void Yes(Form box)
+		{
+			foreach (Control button in box.Controls)
+				if (button is Button && button.Text.Replace("&", "") == "Yes")
+					((Button)button).PerformClick();
+		}
+
+		static void Pick(ListView list, string name)
+		{
+			list.Focus();
+			foreach (ListViewItem item in list.Items)
+				item.Selected = item.Text == name;
+		}
+
+		static void OrganizeSelectAllCopyPasteDeleteWorkspaceAndRenameJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				ListView list = List(main);
+				Select(main, @"Jalrolio\Calendar\Today");
+				list.Focus();
+				Click(main, "menuItemSelectAll");
+				Assert.Equal(3, list.SelectedItems.Count);
+				Pick(list, "budget.txt");
+				Click(main, "menuItemCopy");
+				Select(main, @"Jalrolio\Groupings\Family");
+				list.Focus();
+				Click(main, "menuItemPaste");
+				Assert.Equal(new string[] {"budget.txt"}, Items(main));
+				Pick(list, "budget.txt");
+				Answering("MessageBoxForm", Yes, delegate() { Click(main, "menuItemDelete"); });
+				Assert.Empty(Items(main));
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "notes.doc");
+				Toolbar(main, "tbWorkspace");
+				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				Assert.Equal(new string[] {"notes.doc"}, Items(main));
+				Click(main, "menuItemContextGoToToday");
+				Click(main, "menuItemContextGoToFav");
+				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				Call(main, "treeViewMain_AfterLabelEdit", StartJobTests.Tree(main), new NodeLabelEditEventArgs(Node(main, @"Jalrolio\Groupings\Family"), "Kin"));
+				Click(main, "menuItemRefreshAll");
+				Assert.Contains("Kin", StartJobTests.Names(Node(main, @"Jalrolio\Groupings").Nodes));
+			});
+		}
+
+		[Fact]
 		public void ViewFoldersHideAndShowKeptForTheNextStart()
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
