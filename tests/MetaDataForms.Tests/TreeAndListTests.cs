@@ -319,6 +319,43 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
+		public void DragListItemsOntoAFolder()
+		{
+			Run(DragListItemsOntoAFolderJob);
+		}
+
+		/// <summary>Drops data on a tree folder as the tree's drop event hands it on.</summary>
+		static void Drop(Form main, TreeNode target, DataObject data)
+		{
+			TreeView tree = StartJobTests.Tree(main);
+			System.Drawing.Point at = tree.PointToScreen(target.Bounds.Location);
+			Call(main, "treeViewMain_DragDrop", tree, new DragEventArgs(data, 0, at.X + 2, at.Y + 2, DragDropEffects.All, DragDropEffects.Copy));
+			Application.DoEvents();
+		}
+
+		static void DragListItemsOntoAFolderJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				ListView list = List(main);
+				// the target is in sight before the drag starts
+				TreeNode family = Node(main, @"Jalrolio\Groupings\Family");
+				Select(main, @"Jalrolio\Projects");
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "dear.txt");
+				ListViewSelectedClipboardCollection dragged = new ListViewSelectedClipboardCollection();
+				dragged.ListViewItems = list.SelectedItems;
+				dragged.CurrentTreeNode = (ExplorerNode)StartJobTests.Tree(main).SelectedNode;
+				DataObject data = new DataObject();
+				data.SetData(typeof(ListViewSelectedClipboardCollection), dragged);
+				Drop(main, family, data);
+				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+			});
+		}
+
+		[Fact]
 		public void ViewFoldersHideAndShowKeptForTheNextStart()
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
