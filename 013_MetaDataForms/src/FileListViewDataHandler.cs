@@ -403,7 +403,7 @@ namespace MetaDataForms
 
                 // Refresh has already called BeginUpdate, so this pair nests inside it.
                 this.lView.BeginUpdate();
-                foreach (ListViewItem item in lView.Items)
+                foreach (ListViewItem item in new ArrayList(lView.Items))
                     item.Remove();
 
                 //now I have to do it :)

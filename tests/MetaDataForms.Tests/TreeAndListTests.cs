@@ -179,6 +179,17 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 				Select(main, folder);
 				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
+				Click(main, "menuItemShowAll");
+				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
+				Call(main, "listViewMain_ColumnClick", List(main), new ColumnClickEventArgs(0));
+				List<string> first = Order(main);
+				Call(main, "listViewMain_ColumnClick", List(main), new ColumnClickEventArgs(0));
+				first.Reverse();
+				Assert.Equal(first, Order(main));
+				Click(main, "menuItemLarge");
+				Assert.Equal(View.LargeIcon, List(main).View);
+				Click(main, "menuItemDetails");
+				Assert.Equal(View.Details, List(main).View);
 			});
 		}
 
@@ -353,6 +364,14 @@ namespace MetaDataForms.Tests
 				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 			});
+		}
+
+		static List<string> Order(Form main)
+		{
+			List<string> names = new List<string>();
+			foreach (ListViewItem item in List(main).Items)
+				names.Add(item.Text);
+			return names;
 		}
 
 		[Fact]
