@@ -419,6 +419,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.NoteDefaultFolder:
 					case MetaDataFolderType.JournalFolder:
 					case MetaDataFolderType.JournalDefaultFolder:
+					// the folders that the Outlook scan (009) files its items under
+					case MetaDataFolderType.Outlook: case MetaDataFolderType.MailInbox: case MetaDataFolderType.MailFolder: case MetaDataFolderType.Task: case MetaDataFolderType.Journal: case MetaDataFolderType.OutlookItem:
+					case MetaDataFolderType.Calendar: case MetaDataFolderType.CalendarYear: case MetaDataFolderType.CalendarMonth: case MetaDataFolderType.CalendarDay:
 					{
 						// Every non-file handler forces the Details view. The file branch leaves
 						// the view as the user last set it.

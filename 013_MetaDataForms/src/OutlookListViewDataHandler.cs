@@ -415,7 +415,7 @@ namespace MetaDataForms
 				listBoxArray.Clear();
 
 				//Clear any existing items
-				foreach(ListViewItem item in lView.Items)
+				foreach(ListViewItem item in new ArrayList(lView.Items))
 				{
 					item.Remove();
 				}

@@ -375,6 +375,37 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
+		public void BrowseScannedOutlookFolders()
+		{
+			Run(BrowseScannedOutlookFoldersJob);
+		}
+
+		static void BrowseScannedOutlookFoldersJob(string server)
+		{
+			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
+			typeof(Microsoft.Office.Interop.Outlook.ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
+			Microsoft.Office.Interop.Outlook.ContactItemClass contact = (Microsoft.Office.Interop.Outlook.ContactItemClass)new Microsoft.Office.Interop.Outlook.ApplicationClass().CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olContactItem);
+			contact.FullName = "Ann Lee";
+			contact.Save();
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				AddContentTests.AddContent(main, delegate(Form wizard, string page)
+				{
+					if (page == "tabPageOutlook")
+						foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+							store.Expand();
+				});
+				Select(main, @"Jalrolio\Outlook Items\Contacts");
+				Assert.Equal(new string[] {"Lee, Ann"}, Items(main));
+				// the scan's calendar folder opens in the Outlook view, in Details
+				Click(main, "menuItemLarge");
+				Select(main, @"Jalrolio\Outlook Items\Outlook Calendar");
+				Assert.Equal(View.Details, List(main).View);
+				Assert.Equal(new string[] {"Lee, Ann"}, Items(main));
+			});
+		}
+
+		[Fact]
 		public void ViewFoldersHideAndShowKeptForTheNextStart()
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
