@@ -448,6 +448,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.SimpleMapiMessageFolder:
 					case MetaDataFolderType.SimpleMapiLogFolder:
 					case MetaDataFolderType.SimpleMapiAddressbookFolder:
+					// the folders that the MAPI scan (012) files its messages under
+					case MetaDataFolderType.MetaDataNamedFolder: case MetaDataFolderType.MetaDataMapiInbox: case MetaDataFolderType.MetaDataMapiContact:
+					case MetaDataFolderType.MetaDataMapiCalendar: case MetaDataFolderType.MetaDataMapiYear: case MetaDataFolderType.MetaDataMapiMonth: case MetaDataFolderType.MetaDataMapiDay:
 					{
 						listViewMain.View = System.Windows.Forms.View.Details;
 						if(!viewType.Equals(typeof(SimpleMapiListViewHandler)))

@@ -159,7 +159,7 @@ namespace MetaDataForms
                 //if the type of node to be displayed is a mapi calendar,
                 //then we only want to display certain fields for the mapi
                 //calendar items
-                if (node.nodeType == MetaDataFolderType.MapiCalendarFolder)
+                if (node.nodeType == MetaDataFolderType.MetaDataMapiCalendar)
                 {
                     this.AddMapiCalendarColumns();
                 }
@@ -187,7 +187,7 @@ namespace MetaDataForms
                 listBoxArray.Clear();
 
                 //clear the list box
-                foreach (ListViewItem item in this.lView.Items)
+                foreach (ListViewItem item in new ArrayList(this.lView.Items))
                 {
                     // Rows are removed one by one rather than by clearing the collection.
                     item.Remove();

@@ -406,6 +406,49 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
+		public void BrowseScannedMapiMessages()
+		{
+			Run(BrowseScannedMapiMessagesJob);
+		}
+
+		static void BrowseScannedMapiMessagesJob(string server)
+		{
+			string mail = Path.Combine(Path.GetTempPath(), "mapi-mail-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(mail);
+			File.WriteAllText(Path.Combine(mail, "m1.eml"), "From: Ann Lee <ann@example.org>\nTo: me@example.org\nSubject: Budget review\nDate: Mon, 7 Dec 2026 10:00:00 +0000\n\nNumbers.\n");
+			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mail);
+			try
+			{
+				string status = null;
+				StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+				{
+					// the hidden MAPI Scanner: Scan, wait until it has finished, Close
+					Answering("MapiScannerForm", delegate(Form scanner)
+					{
+						Button scan = (Button)Field(scanner, "buttonScan");
+						scan.PerformClick();
+						DateTime deadline = DateTime.Now.AddMinutes(1);
+						while (!scan.Enabled && DateTime.Now < deadline)
+							Application.DoEvents();
+						status = ((Label)Field(scanner, "labelStatus")).Text;
+						scanner.Close();
+					}, delegate() { Click(main, "menuItemMapiScanner"); });
+					Assert.Equal("Finished: 1 messages scanned.", status);
+					// the scan files under the mail client's name, a root beside Jalrolio
+					string client = StartJobTests.Names(StartJobTests.Tree(main).Nodes).Find(delegate(string root) { return root != "Jalrolio"; });
+					Click(main, "menuItemLarge");
+					Select(main, client + @"\" + client + " Inbox");
+					Assert.Equal(View.Details, List(main).View);
+					Assert.Equal(new string[] {"Budget review"}, Items(main));
+				});
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
+			}
+		}
+
+		[Fact]
 		public void ViewFoldersHideAndShowKeptForTheNextStart()
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
