@@ -238,8 +238,7 @@ namespace MetaDataForms
 				
 
 				listBoxArray.Clear();
-				// This removes rows while enumerating lView.Items.
-				foreach(System.Windows.Forms.ListViewItem lvItem in lView.Items)
+				foreach(System.Windows.Forms.ListViewItem lvItem in new ArrayList(lView.Items))
 				{
 					lvItem.Remove();
 				}
@@ -251,19 +250,19 @@ namespace MetaDataForms
 
 					switch(node.nodeType)
 					{
-						case MetaDataFolderType.ACTDirectory:
+						case MetaDataFolderType.ACT_Directory:
 							this.AddDirectoryItemColumns();
 							break;
-						case MetaDataFolderType.ACTCompany:
+						case MetaDataFolderType.ACT_Company:
 							this.AddCompanyItemColumns();
 							break;
-						case MetaDataFolderType.ACTContact:
+						case MetaDataFolderType.ACT_Contact:
 							this.AddContactItemColumns();
 							break;						
-						case MetaDataFolderType.ACTActivity:
+						case MetaDataFolderType.ACT_Activities:
 							this.AddActivityItemColumns();
 							break;		
-						case MetaDataFolderType.ACTNote:
+						case MetaDataFolderType.ACT_Notes:
 							this.AddNoteItemColumns();
 							break;	
 						default:

@@ -437,6 +437,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.ActCompanyFolder:
 					case MetaDataFolderType.ActHistoryFolder:
 					case MetaDataFolderType.ActTaskFolder:
+					// the folders that the ACT! scan (001) files its records under
+					case MetaDataFolderType.ACT_Directory: case MetaDataFolderType.ACT_Company: case MetaDataFolderType.ACT_Contact: case MetaDataFolderType.ACT_Notes:
+					case MetaDataFolderType.ACT_Activities: case MetaDataFolderType.ACT_Year: case MetaDataFolderType.ACT_Month: case MetaDataFolderType.ACT_Day:
 					{
 						listViewMain.View = System.Windows.Forms.View.Details;
 						if(!viewType.Equals(typeof(ActListViewDataHandler)))

@@ -449,6 +449,38 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
+		public void BrowseScannedActRecords()
+		{
+			Run(BrowseScannedActRecordsJob);
+		}
+
+		static void BrowseScannedActRecordsJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				// the hidden ACT! Scanner over the test's ACT database: Scan, wait until it has finished, Close
+				string status = null;
+				Answering("ActScannerForm", delegate(Form scanner)
+				{
+					((TextBox)Field(scanner, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+					Button scan = (Button)Field(scanner, "buttonScan");
+					scan.PerformClick();
+					DateTime deadline = DateTime.Now.AddMinutes(1);
+					while (!scan.Enabled && DateTime.Now < deadline)
+						Application.DoEvents();
+					status = ((Label)Field(scanner, "labelStatus")).Text;
+					scanner.Close();
+				}, delegate() { Click(main, "menuItemActScanner"); });
+				Assert.Equal("Finished: 3 records scanned.", status);
+				Click(main, "menuItemLarge");
+				Select(main, @"ACT! Data\Acme\Smith, John\ACT! Activities");
+				Assert.Equal(View.Details, List(main).View);
+				// John Smith's call and meeting
+				Assert.Equal(2, List(main).Items.Count);
+			});
+		}
+
+		[Fact]
 		public void ViewFoldersHideAndShowKeptForTheNextStart()
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
