@@ -419,6 +419,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.NoteDefaultFolder:
 					case MetaDataFolderType.JournalFolder:
 					case MetaDataFolderType.JournalDefaultFolder:
+					// the folders that the Outlook scan (009) files its items under
+					case MetaDataFolderType.Outlook: case MetaDataFolderType.MailInbox: case MetaDataFolderType.MailFolder: case MetaDataFolderType.Task: case MetaDataFolderType.Journal: case MetaDataFolderType.OutlookItem:
+					case MetaDataFolderType.Calendar: case MetaDataFolderType.CalendarYear: case MetaDataFolderType.CalendarMonth: case MetaDataFolderType.CalendarDay:
 					{
 						// Every non-file handler forces the Details view. The file branch leaves
 						// the view as the user last set it.
@@ -434,6 +437,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.ActCompanyFolder:
 					case MetaDataFolderType.ActHistoryFolder:
 					case MetaDataFolderType.ActTaskFolder:
+					// the folders that the ACT! scan (001) files its records under
+					case MetaDataFolderType.ACT_Directory: case MetaDataFolderType.ACT_Company: case MetaDataFolderType.ACT_Contact: case MetaDataFolderType.ACT_Notes:
+					case MetaDataFolderType.ACT_Activities: case MetaDataFolderType.ACT_Year: case MetaDataFolderType.ACT_Month: case MetaDataFolderType.ACT_Day:
 					{
 						listViewMain.View = System.Windows.Forms.View.Details;
 						if(!viewType.Equals(typeof(ActListViewDataHandler)))
@@ -445,6 +451,9 @@ namespace MetaDataForms
 					case MetaDataFolderType.SimpleMapiMessageFolder:
 					case MetaDataFolderType.SimpleMapiLogFolder:
 					case MetaDataFolderType.SimpleMapiAddressbookFolder:
+					// the folders that the MAPI scan (012) files its messages under
+					case MetaDataFolderType.MetaDataNamedFolder: case MetaDataFolderType.MetaDataMapiInbox: case MetaDataFolderType.MetaDataMapiContact:
+					case MetaDataFolderType.MetaDataMapiCalendar: case MetaDataFolderType.MetaDataMapiYear: case MetaDataFolderType.MetaDataMapiMonth: case MetaDataFolderType.MetaDataMapiDay:
 					{
 						listViewMain.View = System.Windows.Forms.View.Details;
 						if(!viewType.Equals(typeof(SimpleMapiListViewHandler)))

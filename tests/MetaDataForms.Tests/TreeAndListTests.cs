@@ -179,6 +179,17 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 				Select(main, folder);
 				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
+				Click(main, "menuItemShowAll");
+				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
+				Call(main, "listViewMain_ColumnClick", List(main), new ColumnClickEventArgs(0));
+				List<string> first = Order(main);
+				Call(main, "listViewMain_ColumnClick", List(main), new ColumnClickEventArgs(0));
+				first.Reverse();
+				Assert.Equal(first, Order(main));
+				Click(main, "menuItemLarge");
+				Assert.Equal(View.LargeIcon, List(main).View);
+				Click(main, "menuItemDetails");
+				Assert.Equal(View.Details, List(main).View);
 			});
 		}
 
@@ -262,6 +273,210 @@ namespace MetaDataForms.Tests
 				}, delegate() { Click(main, "menuItemContextTVAddNew"); });
 				Click(main, "menuItemRefreshAll");
 				Assert.Contains("Launch", StartJobTests.Names(Node(main, @"Jalrolio\Projects").Nodes));
+			});
+		}
+
+		[Fact]
+		public void OrganizeSelectAllCopyPasteDeleteWorkspaceAndRename()
+		{
+			Run(OrganizeSelectAllCopyPasteDeleteWorkspaceAndRenameJob);
+		}
+
+		static void Yes(Form box)
+		{
+			foreach (Control button in box.Controls)
+				if (button is Button && button.Text.Replace("&", "") == "Yes")
+					((Button)button).PerformClick();
+		}
+
+		static void Pick(ListView list, string name)
+		{
+			list.Focus();
+			foreach (ListViewItem item in list.Items)
+				item.Selected = item.Text == name;
+		}
+
+		static void OrganizeSelectAllCopyPasteDeleteWorkspaceAndRenameJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				ListView list = List(main);
+				Select(main, @"Jalrolio\Calendar\Today");
+				list.Focus();
+				Click(main, "menuItemSelectAll");
+				Assert.Equal(3, list.SelectedItems.Count);
+				Pick(list, "budget.txt");
+				Click(main, "menuItemCopy");
+				Select(main, @"Jalrolio\Groupings\Family");
+				list.Focus();
+				Click(main, "menuItemPaste");
+				Assert.Equal(new string[] {"budget.txt"}, Items(main));
+				Pick(list, "budget.txt");
+				Answering("MessageBoxForm", Yes, delegate() { Click(main, "menuItemDelete"); });
+				Assert.Empty(Items(main));
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "notes.doc");
+				Toolbar(main, "tbWorkspace");
+				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				Assert.Equal(new string[] {"notes.doc"}, Items(main));
+				Click(main, "menuItemContextGoToToday");
+				Click(main, "menuItemContextGoToFav");
+				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				Call(main, "treeViewMain_AfterLabelEdit", StartJobTests.Tree(main), new NodeLabelEditEventArgs(Node(main, @"Jalrolio\Groupings\Family"), "Kin"));
+				Click(main, "menuItemRefreshAll");
+				Assert.Contains("Kin", StartJobTests.Names(Node(main, @"Jalrolio\Groupings").Nodes));
+			});
+		}
+
+		[Fact]
+		public void DragListItemsOntoAFolder()
+		{
+			Run(DragListItemsOntoAFolderJob);
+		}
+
+		/// <summary>Drops data on a tree folder as the tree's drop event hands it on.</summary>
+		static void Drop(Form main, TreeNode target, DataObject data)
+		{
+			TreeView tree = StartJobTests.Tree(main);
+			System.Drawing.Point at = tree.PointToScreen(target.Bounds.Location);
+			Call(main, "treeViewMain_DragDrop", tree, new DragEventArgs(data, 0, at.X + 2, at.Y + 2, DragDropEffects.All, DragDropEffects.Copy));
+			Application.DoEvents();
+		}
+
+		static void DragListItemsOntoAFolderJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				ListView list = List(main);
+				// the target is in sight before the drag starts
+				TreeNode family = Node(main, @"Jalrolio\Groupings\Family");
+				Select(main, @"Jalrolio\Projects");
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "dear.txt");
+				ListViewSelectedClipboardCollection dragged = new ListViewSelectedClipboardCollection();
+				dragged.ListViewItems = list.SelectedItems;
+				dragged.CurrentTreeNode = (ExplorerNode)StartJobTests.Tree(main).SelectedNode;
+				DataObject data = new DataObject();
+				data.SetData(typeof(ListViewSelectedClipboardCollection), dragged);
+				Drop(main, family, data);
+				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+			});
+		}
+
+		static List<string> Order(Form main)
+		{
+			List<string> names = new List<string>();
+			foreach (ListViewItem item in List(main).Items)
+				names.Add(item.Text);
+			return names;
+		}
+
+		[Fact]
+		public void BrowseScannedOutlookFolders()
+		{
+			Run(BrowseScannedOutlookFoldersJob);
+		}
+
+		static void BrowseScannedOutlookFoldersJob(string server)
+		{
+			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
+			typeof(Microsoft.Office.Interop.Outlook.ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
+			Microsoft.Office.Interop.Outlook.ContactItemClass contact = (Microsoft.Office.Interop.Outlook.ContactItemClass)new Microsoft.Office.Interop.Outlook.ApplicationClass().CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olContactItem);
+			contact.FullName = "Ann Lee";
+			contact.Save();
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				AddContentTests.AddContent(main, delegate(Form wizard, string page)
+				{
+					if (page == "tabPageOutlook")
+						foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+							store.Expand();
+				});
+				Select(main, @"Jalrolio\Outlook Items\Contacts");
+				Assert.Equal(new string[] {"Lee, Ann"}, Items(main));
+				// the scan's calendar folder opens in the Outlook view, in Details
+				Click(main, "menuItemLarge");
+				Select(main, @"Jalrolio\Outlook Items\Outlook Calendar");
+				Assert.Equal(View.Details, List(main).View);
+				Assert.Equal(new string[] {"Lee, Ann"}, Items(main));
+			});
+		}
+
+		[Fact]
+		public void BrowseScannedMapiMessages()
+		{
+			Run(BrowseScannedMapiMessagesJob);
+		}
+
+		static void BrowseScannedMapiMessagesJob(string server)
+		{
+			string mail = Path.Combine(Path.GetTempPath(), "mapi-mail-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(mail);
+			File.WriteAllText(Path.Combine(mail, "m1.eml"), "From: Ann Lee <ann@example.org>\nTo: me@example.org\nSubject: Budget review\nDate: Mon, 7 Dec 2026 10:00:00 +0000\n\nNumbers.\n");
+			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mail);
+			try
+			{
+				string status = null;
+				StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+				{
+					// the hidden MAPI Scanner: Scan, wait until it has finished, Close
+					Answering("MapiScannerForm", delegate(Form scanner)
+					{
+						Button scan = (Button)Field(scanner, "buttonScan");
+						scan.PerformClick();
+						DateTime deadline = DateTime.Now.AddMinutes(1);
+						while (!scan.Enabled && DateTime.Now < deadline)
+							Application.DoEvents();
+						status = ((Label)Field(scanner, "labelStatus")).Text;
+						scanner.Close();
+					}, delegate() { Click(main, "menuItemMapiScanner"); });
+					Assert.Equal("Finished: 1 messages scanned.", status);
+					// the scan files under the mail client's name, a root beside Jalrolio
+					string client = StartJobTests.Names(StartJobTests.Tree(main).Nodes).Find(delegate(string root) { return root != "Jalrolio"; });
+					Click(main, "menuItemLarge");
+					Select(main, client + @"\" + client + " Inbox");
+					Assert.Equal(View.Details, List(main).View);
+					Assert.Equal(new string[] {"Budget review"}, Items(main));
+				});
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
+			}
+		}
+
+		[Fact]
+		public void BrowseScannedActRecords()
+		{
+			Run(BrowseScannedActRecordsJob);
+		}
+
+		static void BrowseScannedActRecordsJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				// the hidden ACT! Scanner over the test's ACT database: Scan, wait until it has finished, Close
+				string status = null;
+				Answering("ActScannerForm", delegate(Form scanner)
+				{
+					((TextBox)Field(scanner, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+					Button scan = (Button)Field(scanner, "buttonScan");
+					scan.PerformClick();
+					DateTime deadline = DateTime.Now.AddMinutes(1);
+					while (!scan.Enabled && DateTime.Now < deadline)
+						Application.DoEvents();
+					status = ((Label)Field(scanner, "labelStatus")).Text;
+					scanner.Close();
+				}, delegate() { Click(main, "menuItemActScanner"); });
+				Assert.Equal("Finished: 3 records scanned.", status);
+				Click(main, "menuItemLarge");
+				Select(main, @"ACT! Data\Acme\Smith, John\ACT! Activities");
+				Assert.Equal(View.Details, List(main).View);
+				// John Smith's call and meeting
+				Assert.Equal(2, List(main).Items.Count);
 			});
 		}
 
