@@ -341,6 +341,7 @@ namespace MetaDataForms.Tests
 					string folder = FillFolder("notes.txt");
 					StartProgram(delegate(MetaDataExplorerMain main)
 					{
+						IWebProxy configured = WebRequest.DefaultWebProxy;
 						List<string> asked = ServeFeeds();
 						// Clear Data, so that Add Content starts anew at its first page, where the
 						// advanced scan leads through the news page.
@@ -355,7 +356,7 @@ namespace MetaDataForms.Tests
 								foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
 									((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
 						}, "Continue?");
-						WebRequest.DefaultWebProxy = null;
+						WebRequest.DefaultWebProxy = configured;
 						lock (asked)
 							Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
 						Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
