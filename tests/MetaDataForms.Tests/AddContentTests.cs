@@ -104,7 +104,7 @@ namespace MetaDataForms.Tests
 							catch (Exception e)
 							{
 								failure = failure ?? e.ToString();
-								shown.Dispose();
+								shown.Close();
 							}
 						}));
 					}
