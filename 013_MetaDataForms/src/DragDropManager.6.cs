@@ -1589,6 +1589,7 @@ namespace MetaDataForms
 						break;
 
                     case MetaDataFolderType.NewsChannelsFolder:
+                    case MetaDataFolderType.MDFolder_News_Attributes:
 
                         switch (dragObjectType)
                         {

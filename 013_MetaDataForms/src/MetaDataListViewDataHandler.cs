@@ -1551,6 +1551,7 @@ namespace MetaDataForms
 						break;
 
 					case MetaDataFolderType.CalendarDate:
+					case MetaDataFolderType.MD_ATTR_INDEX:
 						MetaDataItem.MetaDataItemSort sortDate = new MetaDataItem.MetaDataItemSort("ItemDate", "DESC");
 						MetaDataItem.MetaDataItemSort sortName = new MetaDataItem.MetaDataItemSort("ItemName", "ASC");
 						if (includeAllItems)

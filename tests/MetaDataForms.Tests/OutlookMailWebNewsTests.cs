@@ -501,7 +501,8 @@ namespace MetaDataForms.Tests
 		}
 
 		// Job 14: Receive News checks the subscribed sites on a thread of its own and files a
-		// loopback feed's items (read through a file URL) under its folder in News Sites.
+		// loopback feed's items (read through a file URL) under its folder in News Sites; feeds
+		// dropped on News Sites are subscribed to.
 		[Fact]
 		public void ReceiveNewsFilesTheSubscribedFeed()
 		{
@@ -529,6 +530,70 @@ namespace MetaDataForms.Tests
 				items.Add(item.ItemName);
 			items.Sort();
 			Assert.Equal(new string[] {"First", "Second"}, items);
+
+			// An OPML file that lists a second feed, dropped on News Sites, subscribes to it and
+			// files its items; its folder, emptied, fetches the feed again when the list shows it
+			// with all its items.
+			string listed = Path.Combine(Path.GetDirectoryName(feed), "listed.xml");
+			File.WriteAllText(listed, File.ReadAllText(feed).Replace("news.invalid/", "news.invalid/listed/"));
+			string opml = Path.Combine(Path.GetDirectoryName(feed), "feeds.opml");
+			File.WriteAllText(opml, "<opml version=\"1.0\"><body><outline text=\"Second Feed\" xmlUrl=\"" + new Uri(listed).AbsoluteUri + "\"/></body></opml>");
+			DataObject files = new DataObject();
+			files.SetData(DataFormats.FileDrop, new string[] {opml});
+			Assert.Equal(new string[] {"StatusForm: Jalrolio Status"}, Answering(delegate() { DropOnNewsSites(main, files); }));
+			MetaDataServices.MetaDataFolder second = db.GetSubFolderByName(newsSites.FolderId, "Second Feed");
+			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(second.IndexId))
+				db.DeleteObject(new MetaDataServices.MetaDataIndexItem(second.IndexId, item.ItemId));
+			ListViewHandler list = (ListViewHandler)Member(main, "listViewHandler");
+			list.Refresh(new ExplorerNode(second.FolderName, second.FolderId, second.IndexId, second.FolderType, VirtualFolders.News), true);
+			Assert.Equal(new string[] {"First", "Second"}, ListTexts((ListView)Member(main, "listViewMain")));
+
+			// A feed link dragged from a browser (a link file's descriptor and the address) asks
+			// whether to subscribe; Yes files its items.
+			string linked = Path.Combine(Path.GetDirectoryName(feed), "link.xml");
+			File.WriteAllText(linked, File.ReadAllText(feed).Replace("Loopback News", "Link News").Replace("news.invalid/", "news.invalid/link/"));
+			DataObject link = new DataObject();
+			byte[] descriptor = new byte[512];
+			System.Text.Encoding.ASCII.GetBytes("Third.url").CopyTo(descriptor, 76);
+			link.SetData("FileGroupDescriptor", new MemoryStream(descriptor));
+			link.SetData("UniformResourceLocator", new MemoryStream(System.Text.Encoding.ASCII.GetBytes(new Uri(linked).AbsoluteUri)));
+			link.SetData(DataFormats.Text, new Uri(linked).AbsoluteUri);
+			Assert.Equal(new string[] {"MessageBoxForm: News Feed Detected: Jalrolio has determined that the link you are dragging is a News Feed.  Would you like to subscribe to Link News?"},
+				Answering(delegate() { DropOnNewsSites(main, link); }, delegate(Form form) { form.DialogResult = DialogResult.Yes; return true; }));
+			items.Clear();
+			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetSubFolderByName(newsSites.FolderId, "Link News").IndexId))
+				items.Add(item.ItemName);
+			items.Sort();
+			Assert.Equal(new string[] {"First", "Second"}, items);
+		}
+
+		private static TreeNode NewsSitesNode(TreeView tree)
+		{
+			foreach (TreeNode node in tree.Nodes[0].Nodes)
+				if (node.Text == "News Sites")
+				{
+					node.Expand();
+					return node;
+				}
+			return null;
+		}
+
+		private static void DropOnNewsSites(MetaDataExplorerMain main, DataObject data)
+		{
+			TreeView tree = StartJobTests.Tree(main);
+			TreeNode newsSites = NewsSitesNode(tree);
+			System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(newsSites.Bounds.X + 2, newsSites.Bounds.Y + 2));
+			typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
+				.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
+		}
+
+		private static string[] ListTexts(ListView list)
+		{
+			List<string> texts = new List<string>();
+			foreach (ListViewItem item in list.Items)
+				texts.Add(item.Text);
+			texts.Sort();
+			return texts.ToArray();
 		}
 	}
 }
