@@ -338,7 +338,8 @@ namespace MetaDataForms.Tests
 		}
 
 		// Job 12: the Web Search button opens the web search site of the preferences; Search the Web
-		// on a folder hands the search URL for the folder and its parent to the shell; Online
+		// on a folder hands the search URL for the folder and its parent to the shell; Add News
+		// opens the news lookup site of the preferences; Online
 		// Documentation hands on its address, which Mono's shell can't open: the error is shown.
 		// The shell starts an executable: here one that stands at the site's path, or, for the
 		// search URL, at its path below the current folder.
@@ -352,6 +353,7 @@ namespace MetaDataForms.Tests
 		{
 			string folder = NewFolder("browser");
 			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("WEB SEARCH SITE", Browser(folder, "search-site"));
+			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("RSS FEEDS LOOKUP SITE", Browser(folder, "lookup-site"));
 			string searchUrl = "www.google.com/search?hl=en&lr=&ie=UTF-8&oe=UTF-8&q=%22Workspace%22+%22Jalrolio%22";
 			Browser(folder, searchUrl);
 			string current = Environment.CurrentDirectory;
@@ -369,6 +371,8 @@ namespace MetaDataForms.Tests
 						if (node.Text == "Workspace")
 							typeof(MetaDataExplorerMain).GetField("contextMenuPos", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, node.Bounds.Location);
 					Click(main, "menuItemContextTVSearchWeb");
+					typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
+						.Invoke(main, new object[] {toolBar, new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbAddNews"))});
 					Click(main, "menuItemHelpOnline");
 				});
 			}
@@ -376,7 +380,9 @@ namespace MetaDataForms.Tests
 			{
 				Environment.CurrentDirectory = current;
 			}
-			Assert.Equal(new string[] {Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl)}, Ran(folder, 2));
+			string[] ran = Ran(folder, 3);
+			Array.Sort(ran);
+			Assert.Equal(new string[] {Path.Combine(folder, "lookup-site"), Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl)}, ran);
 			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
 		}
 	
@@ -511,6 +517,8 @@ namespace MetaDataForms.Tests
 
 		private static void ReceiveNews(MetaDataExplorerMain main)
 		{
+			// The start's own check of the subscribed sites would share the window's connection.
+			((System.Timers.Timer)Member(main, "newsTimer")).Stop();
 			string feed = Path.Combine(NewFolder("feed"), "feed.xml");
 			File.WriteAllText(feed, "<?xml version=\"1.0\"?><rss version=\"2.0\"><channel><title>Loopback News</title><link>http://news.invalid/</link>"
 				+ "<item><title>First</title><link>http://news.invalid/1</link><pubDate>Tue, 10 Jun 2003 04:00:00 GMT</pubDate></item>"
