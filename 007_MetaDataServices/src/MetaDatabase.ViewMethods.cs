@@ -716,7 +716,7 @@ namespace MetaDataServices
 
 				string sql = "SELECT F.FLDRNAME FROM VPFOLDER F, VPATTRINDEXELEMENT EE WHERE F.ATCID = EE.ATCID AND EE.ATID " +
 					" IN (SELECT  E.ATID FROM VPATTRINDEXELEMENT E , VPATTRINDEXOBJECT I WHERE E.ATCID " +
-					" = I.ATCID AND I.OBJID = '" + this.EscapeLiteral(outlookItemId) + "') AND FLDRTYPE IN (" + ((int)MetaDataFolderType.ExchangeContact).ToString() +
+					" = I.ATCID AND I.OBJID = '" + this.EscapeLiteral(outlookItemId) + "') AND FLDRTYPE IN (" + ((int)MetaDataFolderType.ContactList).ToString() +
 					") GROUP BY F.FLDRNAME" ;
 				this.gIDbCommand.CommandText = sql;
 				

@@ -905,10 +905,10 @@ namespace MetaDataForms
 
 				if (mdlvItem.ItemType == "Outlook Mail")
 				{
-					// The contacts linked to the mail item are looked up by its Outlook item ID.
+					// The contacts linked to the mail item are looked up by its item ID.
 					string[] contactsfound = new string[] {""};
 
-					contactsfound = db.GetContactByOutlookItemID(mdlvItem.FirstApplicationID);
+					contactsfound = db.GetContactByOutlookItemID(mdlvItem.UniqueId);
 
 					string selectedcontact = "";
 

@@ -362,6 +362,101 @@ namespace MetaDataForms.Tests
 			}
 		}
 
+		// Job 18, Go to Contact and Show Contacts: a mail from a contact, scanned by the hidden
+		// Outlook scanner, leads from the list to the contact's folder under Contacts: at once where
+		// it has one contact, through SelectContact where the user asks to choose.
+		[Fact]
+		public void GoToContactAndShowContactsOpenTheSendersFolder()
+		{
+			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "registry-" + Guid.NewGuid().ToString("N")));
+			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
+			try
+			{
+				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+				{
+					sqlServer.Run(delegate(string server)
+					{
+						typeof(Microsoft.Office.Interop.Outlook.ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
+						Start(GoToContact);
+					});
+				}
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", null);
+			}
+		}
+
+		private static void GoToContact(MetaDataExplorerMain main)
+		{
+			// The user files the contact under Contacts, then she writes.
+			Assert.Empty(Run(delegate() { Click(main, "menuItemNewMetaFolder"); }, "CreateGroup", delegate(Form create)
+			{
+				Field<ComboBox>(create, "comboBoxType").SelectedIndex = 1;
+				Field<TextBox>(create, "textBoxName").Text = "Lee, Ann";
+				Field<Button>(create, "buttonOK").PerformClick();
+			}));
+			Microsoft.Office.Interop.Outlook.ApplicationClass outlook = new Microsoft.Office.Interop.Outlook.ApplicationClass();
+			Microsoft.Office.Interop.Outlook.ContactItemClass contact = (Microsoft.Office.Interop.Outlook.ContactItemClass)outlook.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olContactItem);
+			contact.FirstName = "Ann";
+			contact.LastName = "Lee";
+			contact.FullName = "Ann Lee";
+			contact.Email1Address = "ann@example.org";
+			contact.Save();
+			Microsoft.Office.Interop.Outlook.MailItemClass mail = (Microsoft.Office.Interop.Outlook.MailItemClass)outlook.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem);
+			mail.Subject = "Roses";
+			mail.SenderName = "Ann Lee";
+			mail.SenderEmailAddress = "ann@example.org";
+			mail.ReceivedTime = new DateTime(2020, 3, 10);
+			mail.Save();
+			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
+			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
+			Assert.Empty(Run(delegate() { Click(main, "menuItemOutlookScanner"); }, "OutlookScannerForm", delegate(Form scanner)
+			{
+				foreach (TreeNode outlookStore in Field<TreeView>(scanner, "treeViewFolders").Nodes)
+				{
+					outlookStore.Expand();
+					foreach (TreeNode folder in outlookStore.Nodes)
+						folder.Checked = folder.Text == "Contacts" || folder.Text == "Inbox";
+				}
+				Field<Button>(scanner, "buttonScan").PerformClick();
+				Field<Thread>(scanner, "scanThread").Join();
+				scanner.Close();
+			}));
+
+			TreeView tree = StartJobTests.Tree(main);
+			ListView list = Field<ListView>(main, "listViewMain");
+			// The scanner refilled the tree: the user opens Jalrolio again and goes to the mail.
+			tree.Nodes[0].Expand();
+			Action focusMail = delegate()
+			{
+				foreach (TreeNode root in tree.Nodes)
+					if (root.Text == "Outlook Items")
+					{
+						root.Expand();
+						foreach (TreeNode folder in root.Nodes)
+							if (folder.Text == "Inbox")
+								tree.SelectedNode = folder;
+					}
+				Assert.Equal("Inbox", tree.SelectedNode.Text);
+				list.Items[ListNames(main).IndexOf("Ann Lee")].Focused = true;
+			};
+			focusMail();
+			Assert.Empty(Run(delegate() { Click(main, "menuItem5"); }, null, null));
+			Assert.Equal(@"Jalrolio\Contacts\Lee, Ann", tree.SelectedNode.FullPath);
+
+			focusMail();
+			List<string> contacts = new List<string>();
+			Assert.Empty(Run(delegate() { Click(main, "menuItemShowContact"); }, "SelectContact", delegate(Form select)
+			{
+				foreach (object name in Field<ListBox>(select, "listBoxContacts").Items)
+					contacts.Add((string)name);
+				Field<Button>(select, "buttonOK").PerformClick();
+			}));
+			Assert.Equal(new string[] {"Lee, Ann"}, contacts.ToArray());
+			Assert.Equal(@"Jalrolio\Contacts\Lee, Ann", tree.SelectedNode.FullPath);
+		}
+
 		// Job 18, Web Service: the setup keeps the address of the news service (the stand-in on
 		// this machine), and the hidden Web Service button asks it for the selected folder's name
 		// and shows the news found in WebServiceResultsForm.
