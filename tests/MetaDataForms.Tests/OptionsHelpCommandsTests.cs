@@ -368,6 +368,7 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void GoToContactAndShowContactsOpenTheSendersFolder()
 		{
+			string registry = Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), outlookStore = Environment.GetEnvironmentVariable("OUTLOOK_STORE");
 			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "registry-" + Guid.NewGuid().ToString("N")));
 			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
 			try
@@ -383,7 +384,8 @@ namespace MetaDataForms.Tests
 			}
 			finally
 			{
-				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", null);
+				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
+				Environment.SetEnvironmentVariable("OUTLOOK_STORE", outlookStore);
 			}
 		}
 
