@@ -24,12 +24,13 @@ namespace MetaDataForms.Tests
 		/// </summary>
 		internal static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
 		{
-			bool registerShown = false;
+			bool registerShown = false, ended = false;
 			string failure = null;
 			Thread user = new Thread(delegate()
 			{
 				DateTime deadline = DateTime.Now.AddMinutes(3);
-				while (true)
+				// Until Main ends: after a failed start's error message it ends with no window.
+				while (!ended)
 				{
 					Thread.Sleep(500);
 					Form[] forms = new Form[Application.OpenForms.Count];
@@ -76,6 +77,7 @@ namespace MetaDataForms.Tests
 			});
 			user.Start();
 			typeof(MetaDataExplorerMain).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+			ended = true;
 			user.Join();
 			Assert.True(failure == null, failure);
 			Assert.True(registerShown, "the licence stand-in refuses, so the register dialog shows");
