@@ -59,6 +59,7 @@ namespace MetaDataForms
 			this.treeViewMain.KeyDown += new KeyEventHandler(this.treeViewMain_KeyDown);
 			refreshTimer = new System.Timers.Timer(5000);
 			refreshTimer.Elapsed += new System.Timers.ElapsedEventHandler(refreshTimer_Elapsed);
+			refreshTimer.SynchronizingObject = this;
 			checkListenersTimer = new System.Timers.Timer(60000);
 			checkListenersTimer.Elapsed += new System.Timers.ElapsedEventHandler(checkListenersTimer_Elapsed);
 			int activeFolders = mdPref.GetPrefInt("ACTIVE VIRTUAL FOLDERS");
