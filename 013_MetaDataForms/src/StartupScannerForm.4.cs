@@ -288,6 +288,9 @@ namespace MetaDataForms
 		public void fileFinishedScanEvent(object sender, FileScanFinishedArgs e)
 		{
 			if (InvokeRequired) { BeginInvoke(new FileScanFinishedHandler(fileFinishedScanEvent), sender, e); return; }
+			// A cancelled scan's thread reports as it dies: the selection stays for the rescan.
+			if (buttonNext.Text == "Rescan")
+				return;
 			
 			try
 			{
@@ -591,6 +594,8 @@ namespace MetaDataForms
 				    && tabControlWizard.SelectedTab != tabPageConfirm)
 				{
 					tabControlWizard.SelectedTab = tabPageConfirm;
+					// the simple scan's groups, as the welcome page's case sets them
+					checkBoxPersonal.Checked = true;
 					//mode selection - only modes in this scan type are quick and slow, so set the appropiate message before showing the confirm page.
 					setModeText();
 					buttonBack.Enabled = true;
