@@ -334,7 +334,10 @@ namespace MetaDataForms.Tests
 			string ran = Path.Combine(folder, "ran");
 			for (int wait = 0; wait < 50 && (!File.Exists(ran) || File.ReadAllLines(ran).Length < count); wait++)
 				Thread.Sleep(100);
-			return File.Exists(ran) ? File.ReadAllLines(ran) : new string[0];
+			string[] lines = File.Exists(ran) ? File.ReadAllLines(ran) : new string[0];
+			// The programs started run side by side, so they write in no fixed order.
+			Array.Sort(lines, StringComparer.Ordinal);
+			return lines;
 		}
 
 		// Job 12: the Web Search button opens the web search site of the preferences; Search the Web
