@@ -123,19 +123,6 @@ namespace MetaDataForms.Tests
 			return messages;
 		}
 
-		/// <summary>
-		/// The program's start, without the news check of the start: that asks the public feed
-		/// sites that the wizard subscribes to, and a run left waiting on them holds up the next.
-		/// </summary>
-		private static void Start(Action<MetaDataExplorerMain> atMainWindow)
-		{
-			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
-			{
-				Field<System.Timers.Timer>(main, "newsTimer").Stop();
-				atMainWindow(main);
-			});
-		}
-
 		private static void Click(MetaDataExplorerMain main, string menuItem)
 		{
 			Field<MenuItem>(main, menuItem).PerformClick();
@@ -184,7 +171,7 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					Start(delegate(MetaDataExplorerMain main)
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 					{
 						bool textShown = false;
 						Run(delegate() { Click(main, "menuItemOptions"); }, "MetaDataOptions", delegate(Form options)
@@ -221,7 +208,7 @@ namespace MetaDataForms.Tests
 				});
 				sqlServer.Run(delegate(string server)
 				{
-					Start(delegate(MetaDataExplorerMain main)
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 					{
 						Assert.Equal("Jalrolio", StartJobTests.Tree(main).SelectedNode.FullPath);
 						Assert.Equal(45, Field<RssWatcher>(main, "rssWatcher").MinsBetweenChecks);
@@ -244,7 +231,7 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					Start(delegate(MetaDataExplorerMain main)
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 					{
 						List<string> messages = Run(delegate() { Click(main, "menuItemOpenHelp"); }, null, null);
 						Assert.StartsWith("Error opening help file: ", Assert.Single(messages));
@@ -292,7 +279,7 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					Start(delegate(MetaDataExplorerMain main)
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 					{
 						TreeNode workspace = Select(main, "Workspace");
 						string indexId = Field<string>(workspace, "indexId");
@@ -320,7 +307,7 @@ namespace MetaDataForms.Tests
 			{
 				sqlServer.Run(delegate(string server)
 				{
-					Start(delegate(MetaDataExplorerMain main)
+					StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 					{
 						Click(main, "menuItemServices");
 						Form services = Find("JalrolioServices");
@@ -378,7 +365,7 @@ namespace MetaDataForms.Tests
 					sqlServer.Run(delegate(string server)
 					{
 						typeof(Microsoft.Office.Interop.Outlook.ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
-						Start(GoToContact);
+						StartJobTests.StartProgram(GoToContact);
 					});
 				}
 			}
@@ -485,7 +472,7 @@ namespace MetaDataForms.Tests
 					newsService.StandardOutput.ReadLine();
 					try
 					{
-						Start(delegate(MetaDataExplorerMain main)
+						StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 						{
 							Click(main, "menuItemWebService");
 							Form setup = Find("WebServiceSetup");
