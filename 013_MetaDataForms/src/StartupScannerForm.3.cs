@@ -534,11 +534,11 @@ namespace MetaDataForms
 			try
 			{
 				//Act scan
-				this.labelPhase.Text = "Scanning Act! Database...";
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhase.Text = "Scanning Act! Database..."; }));
 				actStartTime = DateTime.Now;
-				this.labelActTime.Text = actStartTime.ToString();
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelActTime.Text = actStartTime.ToString(); }));
 				ActScanner.ScanAct();
-				this.labelActTime.Text = Convert.ToString(DateTime.Now.Subtract(actStartTime));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelActTime.Text = Convert.ToString(DateTime.Now.Subtract(actStartTime)); }));
 			}
 			catch (Exception exc)
 			{
@@ -552,14 +552,14 @@ namespace MetaDataForms
 			try
 			{
 				//Outlook scan
-				this.labelPhase.Text = "Scanning Outlook Email...";
-				this.labelOutlookIndicator.ImageIndex = 2;
-				this.labelOutlookIndicatorText.Text = "In progress...";
-				this.labelPhaseProgress.Text = "Outlook Scan Progress:";
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhase.Text = "Scanning Outlook Email..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelOutlookIndicator.ImageIndex = 2; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelOutlookIndicatorText.Text = "In progress..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhaseProgress.Text = "Outlook Scan Progress:"; }));
 				outlookStartTime = DateTime.Now;
-				this.labelOutlookTime.Text = outlookStartTime.ToString();
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelOutlookTime.Text = outlookStartTime.ToString(); }));
 				scanOutlook.Scan();
-				this.labelOutlookTime.Text = Convert.ToString(DateTime.Now.Subtract(outlookStartTime));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelOutlookTime.Text = Convert.ToString(DateTime.Now.Subtract(outlookStartTime)); }));
 			}
 			catch (Exception exc)
 			{
@@ -573,12 +573,12 @@ namespace MetaDataForms
 			try
 			{
 				//Files scan
-				this.labelPhase.Text = "Scanning File System...";
-				this.labelFilesIndicator.ImageIndex = 2;
-				this.labelFilesIndicatorText.Text = "In Progress...";
-				this.labelPhaseProgress.Text = "File Scan Progress:";
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhase.Text = "Scanning File System..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelFilesIndicator.ImageIndex = 2; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelFilesIndicatorText.Text = "In Progress..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhaseProgress.Text = "File Scan Progress:"; }));
 				fileStartTime = DateTime.Now;
-				this.labelFileTime.Text = fileStartTime.ToString();
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelFileTime.Text = fileStartTime.ToString(); }));
 
 				if(this.radioButtonClear.Checked) //Clean out all entries and do full scan
 					ScanFile.Scan();
@@ -590,7 +590,7 @@ namespace MetaDataForms
 						SyncFile.FastSyncFolders();
 				}
 
-				this.labelFileTime.Text = Convert.ToString(DateTime.Now.Subtract(fileStartTime));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelFileTime.Text = Convert.ToString(DateTime.Now.Subtract(fileStartTime)); }));
 			}
 			catch (Exception exc)
 			{
@@ -602,18 +602,18 @@ namespace MetaDataForms
 		{
 			try
 			{
-				this.labelPhase.Text = "Creating Jalrolio Folders...";
-				this.labelViaFolderIndicator.ImageIndex = 2;
-				this.labelViaFoldersIndicatorText.Text = "In progress...";
-				this.labelPhaseProgress.Text = "Jalrolio Folder Progress:";
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhase.Text = "Creating Jalrolio Folders..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelViaFolderIndicator.ImageIndex = 2; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelViaFoldersIndicatorText.Text = "In progress..."; }));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelPhaseProgress.Text = "Jalrolio Folder Progress:"; }));
 				
 				//Close the database- Scanner has ScanAsThread flag set to true
 				//so finished database will not close itself.  
 				db.Close();
 				metaStartTime = DateTime.Now;
-				this.labelMeta.Text = metaStartTime.ToString();
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelMeta.Text = metaStartTime.ToString(); }));
 				folderMaker.CreateMetaDataFolders();
-				this.labelMeta.Text = Convert.ToString(DateTime.Now.Subtract(metaStartTime));
+				this.BeginInvoke(new MethodInvoker(delegate() { this.labelMeta.Text = Convert.ToString(DateTime.Now.Subtract(metaStartTime)); }));
 			}
 			catch (Exception exc)
 			{
