@@ -45,8 +45,8 @@ namespace MetaDataForms.Tests
 						{
 							if (DateTime.Now > deadline)
 							{
-								failure = "still open after 3 minutes: " + shown.Text;
-								shown.Invoke(new MethodInvoker(shown.Close));
+								failure = failure ?? "still open after 3 minutes: " + shown.Text;
+								shown.BeginInvoke(new MethodInvoker(shown.Close));
 							}
 							else if (shown is MetaDataRegister)
 							{
@@ -63,14 +63,16 @@ namespace MetaDataForms.Tests
 							else if (!(shown is SplashScreen) && !(shown is GettingStarted))
 							{
 								failure = "unexpected window " + shown.GetType().Name + " " + shown.Text;
-								shown.Invoke(new MethodInvoker(shown.Close));
+								shown.BeginInvoke(new MethodInvoker(shown.Close));
 							}
 						}
 						catch (Exception e)
 						{
 							failure = e.ToString();
 							shown.BeginInvoke(new MethodInvoker(shown.Close));
-							return;
+							// Not waited for, and the user goes on: closing may ask a question first.
+							if (shown is MetaDataExplorerMain)
+								return;
 						}
 					}
 				}
