@@ -396,7 +396,7 @@ namespace MetaDataForms.Tests
 			mail.Subject = "Roses";
 			mail.SenderName = "Ann Lee";
 			mail.SenderEmailAddress = "ann@example.org";
-			mail.ReceivedTime = new DateTime(2020, 3, 10);
+			mail.ReceivedTime = DateTime.Now;
 			mail.Save();
 			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
 			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
@@ -415,19 +415,20 @@ namespace MetaDataForms.Tests
 
 			TreeView tree = StartJobTests.Tree(main);
 			ListView list = Field<ListView>(main, "listViewMain");
-			// The scanner refilled the tree: the user opens Jalrolio again and goes to the mail.
+			// The scanner refilled the tree: the user opens Jalrolio again and finds the mail in
+			// the calendar's Today (the Outlook folders themselves list in the Outlook view).
 			tree.Nodes[0].Expand();
 			Action focusMail = delegate()
 			{
-				foreach (TreeNode root in tree.Nodes)
-					if (root.Text == "Outlook Items")
+				foreach (TreeNode folder in tree.Nodes[0].Nodes)
+					if (folder.Text == "Calendar")
 					{
-						root.Expand();
-						foreach (TreeNode folder in root.Nodes)
-							if (folder.Text == "Inbox")
-								tree.SelectedNode = folder;
+						folder.Expand();
+						foreach (TreeNode day in folder.Nodes)
+							if (day.Text == "Today")
+								tree.SelectedNode = day;
 					}
-				Assert.Equal("Inbox", tree.SelectedNode.Text);
+				Assert.Equal("Today", tree.SelectedNode.Text);
 				list.Items[ListNames(main).IndexOf("Ann Lee")].Focused = true;
 			};
 			focusMail();
