@@ -9,4 +9,7 @@ if ! dpkg -s $packages >/dev/null 2>&1; then
   DEBIAN_FRONTEND=noninteractive $sudo apt-get install -y $packages
 fi
 export MONO_IOMAP=all
-xvfb-run -a dotnet test MetaDataOrganizer.sln
+dotnet build MetaDataOrganizer.sln
+# The tests start the program as a new user, whose first scan ticks My Documents: under Mono that is
+# $HOME, so they get an empty home of their own rather than the machine's.
+HOME=$(mktemp -d) xvfb-run -a dotnet test MetaDataOrganizer.sln --no-build --logger "console;verbosity=normal"
