@@ -491,17 +491,17 @@ namespace RssScannerLibraries
 					{
 						// This first value is overwritten at once by the display name on the next
 						// line.
-						string folderPath = Enum.GetName(typeof(MetaDataAttr.AttrTypes),MetaDataAttr.AttrTypes.NEWS_UPDATE);
-						folderPath = MetaDataAttr.GetAttrTypeDisplayName(MetaDataAttr.AttrTypes.NEWS_UPDATE);
+						string folderPath = Enum.GetName(typeof(MetaDataAttr.AttrTypes),MetaDataAttr.AttrTypes.News);
+						folderPath = MetaDataAttr.GetAttrTypeDisplayName(MetaDataAttr.AttrTypes.News);
 						newsSitesFolder = dataMgr.CreateFolder(folderPath,MetaDataFolderType.ENUMERATED_LIST,"ROOT");
 						dataMgr.AttachSubFolderToFolder(jalrolioRootFolder.FolderId, newsSitesFolder.FolderId);
 					}
-					MetaDataAttr newsAttr = dataMgr.CreateAttr(feedName,MetaDataAttr.AttrTypes.NEWS_UPDATE,AttrIndexRelevance.AlwaysUse);
-					// An existing attribute with a lower type is raised to NEWS_UPDATE, so its
+					MetaDataAttr newsAttr = dataMgr.CreateAttr(feedName,MetaDataAttr.AttrTypes.News,AttrIndexRelevance.AlwaysUse);
+					// An existing attribute with a lower type is raised to News, so its
 					// items land in the news folder.
-					if (newsAttr.AttrType < MetaDataAttr.AttrTypes.NEWS_UPDATE)
+					if (newsAttr.AttrType < MetaDataAttr.AttrTypes.News)
 					{
-						newsAttr.AttrType = MetaDataAttr.AttrTypes.NEWS_UPDATE;
+						newsAttr.AttrType = MetaDataAttr.AttrTypes.News;
 						dataMgr.Database.UpdateObject(newsAttr);
 					}
 					MetaDataAttrIndex newsIndex = dataMgr.Database.GetIndexFromAttrs(newsAttr.AttrId, true);

@@ -126,7 +126,7 @@ namespace RssScannerLibraries
 					this.newsFolder = dataMgr.Database.GetSubFolderByName(this.jalrolioFolder.FolderId, "News Sites");
 					if (this.newsFolder == null)
 					{
-						string folderOwner = MetaDataAttr.GetAttrTypeDisplayName(MetaDataAttr.AttrTypes.Misc);
+						string folderOwner = MetaDataAttr.GetAttrTypeDisplayName(MetaDataAttr.AttrTypes.News);
 						// The new folder is created under ROOT and then attached beneath the root
 						// folder. Nothing in this call passes the name "News Sites".
 						this.newsFolder = dataMgr.CreateFolder(folderOwner, MetaDataServices.MetaDataFolderType.ManualOrganize, "ROOT");
@@ -188,12 +188,12 @@ namespace RssScannerLibraries
 							}
 							if (newsSiteName != null && newsSiteName.Trim().Length > 0)
 							{
-								MetaDataServices.MetaDataAttr newsSourceAttr = dataMgr.CreateAttr(newsSiteName, MetaDataServices.MetaDataAttr.AttrTypes.Misc, MetaDataServices.AttrIndexRelevance.High);
+								MetaDataServices.MetaDataAttr newsSourceAttr = dataMgr.CreateAttr(newsSiteName, MetaDataServices.MetaDataAttr.AttrTypes.News, MetaDataServices.AttrIndexRelevance.High);
 								// A source attribute that already exists with a lower type is
-								// raised to Misc and saved, so it stays a news source.
-								if ((int)newsSourceAttr.AttrType < (int)MetaDataServices.MetaDataAttr.AttrTypes.Misc)
+								// raised to News and saved, so it stays a news source.
+								if ((int)newsSourceAttr.AttrType < (int)MetaDataServices.MetaDataAttr.AttrTypes.News)
 								{
-									newsSourceAttr.AttrType = MetaDataServices.MetaDataAttr.AttrTypes.Misc;
+									newsSourceAttr.AttrType = MetaDataServices.MetaDataAttr.AttrTypes.News;
 									dataMgr.Database.UpdateObject(newsSourceAttr);
 								}
 

@@ -1367,7 +1367,7 @@ namespace MetaDataForms
                                     case MetaDataServices.MetaDataFolderType.MDFolder_News:
                                         isAssociations = true;
                                         skipChildMarkers = true;
-                                        attrs = db.GetSubAttrsByType(node.indexId, MetaDataServices.MetaDataAttr.AttrTypes.NEWS,
+                                        attrs = db.GetSubAttrsByType(node.indexId, MetaDataServices.MetaDataAttr.AttrTypes.News,
                                             MetaDataServices.AttrIndexRelevance.VALID);
                                         break;
                                     case MetaDataServices.MetaDataFolderType.MDFolder_Application_Attributes:

@@ -30,10 +30,10 @@ namespace MetaDataForms.Tests
 
 		/// <summary>
 		/// Starts the program on a fresh SQL Server stand-in, with a registry and an Outlook store of
-		/// its own, and runs atMainWindow (a static method: it crosses into the program's domain,
-		/// where it asserts) on the main window.
+		/// its own, once for each of starts, and runs it (a static method: it crosses into the
+		/// program's domain, where it asserts) on the main window.
 		/// </summary>
-		private static void Start(Action<MetaDataExplorerMain> atMainWindow)
+		private static void Start(params Action<MetaDataExplorerMain>[] starts)
 		{
 			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", NewFolder("registry"));
 			Environment.SetEnvironmentVariable("OUTLOOK_STORE", NewFolder("outlook-store"));
@@ -41,7 +41,8 @@ namespace MetaDataForms.Tests
 			{
 				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
 				{
-					sqlServer.Run(new AtMainWindow(atMainWindow).Run);
+					foreach (Action<MetaDataExplorerMain> atMainWindow in starts)
+						sqlServer.Run(new AtMainWindow(atMainWindow).Run);
 				}
 			}
 			finally
@@ -215,12 +216,22 @@ namespace MetaDataForms.Tests
 			Thread server = new Thread(delegate() { smtpMail = Receive(listener); });
 			server.Start();
 			Assert.Empty(Answering(delegate() { Click(main, "menuItemTechSupport"); }));
-			server.Join();
-			listener.Stop();
+			Assert.True(server.Join(60000));
 			Assert.Contains("MAIL FROM: <organizer@localhost>", smtpMail);
 			Assert.Contains("RCPT TO: <support@organizer.example>", smtpMail);
 			Assert.Contains("Subject: Jalrolio Organizer Support Request", smtpMail);
 			Assert.Contains("Jalrolio.log", smtpMail);
+
+			// Help > Tell a Friend goes the same way, from the same address to the same server; it
+			// leaves the friend's address to the user, which SMTP can't ask for: the server refuses
+			// the mail and the error is shown.
+			server = new Thread(delegate() { smtpMail = Receive(listener); });
+			server.Start();
+			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error sending email to contact: Server reponse: '503 no recipient\r\n';Status code: '503';Expected status code: '354';Last command: 'DATA'"},
+				Answering(delegate() { Click(main, "menuItemRefer"); }));
+			Assert.True(server.Join(60000));
+			listener.Stop();
+			Assert.Contains("MAIL FROM: <organizer@localhost>", smtpMail);
 			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
 		}
 
@@ -279,11 +290,90 @@ namespace MetaDataForms.Tests
 			Assert.DoesNotContain("info@acme.example", File.ReadAllText(drafts[0]));
 		}
 
-		/// <summary>An SMTP server for one mail: returns what the client said.</summary>
+		// Job 11: Send Email to a contact and to a project, made with File > New > Folder and known
+		// by the address of the mail filed with them: Tools > Send Email on the contact mails its
+		// one address; the tree's context Send Email on the project offers the addresses of its
+		// sub-folders in Select Email; the list's context Send Email on the contact in the
+		// project's list mails its address. Each mail is made in Outlook and shown.
+		[Fact]
+		public void SendEmailToAContactAndAProjectFromTheMenuTreeAndList()
+		{
+			Start(SendEmailToContactAndProject);
+		}
+
+		private static TreeNode Child(TreeNode parent, string text)
+		{
+			parent.Expand();
+			foreach (TreeNode node in parent.Nodes)
+				if (node.Text == text)
+					return node;
+			return null;
+		}
+
+		private static void SendEmailToContactAndProject(MetaDataExplorerMain main)
+		{
+			InstallOutlook();
+			foreach (string[] group in new string[][] {new string[] {"Lee, Ann", "1"}, new string[] {"Launch", "3"}})
+				Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form)
+				{
+					((TextBox)form.Controls.Find("textBoxName", true)[0]).Text = group[0];
+					((ComboBox)form.Controls.Find("comboBoxType", true)[0]).SelectedIndex = int.Parse(group[1]);
+					((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+					return true;
+				});
+			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
+			MetaDataServices.MetaDataManager manager = new MetaDataServices.MetaDataManager(db, MetaDataServices.MetaDataRuleServer.GetRuleServer(), 0);
+			MetaDataServices.MetaDataAttr person = manager.CreateAttr("Lee, Ann", MetaDataServices.MetaDataAttr.AttrTypes.Person, MetaDataServices.AttrIndexRelevance.High);
+			MetaDataServices.MetaDataAttr project = manager.CreateAttr("Launch", MetaDataServices.MetaDataAttr.AttrTypes.Project, MetaDataServices.AttrIndexRelevance.High);
+			MetaDataServices.MetaDataAttr address = manager.CreateAttr("ann@lee.example", MetaDataServices.MetaDataAttr.AttrTypes.EmailAddress, MetaDataServices.AttrIndexRelevance.Normal);
+			MetaDataServices.MetaDataItem mail = new MetaDataServices.MetaDataItem(Guid.NewGuid().ToString(), "mail:ann@lee.example", "From Ann", 0, DateTime.Now, "MAIL", null);
+			db.InsertObject(mail);
+			manager.AttachItemToIndex(db.GetIndexFromAttrs(new MetaDataServices.MetaDataAttr[] {project, person, address}, true), mail);
+			TreeView tree = StartJobTests.Tree(main);
+			TreeNode contact = Child(Child(tree.Nodes[0], "Contacts"), "Lee, Ann");
+			TreeNode launch = Child(Child(tree.Nodes[0], "Projects"), "Launch");
+			ListView list = (ListView)Member(main, "listViewMain");
+			List<string> pickers = new List<string>();
+			List<string> windows = Answering(delegate()
+			{
+				tree.SelectedNode = contact;
+				Click(main, "menuItemSendMail");
+				typeof(MetaDataExplorerMain).GetField("contextMenuPos", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, launch.Bounds.Location);
+				Click(main, "menuItemContextTVSendEmail");
+				// A right click below the project's items: the list's current folder is mailed.
+				tree.SelectedNode = launch;
+				list.Focus();
+				typeof(MetaDataExplorerMain).GetMethod("listViewMain_MouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+					.Invoke(main, new object[] {list, new MouseEventArgs(MouseButtons.Right, 1, 5, list.ClientSize.Height - 5, 0)});
+				Click(main, "menuItemContextSendEmail");
+			}, delegate(Form form)
+			{
+				if (!(form is SelectEmail))
+					return false;
+				foreach (object offered in ((CheckedListBox)form.Controls.Find("checkedListBoxEmail", true)[0]).Items)
+					pickers.Add((string)offered);
+				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+				return true;
+			});
+			Assert.Equal(new string[] {"Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note"}, windows);
+			Assert.NotEmpty(pickers);
+			Assert.All(pickers, delegate(string offered) { Assert.Equal("ann@lee.example", offered); });
+			string[] drafts = Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Drafts"), "*.item");
+			Assert.Equal(3, drafts.Length);
+			foreach (string draft in drafts)
+				Assert.Contains("ann@lee.example", File.ReadAllText(draft));
+		}
+
+		/// <summary>An SMTP server for one mail: returns what the client said, or null when no client came within 30 s.</summary>
 		private static string Receive(TcpListener listener)
 		{
+			for (DateTime end = DateTime.Now.AddSeconds(30); !listener.Pending() && DateTime.Now < end; )
+				Thread.Sleep(100);
+			if (!listener.Pending())
+				return null;
 			using (TcpClient client = listener.AcceptTcpClient())
 			{
+				client.ReceiveTimeout = 20000;
 				StreamReader reader = new StreamReader(client.GetStream());
 				StreamWriter writer = new StreamWriter(client.GetStream());
 				writer.AutoFlush = true;
@@ -304,8 +394,9 @@ namespace MetaDataForms.Tests
 					}
 					else if (line.StartsWith("DATA"))
 					{
-						data = true;
-						writer.Write("354 go on\r\n");
+						// As a mail server does, a mail without a recipient is refused.
+						data = said.ToString().Contains("RCPT TO");
+						writer.Write(data ? "354 go on\r\n" : "503 no recipient\r\n");
 					}
 					else if (line.StartsWith("QUIT"))
 					{
@@ -341,7 +432,8 @@ namespace MetaDataForms.Tests
 		}
 
 		// Job 12: the Web Search button opens the web search site of the preferences; Search the Web
-		// on a folder hands the search URL for the folder and its parent to the shell; Add News
+		// on a folder hands the search URL for the folder and its parent to the shell, on a list
+		// item the URL for the item; Add News
 		// opens the news lookup site of the preferences; Online
 		// Documentation hands on its address, which Mono's shell can't open: the error is shown.
 		// The shell starts an executable: here one that stands at the site's path, or, for the
@@ -359,6 +451,8 @@ namespace MetaDataForms.Tests
 			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("RSS FEEDS LOOKUP SITE", Browser(folder, "lookup-site"));
 			string searchUrl = "www.google.com/search?hl=en&lr=&ie=UTF-8&oe=UTF-8&q=%22Workspace%22+%22Jalrolio%22";
 			Browser(folder, searchUrl);
+			string itemSearchUrl = "www.google.com/search?hl=en&lr=&ie=UTF-8&oe=UTF-8&q=%22Home%22";
+			Browser(folder, itemSearchUrl);
 			string current = Environment.CurrentDirectory;
 			Environment.CurrentDirectory = folder;
 			List<string> windows;
@@ -374,6 +468,16 @@ namespace MetaDataForms.Tests
 						if (node.Text == "Workspace")
 							typeof(MetaDataExplorerMain).GetField("contextMenuPos", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, node.Bounds.Location);
 					Click(main, "menuItemContextTVSearchWeb");
+					// Search the Web on the item right-clicked in the list of Projects (a category
+					// folder at the root: its name isn't added).
+					tree.SelectedNode = Child(tree.Nodes[0], "Projects");
+					ListView list = (ListView)Member(main, "listViewMain");
+					list.Focus();
+					foreach (ListViewItem item in list.Items)
+						if (item.Text == "Home")
+							typeof(MetaDataExplorerMain).GetMethod("listViewMain_MouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+								.Invoke(main, new object[] {list, new MouseEventArgs(MouseButtons.Right, 1, item.Bounds.X + 2, item.Bounds.Y + 2, 0)});
+					Click(main, "menuItemContextSearchWeb");
 					typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
 						.Invoke(main, new object[] {toolBar, new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbAddNews"))});
 					Click(main, "menuItemHelpOnline");
@@ -383,9 +487,10 @@ namespace MetaDataForms.Tests
 			{
 				Environment.CurrentDirectory = current;
 			}
-			string[] ran = Ran(folder, 3);
-			Array.Sort(ran);
-			Assert.Equal(new string[] {Path.Combine(folder, "lookup-site"), Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl)}, ran);
+			string[] ran = Ran(folder, 4);
+			string[] expected = new string[] {Path.Combine(folder, "lookup-site"), Path.Combine(folder, "search-site"), Path.Combine(folder, searchUrl), Path.Combine(folder, itemSearchUrl)};
+			Array.Sort(expected, StringComparer.Ordinal);
+			Assert.Equal(expected, ran);
 			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
 		}
 	
@@ -533,7 +638,7 @@ namespace MetaDataForms.Tests
 			{
 				typeof(MetaDataExplorerMain).GetMethod("tbTreeView_ButtonClick", BindingFlags.NonPublic | BindingFlags.Instance)
 					.Invoke(main, new object[] {Member(main, "tbTreeView"), new ToolBarButtonClickEventArgs((ToolBarButton)Member(main, "tbCheckNews"))});
-				((Thread)Member(main, "holdingThread")).Join();
+				Assert.True(((Thread)Member(main, "holdingThread")).Join(120000));
 			}));
 			MetaDataServices.MetaDataFolder newsSites = db.GetSubFolderByName(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, "News Sites");
 			List<string> items = new List<string>();
@@ -576,6 +681,90 @@ namespace MetaDataForms.Tests
 				items.Add(item.ItemName);
 			items.Sort();
 			Assert.Equal(new string[] {"First", "Second"}, items);
+
+			// The tree's News Sites shows the subscribed sites.
+			List<string> sites = StartJobTests.Names(NewsSitesNode(StartJobTests.Tree(main)).Nodes);
+			foreach (string site in new string[] {"Loopback News", "Second Feed", "Link News"})
+				Assert.Contains(site, sites);
+		}
+
+		// Job 14: a feed link dropped on News Sites subscribes to it; the next start checks the
+		// subscribed sites 5 s after it opens (Options' "check news on startup") and then every
+		// interval chosen in Options (one minute here, shortened by the test once it is seen).
+		[Fact]
+		public void NewsIsCheckedAfterTheStartAndOnTheIntervalOfTheOptions()
+		{
+			Environment.SetEnvironmentVariable("NEWS_FEED", Path.Combine(NewFolder("feed"), "feed.xml"));
+			Start(SubscribeAndChooseInterval, NewsCheckedAtStartAndOnTimer);
+		}
+
+		private static void WriteFeed(params string[] titles)
+		{
+			string items = "";
+			foreach (string title in titles)
+				items += "<item><title>" + title + "</title><link>http://news.invalid/" + title + "</link><pubDate>" + DateTime.UtcNow.ToString("r") + "</pubDate></item>";
+			File.WriteAllText(Environment.GetEnvironmentVariable("NEWS_FEED"), "<?xml version=\"1.0\"?><rss version=\"2.0\"><channel><title>Timed News</title><link>http://news.invalid/</link>" + items + "</channel></rss>");
+		}
+
+		/// <summary>The items filed under News Sites\Timed News, read on a connection of their own.</summary>
+		private static List<string> TimedNews(MetaDataExplorerMain main)
+		{
+			MetaDataServices.MetaDatabase window = (MetaDataServices.MetaDatabase)Member(main, "db");
+			MetaDataServices.MetaDatabase db = new MetaDataServices.MetaDatabase(window.Server, window.Database, window.DbType);
+			db.Open();
+			List<string> items = new List<string>();
+			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetSubFolderByName(db.GetSubFolderByName(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, "News Sites").FolderId, "Timed News").IndexId))
+				items.Add(item.ItemName);
+			db.Close();
+			items.Sort();
+			return items;
+		}
+
+		private static bool WaitFor(Func<bool> done)
+		{
+			for (DateTime end = DateTime.Now.AddSeconds(60); !done(); Thread.Sleep(200))
+			{
+				if (DateTime.Now > end)
+					return false;
+				Application.DoEvents();
+			}
+			return true;
+		}
+
+		private static void SubscribeAndChooseInterval(MetaDataExplorerMain main)
+		{
+			// This start's own check of the sites the wizard subscribed to ends first.
+			Assert.True(WaitFor(delegate() { return !((System.Timers.Timer)Member(main, "newsTimer")).Enabled; }));
+			WriteFeed("First");
+			DataObject link = new DataObject();
+			byte[] descriptor = new byte[512];
+			System.Text.Encoding.ASCII.GetBytes("Timed.url").CopyTo(descriptor, 76);
+			link.SetData("FileGroupDescriptor", new MemoryStream(descriptor));
+			link.SetData("UniformResourceLocator", new MemoryStream(System.Text.Encoding.ASCII.GetBytes(new Uri(Environment.GetEnvironmentVariable("NEWS_FEED")).AbsoluteUri)));
+			link.SetData(DataFormats.Text, new Uri(Environment.GetEnvironmentVariable("NEWS_FEED")).AbsoluteUri);
+			Answering(delegate() { DropOnNewsSites(main, link); }, delegate(Form form) { form.DialogResult = DialogResult.Yes; return true; });
+			Answering(delegate() { Click(main, "menuItemOptions"); }, delegate(Form form)
+			{
+				((CheckBox)form.Controls.Find("checkBoxNewsOnStartup", true)[0]).Checked = true;
+				((NumericUpDown)form.Controls.Find("numericUpDownNewsInterval", true)[0]).Value = 1;
+				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+				return true;
+			});
+			Assert.Equal(new string[] {"First"}, TimedNews(main));
+		}
+
+		private static void NewsCheckedAtStartAndOnTimer(MetaDataExplorerMain main)
+		{
+			WriteFeed("First", "Second");
+			Assert.True(WaitFor(delegate() { return TimedNews(main).Count == 2; }));
+			System.Timers.Timer interval = (System.Timers.Timer)typeof(RssScannerLibraries.RssWatcher).GetField("processTimer", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Member(main, "rssWatcher"));
+			Assert.True(interval.Enabled);
+			Assert.Equal(60000, interval.Interval);
+			WriteFeed("First", "Second", "Third");
+			interval.Interval = 1000;
+			Assert.True(WaitFor(delegate() { return TimedNews(main).Count == 3; }));
+			((RssScannerLibraries.RssWatcher)Member(main, "rssWatcher")).Stop();
+			Assert.Equal(new string[] {"First", "Second", "Third"}, TimedNews(main));
 		}
 
 		private static TreeNode NewsSitesNode(TreeView tree)

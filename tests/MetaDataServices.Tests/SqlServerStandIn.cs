@@ -55,6 +55,11 @@ namespace MetaDataServices.Tests
 			XmlDocument settings = new XmlDocument();
 			settings.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile);
 			((XmlElement)settings.SelectSingleNode("/configuration/appSettings/add[@key='Server']")).SetAttribute("value", Server);
+			// The SMTP server of the mail tests listens on a free loopback port, which the settings name.
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			((XmlElement)settings.SelectSingleNode("/configuration/appSettings/add[@key='SmtpServerPort']")).SetAttribute("value", ((IPEndPoint)probe.LocalEndpoint).Port.ToString());
+			probe.Stop();
 			string configFile = Path.Combine(dataDir, "settings.config");
 			settings.Save(configFile);
 
