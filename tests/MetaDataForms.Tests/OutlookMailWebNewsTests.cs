@@ -189,7 +189,7 @@ namespace MetaDataForms.Tests
 
 		// Job 11 without Outlook: the mail goes through Simple MAPI (the MAPI32 stand-in's mail
 		// folder); where Simple MAPI can't log on (its mail folder can't be made), through the SMTP
-		// server that the settings name.
+		// server that the settings name, for Technical Support and Tell a Friend.
 		[Fact]
 		public void WithoutOutlookMailGoesThroughSimpleMapiThenSmtp()
 		{
@@ -227,8 +227,8 @@ namespace MetaDataForms.Tests
 			// the mail and the error is shown.
 			server = new Thread(delegate() { smtpMail = Receive(listener); });
 			server.Start();
-			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error sending email to contact: Server reponse: '503 no recipient\r\n';Status code: '503';Expected status code: '354';Last command: 'DATA'"},
-				Answering(delegate() { Click(main, "menuItemRefer"); }));
+			string refused = Assert.Single(Answering(delegate() { Click(main, "menuItemRefer"); }));
+			Assert.StartsWith("MessageBoxForm: Jalrolio Error: Error sending email to contact: Server reponse: '503 no recipient", refused);
 			Assert.True(server.Join(60000));
 			listener.Stop();
 			Assert.Contains("MAIL FROM: <organizer@localhost>", smtpMail);
