@@ -668,12 +668,7 @@ namespace MetaDataForms.Tests
 			// whether to subscribe; Yes files its items.
 			string linked = Path.Combine(Path.GetDirectoryName(feed), "link.xml");
 			File.WriteAllText(linked, File.ReadAllText(feed).Replace("Loopback News", "Link News").Replace("news.invalid/", "news.invalid/link/"));
-			DataObject link = new DataObject();
-			byte[] descriptor = new byte[512];
-			System.Text.Encoding.ASCII.GetBytes("Third.url").CopyTo(descriptor, 76);
-			link.SetData("FileGroupDescriptor", new MemoryStream(descriptor));
-			link.SetData("UniformResourceLocator", new MemoryStream(System.Text.Encoding.ASCII.GetBytes(new Uri(linked).AbsoluteUri)));
-			link.SetData(DataFormats.Text, new Uri(linked).AbsoluteUri);
+			DataObject link = FeedLink("Third.url", linked);
 			Assert.Equal(new string[] {"MessageBoxForm: News Feed Detected: Jalrolio has determined that the link you are dragging is a News Feed.  Would you like to subscribe to Link News?"},
 				Answering(delegate() { DropOnNewsSites(main, link); }, delegate(Form form) { form.DialogResult = DialogResult.Yes; return true; }));
 			items.Clear();
@@ -736,12 +731,7 @@ namespace MetaDataForms.Tests
 			// This start's own check of the sites the wizard subscribed to ends first.
 			Assert.True(WaitFor(delegate() { return !((System.Timers.Timer)Member(main, "newsTimer")).Enabled; }));
 			WriteFeed("First");
-			DataObject link = new DataObject();
-			byte[] descriptor = new byte[512];
-			System.Text.Encoding.ASCII.GetBytes("Timed.url").CopyTo(descriptor, 76);
-			link.SetData("FileGroupDescriptor", new MemoryStream(descriptor));
-			link.SetData("UniformResourceLocator", new MemoryStream(System.Text.Encoding.ASCII.GetBytes(new Uri(Environment.GetEnvironmentVariable("NEWS_FEED")).AbsoluteUri)));
-			link.SetData(DataFormats.Text, new Uri(Environment.GetEnvironmentVariable("NEWS_FEED")).AbsoluteUri);
+			DataObject link = FeedLink("Timed.url", Environment.GetEnvironmentVariable("NEWS_FEED"));
 			Answering(delegate() { DropOnNewsSites(main, link); }, delegate(Form form) { form.DialogResult = DialogResult.Yes; return true; });
 			Answering(delegate() { Click(main, "menuItemOptions"); }, delegate(Form form)
 			{
@@ -765,6 +755,18 @@ namespace MetaDataForms.Tests
 			Assert.True(WaitFor(delegate() { return TimedNews(main).Count == 3; }));
 			((RssScannerLibraries.RssWatcher)Member(main, "rssWatcher")).Stop();
 			Assert.Equal(new string[] {"First", "Second", "Third"}, TimedNews(main));
+		}
+
+		/// <summary>A link to the feed file, dragged from a browser: a link file's descriptor and the address.</summary>
+		private static DataObject FeedLink(string name, string feed)
+		{
+			DataObject link = new DataObject();
+			byte[] descriptor = new byte[512];
+			System.Text.Encoding.ASCII.GetBytes(name).CopyTo(descriptor, 76);
+			link.SetData("FileGroupDescriptor", new MemoryStream(descriptor));
+			link.SetData("UniformResourceLocator", new MemoryStream(System.Text.Encoding.ASCII.GetBytes(new Uri(feed).AbsoluteUri)));
+			link.SetData(DataFormats.Text, new Uri(feed).AbsoluteUri);
+			return link;
 		}
 
 		private static TreeNode NewsSitesNode(TreeView tree)
