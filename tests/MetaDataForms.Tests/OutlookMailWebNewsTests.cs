@@ -293,8 +293,9 @@ namespace MetaDataForms.Tests
 		// Job 11: Send Email to a contact and to a project, made with File > New > Folder and known
 		// by the address of the mail filed with them: Tools > Send Email on the contact mails its
 		// one address; the tree's context Send Email on the project offers the addresses of its
-		// sub-folders in Select Email; the list's context Send Email on the contact in the
-		// project's list mails its address. Each mail is made in Outlook and shown.
+		// sub-folders in Select Email; the list's context Send Email, right-clicked below the
+		// project's items, does the same for the list's folder. Each mail is made in Outlook and
+		// shown.
 		[Fact]
 		public void SendEmailToAContactAndAProjectFromTheMenuTreeAndList()
 		{
