@@ -422,6 +422,9 @@ namespace MetaDataForms
 						
 					
 					case MetaDataFolderType.Eighties:
+					case MetaDataFolderType.MDAttr_Grouping_Directory:
+					case MetaDataFolderType.MDSpecial_Workspace:
+					case MetaDataFolderType.MDAttr_Project_Directory:
 					
 					case MetaDataFolderType.MetaData_OldestAttr_Factory:					
 					
@@ -479,6 +482,7 @@ namespace MetaDataForms
 						
 						
 					case MetaDataFolderType.MetaData_Folder:
+					case MetaDataFolderType.MDFolder_SubDirectories:
 
 						acceptedDragTypes = ObjectDragTypes.None;
 

@@ -74,12 +74,14 @@ namespace MetaDataForms
 							case MetaDataServices.MetaDataFolderType.MDEntityGroup:
 							case MetaDataServices.MetaDataFolderType.MDEntityGroupNEW:
 							case MetaDataServices.MetaDataFolderType.MDEntityGrouping:
+							case MetaDataServices.MetaDataFolderType.MDAttr_Grouping_Directory:
 								dragType |= ObjectDragTypes.MetaDataGrouping;
 								break;
 
 							case MetaDataServices.MetaDataFolderType.MDMatter:
 							case MetaDataServices.MetaDataFolderType.MDMatterFolder:
 							case MetaDataServices.MetaDataFolderType.MDMatterCompany:
+							case MetaDataServices.MetaDataFolderType.MDAttr_Project_Directory:
 								dragType |= ObjectDragTypes.MetaDataProject;
 								break;
 

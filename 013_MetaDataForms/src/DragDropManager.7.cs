@@ -40,6 +40,7 @@ namespace MetaDataForms
 				switch (targetNode.nodeType)
 				{
 					case MetaDataFolderType.ROOT:
+					case MetaDataFolderType.MDFolder_SubDirectories:
 						// Only the top-level "Groupings" and "Projects" containers carry the
 						// "ROOT" index id. Their display text decides which kinds of source folder
 						// they accept.
@@ -52,6 +53,7 @@ namespace MetaDataForms
 									case MetaDataFolderType.CATEGORY_GROUPING:
 									case MetaDataFolderType.TOPIC_GROUPING:
 									case MetaDataFolderType.RELATED_GROUPING:
+									case MetaDataFolderType.MDAttr_Grouping_Directory:
 										// Re-parenting replaces the folder's parents with this
 										// single root. The folder is moved rather than linked, so
 										// it is taken out of the list view and off its old tree
@@ -63,6 +65,8 @@ namespace MetaDataForms
 											UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 											this.lViewHandler.OnUpdateCaller(lca);
 										}
+										else if (this.tViewHandler != null)
+											this.tViewHandler.UpdateCaller(this, new TreeViewDataHandler.UpdateCallerArgs("REMOVETREENODEITEM", sourceNode));
 										// The tree node is removed only after the database and the
 										// list view have been updated. Without this, a stale copy
 										// would stay under the old parent until the tree reloads.
@@ -77,6 +81,7 @@ namespace MetaDataForms
 									case MetaDataFolderType.COMPANIES_PROJECTS:
 									case MetaDataFolderType.CONTACTS_PROJECTS:
 									case MetaDataFolderType.IDENTIFIERS_PROJECTS:
+									case MetaDataFolderType.MDAttr_Project_Directory:
 										// Same move-and-remove sequence as for groupings, limited
 										// to the three project folder types.
 										this.db.UpdateFolderParents(sourceNode.uniqueId, new string[] { targetNode.uniqueId });
@@ -86,6 +91,8 @@ namespace MetaDataForms
 											UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 											this.lViewHandler.OnUpdateCaller(lca);
 										}
+										else if (this.tViewHandler != null)
+											this.tViewHandler.UpdateCaller(this, new TreeViewDataHandler.UpdateCallerArgs("REMOVETREENODEITEM", sourceNode));
 										sourceNode.Remove();
 										break;
 								}
@@ -123,6 +130,7 @@ namespace MetaDataForms
 						break;
 
 					case MetaDataFolderType.FOLDER:
+					case MetaDataFolderType.MDSpecial_Workspace:
 						switch (sourceNode.nodeType)
 						{
 							case MetaDataFolderType.INDEXEMAIL:
@@ -290,6 +298,8 @@ namespace MetaDataForms
 							case MetaDataFolderType.CATEGORY_GROUPING:
 							case MetaDataFolderType.TOPIC_GROUPING:
 							case MetaDataFolderType.RELATED_GROUPING:
+							case MetaDataFolderType.MDAttr_Grouping_Directory:
+							case MetaDataFolderType.MDAttr_Project_Directory:
 								{
 									// Project and grouping folders dropped on a plain folder are
 									// linked in addition to their existing parents. They are not
@@ -393,6 +403,7 @@ namespace MetaDataForms
 					case MetaDataFolderType.COMPANIES_PROJECTS:
 					case MetaDataFolderType.CONTACTS_PROJECTS:
 					case MetaDataFolderType.IDENTIFIERS_PROJECTS:
+					case MetaDataFolderType.MDAttr_Project_Directory:
 						switch (sourceNode.nodeType)
 						{
 							case MetaDataFolderType.INDEXEMAIL:
@@ -531,6 +542,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.COMPANIES_PROJECTS:
 							case MetaDataFolderType.CONTACTS_PROJECTS:
 							case MetaDataFolderType.IDENTIFIERS_PROJECTS:
+							case MetaDataFolderType.MDAttr_Project_Directory:
 								// FullPath joins node texts with the tree's path separator. These
 								// prefixes test whether the target sits under the "Groupings" root
 								// and the source under "Projects". Only that combination links the
@@ -555,6 +567,8 @@ namespace MetaDataForms
 										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
+									else if (this.tViewHandler != null)
+										this.tViewHandler.UpdateCaller(this, new TreeViewDataHandler.UpdateCallerArgs("REMOVETREENODEITEM", sourceNode));
 									sourceNode.Remove();
 								}
 								break;
@@ -562,6 +576,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.CATEGORY_GROUPING:
 							case MetaDataFolderType.TOPIC_GROUPING:
 							case MetaDataFolderType.RELATED_GROUPING:
+							case MetaDataFolderType.MDAttr_Grouping_Directory:
 								{
 									Guid uid = System.Guid.NewGuid();
 									MetaDataServices.MetaDataFolderHierarchy hierarchy =
@@ -685,6 +700,7 @@ namespace MetaDataForms
 					case MetaDataFolderType.CATEGORY_GROUPING:
 					case MetaDataFolderType.TOPIC_GROUPING:
 					case MetaDataFolderType.RELATED_GROUPING:
+					case MetaDataFolderType.MDAttr_Grouping_Directory:
 						switch (sourceNode.nodeType)
 						{
 							case MetaDataFolderType.INDEXEMAIL:
@@ -823,6 +839,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.COMPANIES_PROJECTS:
 							case MetaDataFolderType.CONTACTS_PROJECTS:
 							case MetaDataFolderType.IDENTIFIERS_PROJECTS:
+							case MetaDataFolderType.MDAttr_Project_Directory:
 								{
 									Guid uid = System.Guid.NewGuid();
 									MetaDataServices.MetaDataFolderHierarchy hierarchy =
@@ -835,6 +852,7 @@ namespace MetaDataForms
 							case MetaDataFolderType.CATEGORY_GROUPING:
 							case MetaDataFolderType.TOPIC_GROUPING:
 							case MetaDataFolderType.RELATED_GROUPING:
+							case MetaDataFolderType.MDAttr_Grouping_Directory:
 								// Path prefixes rely on the tree's root text and on the default
 								// path separator.
 								if (targetNode.FullPath.StartsWith("Jalrolio\\Projects") && sourceNode.FullPath.StartsWith("Jalrolio\\Groupings"))
@@ -854,6 +872,8 @@ namespace MetaDataForms
 										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
+									else if (this.tViewHandler != null)
+										this.tViewHandler.UpdateCaller(this, new TreeViewDataHandler.UpdateCallerArgs("REMOVETREENODEITEM", sourceNode));
 									sourceNode.Remove();
 								}
 								break;
@@ -1447,6 +1467,8 @@ namespace MetaDataForms
 										UpdateCallerArgs lca = new UpdateCallerArgs("REMOVETREENODEITEM", sourceNode);
 										this.lViewHandler.OnUpdateCaller(lca);
 									}
+									else if (this.tViewHandler != null)
+										this.tViewHandler.UpdateCaller(this, new TreeViewDataHandler.UpdateCallerArgs("REMOVETREENODEITEM", sourceNode));
 									sourceNode.Remove();
 								}
 								break;

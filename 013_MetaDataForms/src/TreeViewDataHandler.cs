@@ -188,6 +188,8 @@ namespace MetaDataForms
         private bool followingNav = false;
         private NaviationStack backStack = new NaviationStack();
         private NaviationStack forwardStack = new NaviationStack();
+        /// <summary>The node last copied to the clipboard, pasted from here once a cut took it off the tree.</summary>
+        private ExplorerNode clipboardNode;
         /// <summary>
         /// Maximum entries kept in each history stack. Before the 21st push, the oldest entry is
         /// dropped, so each stack stays at 20 entries or fewer.
@@ -2004,7 +2006,8 @@ namespace MetaDataForms
                     node.nodeType == MetaDataFolderType.MDFolder_Website_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Year_Directory ||
                     node.nodeType == MetaDataFolderType.MDFolder_Type_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Month_Directory ||
                     node.nodeType == MetaDataFolderType.MDFolder_Calendar_Day_Directory || node.nodeType == MetaDataFolderType.MDFolder_News_Directory ||
-                    node.nodeType == MetaDataServices.MetaDataFolderType.MDType || node.nodeType == MetaDataFolderType.MDFolder_SubDirectories))
+                    node.nodeType == MetaDataServices.MetaDataFolderType.MDType || node.nodeType == MetaDataFolderType.MDFolder_SubDirectories ||
+                    node.nodeType == MetaDataFolderType.MDAttr_Grouping_Directory || node.nodeType == MetaDataFolderType.MDAttr_Project_Directory))
                 {
                     ClearSubNodes(node);
                     AddSubDirectories(node);
@@ -2323,9 +2326,9 @@ namespace MetaDataForms
             try {
                 TreeViewClipboardItem clipBoardItem = new TreeViewClipboardItem();
                 // Only the window handle of the node goes on the clipboard. Pasting resolves it
-                // back with TreeNode.FromHandle, so it works only while this node still exists in
-                // this tree and process.
+                // back with TreeNode.FromHandle while the node is in this tree, else from clipboardNode.
                 clipBoardItem.nodeHandle = eNode.Handle;
+                this.clipboardNode = eNode;
                 Clipboard.SetDataObject(new System.Windows.Forms.DataObject(typeof(TreeViewClipboardItem).FullName, clipBoardItem));
             }
             catch (Exception ex)             {
@@ -2852,6 +2855,8 @@ namespace MetaDataForms
                                 break;
                             }
                         case MetaDataServices.MetaDataFolderType.MDFolder_Project_Attributes:
+                        case MetaDataServices.MetaDataFolderType.MDAttr_Grouping_Directory:
+                        case MetaDataServices.MetaDataFolderType.MDAttr_Project_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Project_Folder:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Project_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Grouping_Folder:
@@ -3238,8 +3243,12 @@ namespace MetaDataForms
                         catch {
                             node = null;
                         }
-                        // A node copied from another tree, or since removed, resolves to null.
-                        // Pasting it does nothing, and the wait cursor is not reset.
+                        // A node cut from the tree is pasted as it was put on the clipboard.
+                        if (node == null && this.clipboardNode != null && this.clipboardNode.Handle == clip.nodeHandle) {
+                            node = this.clipboardNode;
+                        }
+                        // A node copied from another tree resolves to null. Pasting it does
+                        // nothing, and the wait cursor is not reset.
                         if (node == null) {
                             return;
                         }
@@ -3800,8 +3809,7 @@ namespace MetaDataForms
                 }
                 else if (e.Control && e.KeyCode == System.Windows.Forms.Keys.X)
                 {
-                    // Cut copies the node handle first and then deletes the node. A later paste
-                    // must resolve that handle, so it fails once the node is removed.
+                    // Cut copies the node first and then deletes it from its place.
                     this.CopyTreeNodeToClipboard();
                     this.DeleteTreeNode();
                 }

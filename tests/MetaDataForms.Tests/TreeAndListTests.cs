@@ -514,5 +514,120 @@ namespace MetaDataForms.Tests
 				Assert.DoesNotContain("Groupings", StartJobTests.Names(Node(main, "Jalrolio").Nodes));
 			});
 		}
+
+		[Fact]
+		public void OrganizeTreeFoldersByKeyboardMenusAndDrag()
+		{
+			Run(OrganizeTreeFoldersByKeyboardMenusAndDragJob);
+		}
+
+		static void Key(Form main, Keys keys)
+		{
+			Call(main, "treeViewMain_KeyDown", StartJobTests.Tree(main), new KeyEventArgs(keys));
+		}
+
+		/// <summary>Right-clicks a folder and runs a command of the tree's context menu.</summary>
+		static void Context(Form main, string path, string menuItem)
+		{
+			TreeNode node = Node(main, path);
+			node.EnsureVisible();
+			Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0));
+			Click(main, menuItem);
+		}
+
+		static List<string> Folders(Form main, string path)
+		{
+			return StartJobTests.Names(Node(main, path).Nodes);
+		}
+
+		/// <summary>Runs steps on the main window; a window still open after two minutes (an error message) is closed and fails them.</summary>
+		static void WithDeadline(Form main, MethodInvoker steps)
+		{
+			string left = null;
+			DateTime deadline = DateTime.Now.AddMinutes(2);
+			Timer timer = new Timer();
+			timer.Interval = 1000;
+			timer.Tick += delegate(object sender, EventArgs e)
+			{
+				if (DateTime.Now > deadline)
+					foreach (Form form in new ArrayList(Application.OpenForms))
+						if (form != main && form.Visible)
+						{
+							foreach (Control control in form.Controls)
+								left += control.Text + " ";
+							form.Close();
+						}
+			};
+			timer.Start();
+			try { steps(); }
+			finally { timer.Dispose(); }
+			Assert.True(left == null, "left open: " + left);
+		}
+
+		static void OrganizeTreeFoldersByKeyboardMenusAndDragJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main) { WithDeadline(main, delegate()
+			{
+				TreeView tree = StartJobTests.Tree(main);
+				// keyboard: a project copied into a grouping is linked there and stays a project
+				Select(main, @"Jalrolio\Projects\Home");
+				Key(main, Keys.Control | Keys.C);
+				Select(main, @"Jalrolio\Groupings\Family");
+				Key(main, Keys.Control | Keys.V);
+				Assert.Contains("Home", Folders(main, @"Jalrolio\Groupings\Family"));
+				// a grouping cut and pasted into another one moves there
+				Select(main, @"Jalrolio\Groupings\Miscellaneous");
+				Answering("MessageBoxForm", Yes, delegate() { Key(main, Keys.Control | Keys.X); });
+				Assert.DoesNotContain("Miscellaneous", Folders(main, @"Jalrolio\Groupings"));
+				Select(main, @"Jalrolio\Groupings\Friends");
+				Key(main, Keys.Control | Keys.V);
+				Assert.Contains("Miscellaneous", Folders(main, @"Jalrolio\Groupings\Friends"));
+				// Edit menu: copied back onto Groupings it moves back; the linked project is deleted from the grouping
+				Select(main, @"Jalrolio\Groupings\Friends\Miscellaneous");
+				tree.Focus();
+				Click(main, "menuItemCopy");
+				Select(main, @"Jalrolio\Groupings");
+				tree.Focus();
+				Click(main, "menuItemPaste");
+				Assert.DoesNotContain("Miscellaneous", Folders(main, @"Jalrolio\Groupings\Friends"));
+				Select(main, @"Jalrolio\Groupings\Family\Home");
+				tree.Focus();
+				Answering("MessageBoxForm", Yes, delegate() { Click(main, "menuItemDelete"); });
+				// context menu on folders other than the selected one: the list of Groupings loses the moved row
+				Select(main, @"Jalrolio\Groupings");
+				Context(main, @"Jalrolio\Groupings\College Friends", "menuItemContextTVCopy");
+				Context(main, @"Jalrolio\Groupings\Friends", "menuItemContextTVPaste");
+				Assert.DoesNotContain("College Friends", Items(main));
+				Answering("MessageBoxForm", Yes, delegate() { Context(main, @"Jalrolio\Groupings\Friends\College Friends", "menuItemContextTVDelete"); });
+				// a folder dragged onto another: the drag that the tree starts is accepted and moves it
+				TreeNode dragged = Node(main, @"Jalrolio\Groupings\Business Contacts");
+				DataObject data = new DataObject();
+				data.SetData(typeof(ExplorerNode), dragged);
+				data.SetData(typeof(ObjectDragTypes), ((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).GetTreeNodeDragType(dragged));
+				data.SetData(typeof(Hashtable), new Hashtable());
+				TreeNode family = Node(main, @"Jalrolio\Groupings\Family");
+				family.EnsureVisible();
+				System.Drawing.Point at = tree.PointToScreen(family.Bounds.Location);
+				DragEventArgs over = new DragEventArgs(data, 0, at.X + 2, at.Y + 2, DragDropEffects.All, DragDropEffects.None);
+				Call(main, "treeViewMain_DragOver", tree, over);
+				Assert.Equal(DragDropEffects.Move, over.Effect);
+				Drop(main, family, data);
+				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
+				Assert.Contains("Business Contacts", Folders(main, @"Jalrolio\Groupings\Family"));
+				Assert.DoesNotContain("Business Contacts", Folders(main, @"Jalrolio\Groupings"));
+				// Add to Workspace from the tree
+				Select(main, @"Jalrolio\Projects\Banking");
+				tree.Focus();
+				Toolbar(main, "tbWorkspace");
+				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				// all of it is in the database
+				Click(main, "menuItemRefreshAll");
+				Assert.Equal(new string[] {"Business Contacts"}, Folders(main, @"Jalrolio\Groupings\Family").ToArray());
+				Assert.Empty(Folders(main, @"Jalrolio\Groupings\Friends"));
+				Assert.Equal(new string[] {"Family", "Friends", "Miscellaneous"}, Folders(main, @"Jalrolio\Groupings").ToArray());
+				Assert.Contains("Home", Folders(main, @"Jalrolio\Projects"));
+				Assert.Contains("Banking", Folders(main, @"Jalrolio\Workspace"));
+			}); });
+		}
 	}
 }
