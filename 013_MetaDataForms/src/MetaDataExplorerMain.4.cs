@@ -293,7 +293,6 @@ namespace MetaDataForms
 				tempswitchIdList.Add("GETACTIVEVIRTUALFOLDERS", 9);
 				tempswitchIdList.Add("GOTONODESHOWALL", 10);
 				tempswitchIdList.Add("GETNODEFROMHANDLE", 11);
-				tempswitchIdList.Add("REMOVETREENODEITEM", 12);
 				// The reference is assigned only after the table is filled, so a reader never sees
 				// a half-built table.
 				ListViewUpdateCaller_switchIdList = tempswitchIdList;
@@ -477,11 +476,6 @@ namespace MetaDataForms
 						}
 						// The found node, or null, goes back to the caller through the event args.
 						e.UpdateData = tn;
-						break;
-
-					// case for removing a moved folder's row: the tree's own command
-					case 12:
-						this.TreeViewUpdateCaller(sender, new TreeViewDataHandler.UpdateCallerArgs(e.UpdateCommand, e.UpdateData));
 						break;
 				}
 			}
