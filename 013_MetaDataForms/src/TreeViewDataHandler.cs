@@ -2991,6 +2991,7 @@ namespace MetaDataForms
                                 break;
                             }
                         case MetaDataServices.MetaDataFolderType.MDFolder_Company_Folder:
+                        case MetaDataServices.MetaDataFolderType.MDAttr_Company_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Company_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Company_Attributes:
                             {
@@ -3004,6 +3005,7 @@ namespace MetaDataForms
                                 break;
                             }
                         case MetaDataServices.MetaDataFolderType.MDFolder_Person_Folder:
+                        case MetaDataServices.MetaDataFolderType.MDAttr_Person_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Person_Directory:
                         case MetaDataServices.MetaDataFolderType.MDFolder_Person_Attributes:
                             {

@@ -620,6 +620,15 @@ namespace MetaDataForms.Tests
 				tree.Focus();
 				Toolbar(main, "tbWorkspace");
 				Assert.Equal(@"Jalrolio\Workspace", Selected(main));
+				// a company and a contact deleted from the Edit menu
+				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Acme", "buttonOK"); }, delegate() { Context(main, @"Jalrolio\Companies", "menuItemContextTVAddNew"); });
+				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Ann Lee", "buttonOK"); }, delegate() { Context(main, @"Jalrolio\Contacts", "menuItemContextTVAddNew"); });
+				foreach (string folder in new string[] {@"Jalrolio\Companies\Acme", @"Jalrolio\Contacts\Ann Lee"})
+				{
+					Select(main, folder);
+					tree.Focus();
+					Answering("MessageBoxForm", Yes, delegate() { Click(main, "menuItemDelete"); });
+				}
 				// all of it is in the database
 				Click(main, "menuItemRefreshAll");
 				Assert.Equal(new string[] {"Business Contacts"}, Folders(main, @"Jalrolio\Groupings\Family").ToArray());
@@ -627,6 +636,8 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"Family", "Friends", "Miscellaneous"}, Folders(main, @"Jalrolio\Groupings").ToArray());
 				Assert.Contains("Home", Folders(main, @"Jalrolio\Projects"));
 				Assert.Contains("Banking", Folders(main, @"Jalrolio\Workspace"));
+				Assert.Empty(Folders(main, @"Jalrolio\Companies"));
+				Assert.Empty(Folders(main, @"Jalrolio\Contacts"));
 			}); });
 		}
 	}
