@@ -2007,7 +2007,7 @@ namespace MetaDataForms
                     node.nodeType == MetaDataFolderType.MDFolder_Type_Directory || node.nodeType == MetaDataFolderType.MDFolder_Calendar_Month_Directory ||
                     node.nodeType == MetaDataFolderType.MDFolder_Calendar_Day_Directory || node.nodeType == MetaDataFolderType.MDFolder_News_Directory ||
                     node.nodeType == MetaDataServices.MetaDataFolderType.MDType || node.nodeType == MetaDataFolderType.MDFolder_SubDirectories ||
-                    node.nodeType == MetaDataFolderType.MDAttr_Grouping_Directory || node.nodeType == MetaDataFolderType.MDAttr_Project_Directory))
+                    node.nodeType == MetaDataFolderType.MDAttr_Grouping_Directory))
                 {
                     ClearSubNodes(node);
                     AddSubDirectories(node);
