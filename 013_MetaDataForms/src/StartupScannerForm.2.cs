@@ -80,7 +80,7 @@ namespace MetaDataForms
 					// to zero.
 					dataMgr.InsertBatchSize = 0;
 				}
-				if(this.radioButtonClear.Checked)
+				if(this.radioButtonClear.Checked || this.rerun)
 				{
 					// In clear mode the saved folder lists start empty, so nothing is restored or
 					// marked blue.
@@ -628,9 +628,9 @@ namespace MetaDataForms
 						nodeExpanding.Nodes.Add(node);
 						if(!this.radioButtonAddData.Checked)
 							node.Checked = nodeExpanding.Checked;
-						// In add-data mode a folder saved by name is restored directly. Otherwise
+						// In add-data mode or on a rerun a folder saved by name is restored directly. Otherwise
 						// it inherits the stored subfolder flag of its parent.
-						if(this.radioButtonAddData.Checked && this.directoryList.Contains(node.EntryID))
+						if((this.rerun || this.radioButtonAddData.Checked) && this.directoryList.Contains(node.EntryID))
 						{
 							if(!rerun)
 								node.ForeColor = Color.Blue;

@@ -199,6 +199,20 @@ namespace MetaDataForms
 				}
 
 				ArrayList foldersList = new ArrayList(checkedNodesOutlook.Count);
+				// The other folders are left to the Outlook listener service, where it is there
+				// and starts by itself; where it isn't (no service manager, as under Mono), they
+				// are scanned now.
+				bool listenerSyncs;
+				try
+				{
+					MetaDataServiceController listener = new MetaDataServiceController();
+					listener.ServiceName = "Jalrolio Outlook Listener";
+					listenerSyncs = listener.StartMode == ServiceStartMode.Automatic;
+				}
+				catch(NotImplementedException)
+				{
+					listenerSyncs = false;
+				}
 				enm = checkedNodesOutlook.GetEnumerator();
 				while(enm.MoveNext())
 				{
@@ -219,7 +233,7 @@ namespace MetaDataForms
 						// nothing to the progress totals.
 						if(!node.ForeColor.Equals(Color.Blue))
 						{
-							if(node.SynchronizationMode == OutlookLibraries.OutlookSynchronizationMode.OneWay)
+							if(node.SynchronizationMode == OutlookLibraries.OutlookSynchronizationMode.OneWay || !listenerSyncs)
 								foldersList.Add(scannerFolder);
 							else //Selected only for future syncing
 								scannerFolder.ItemCount = 0;
@@ -489,7 +503,7 @@ namespace MetaDataForms
 					// The timer stops before the final steps so they run only once.
 					scantimer.Stop();
 					label_Item.Text = "Subscribing to news feeds...";
-					if(radioButtonClear.Checked) //Erase the old news feeds
+					if(radioButtonClear.Checked || rerun) //Erase the old news feeds
 						mdPref.SetPref("RSS NEWS SITES", (Hashtable)null);
 					SubscribeToNewsFeeds();
 
@@ -580,7 +594,7 @@ namespace MetaDataForms
 				fileStartTime = DateTime.Now;
 				this.BeginInvoke(new MethodInvoker(delegate() { this.labelFileTime.Text = fileStartTime.ToString(); }));
 
-				if(this.radioButtonClear.Checked) //Clean out all entries and do full scan
+				if(this.radioButtonClear.Checked || this.rerun) //Clean out all entries and do full scan
 					ScanFile.Scan();
 				else if(this.radioButtonAddData.Checked)
 				{

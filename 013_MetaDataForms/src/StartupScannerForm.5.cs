@@ -475,6 +475,21 @@ namespace MetaDataForms
 			}
 		}
 
+		/// <summary>
+		/// Restarting a cancelled scan runs it anew, clearing as a new scan does, over the folders
+		/// that it had saved, which the folder pages check again (not blue, so they are scanned).
+		/// </summary>
+		private void radioButtonRerun_CheckedChanged(object sender, System.EventArgs e)
+		{
+			rerun = radioButtonRerun.Checked;
+			if(rerun)
+			{
+				queryData = false;
+				checkBoxClear.Checked = true;
+				newData = true;
+			}
+		}
+
 		private void buttonHelp_Click(object sender, System.EventArgs e)
 		{
 		}
@@ -506,7 +521,7 @@ namespace MetaDataForms
 				int folderCount=0;
 				int i = 0;
 				
-				if(radioButtonClear.Checked)
+				if(radioButtonClear.Checked || rerun)
 				{
 					folderCount=0;
 					

@@ -124,7 +124,7 @@ namespace MetaDataForms
                     // In "add data" mode, the directory list from the last scan is kept so that
                     // only new or partly scanned folders end up in newDirectoryList. The "clear"
                     // mode, or having no earlier list, starts from an empty table.
-                    if (radioButtonClear.Checked || directoryList == null)
+                    if (radioButtonClear.Checked || rerun || directoryList == null)
                     {
                         // create empty directory list
                         directoryList = new Hashtable(100);
@@ -143,7 +143,7 @@ namespace MetaDataForms
                         return;
                     }
 
-                    if (radioButtonClear.Checked)
+                    if (radioButtonClear.Checked || rerun)
                     {
                         if (radioButtonQuickMode.Checked)
                         {

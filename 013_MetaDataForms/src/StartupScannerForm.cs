@@ -1582,6 +1582,7 @@ namespace MetaDataForms
             this.radioButtonRerun.TabIndex = 5;
             this.radioButtonRerun.Text = "Restart a cancelled scan with prior settings intact.";
             this.radioButtonRerun.Visible = false;
+            this.radioButtonRerun.CheckedChanged += new System.EventHandler(this.radioButtonRerun_CheckedChanged);
             // 
             // radioButtonClear
             // 

@@ -11,6 +11,8 @@ using System.Windows.Forms;
 using MetaDataServices;
 using ApplicationClass = Microsoft.Office.Interop.Outlook.ApplicationClass;
 using ContactItemClass = Microsoft.Office.Interop.Outlook.ContactItemClass;
+using MailItemClass = Microsoft.Office.Interop.Outlook.MailItemClass;
+using AppointmentItemClass = Microsoft.Office.Interop.Outlook.AppointmentItemClass;
 using OlItemType = Microsoft.Office.Interop.Outlook.OlItemType;
 using Xunit;
 
@@ -23,18 +25,35 @@ namespace MetaDataForms.Tests
 	/// </summary>
 	public class AddContentTests
 	{
-		/// <summary>A fresh Outlook store with a contact, installed as the stand-in's start installs it.</summary>
+		/// <summary>
+		/// A fresh Outlook store, installed as the stand-in's start installs it, with a contact, a
+		/// mail from her in the Inbox and an appointment, both of today.
+		/// </summary>
 		private static void FillOutlook()
 		{
 			Environment.SetEnvironmentVariable("OUTLOOK_STORE", Path.Combine(Path.GetTempPath(), "outlook-store-" + Guid.NewGuid().ToString("N")));
 			typeof(ApplicationClass).Assembly.EntryPoint.Invoke(null, null);
-			ContactItemClass contact = (ContactItemClass)new ApplicationClass().CreateItem(OlItemType.olContactItem);
+			ApplicationClass outlook = new ApplicationClass();
+			ContactItemClass contact = (ContactItemClass)outlook.CreateItem(OlItemType.olContactItem);
 			contact.FirstName = "Ann";
 			contact.LastName = "Lee";
 			contact.FullName = "Ann Lee";
 			contact.Email1Address = "ann@example.org";
 			contact.CompanyName = "Lee Ltd";
 			contact.Save();
+			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
+			mail.Subject = "Roses";
+			mail.SenderName = "Ann Lee";
+			mail.SenderEmailAddress = "ann@example.org";
+			mail.ReceivedTime = DateTime.Now;
+			mail.Save();
+			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
+			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
+			AppointmentItemClass appointment = (AppointmentItemClass)outlook.CreateItem(OlItemType.olAppointmentItem);
+			appointment.Subject = "Dentist";
+			appointment.Start = DateTime.Now;
+			appointment.End = DateTime.Now.AddHours(1);
+			appointment.Save();
 		}
 
 		/// <summary>A disk folder with documents in sub folders.</summary>
@@ -64,57 +83,119 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>
-		/// Tools → Add Content from the main window, the user acting on each page of the wizard
-		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
-		/// Any other window (an error message) fails the test, but for a question titled answerYesTo.
+		/// A fresh SQL Server stand-in, and a Mono registry of the test's own (MONO_REGISTRY_PATH,
+		/// read by the program's domain when it first opens the registry), so that the Outlook
+		/// stand-in that a test installs stays out of the other tests.
 		/// </summary>
-		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage, string answerYesTo = null)
+		private static void Run(Action<string> job)
+		{
+			string registry = Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH");
+			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "registry-" + Guid.NewGuid().ToString("N")));
+			try
+			{
+				using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+					sqlServer.Run(job);
+			}
+			finally
+			{
+				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
+			}
+		}
+
+		/// <summary>
+		/// The user, while command (a menu item's click) runs: every 300 ms each window shown but
+		/// the main window and Getting Started goes to atForm on the window's thread, once what it
+		/// did there before has ended (a question that it raised is a window of its own), until
+		/// finished says so. After four minutes the test fails and the user closes the windows,
+		/// answering Yes to what they ask; a window thread that doesn't answer for two minutes
+		/// more ends the test run, which would hang.
+		/// </summary>
+		private static void User(MetaDataExplorerMain main, MethodInvoker command, Func<bool> finished, Action<Form> atForm)
 		{
 			string failure = null;
 			bool done = false;
+			DateTime deadline = DateTime.Now.AddMinutes(4);
+			Dictionary<Form, IAsyncResult> acting = new Dictionary<Form, IAsyncResult>();
 			Thread user = new Thread(delegate()
 			{
-				while (!done)
+				while (!done && !finished())
 				{
 					Thread.Sleep(300);
+					if (DateTime.Now > deadline.AddMinutes(2))
+						Environment.FailFast("Add Content test: the windows still answer nothing after " + failure);
 					Form[] forms = new Form[Application.OpenForms.Count];
 					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
 					catch (ArgumentException) { continue; }
 					foreach (Form form in forms)
 					{
-						if (form == null || form == main || form is GettingStarted || !form.IsHandleCreated || !form.Visible)
+						IAsyncResult before;
+						if (form == null || form == main || form is GettingStarted || !form.IsHandleCreated || !form.Visible
+							|| acting.TryGetValue(form, out before) && !before.IsCompleted)
 							continue;
 						Form shown = form;
-						shown.Invoke(new MethodInvoker(delegate()
+						try
 						{
-							try
+							acting[shown] = shown.BeginInvoke(new MethodInvoker(delegate()
 							{
-								if (shown.Text == answerYesTo)
+								try
 								{
+									if (DateTime.Now <= deadline)
+									{
+										atForm(shown);
+										return;
+									}
+									failure = failure ?? "still open after 4 minutes: " + shown.Text;
 									foreach (Control button in shown.Controls)
 										if (button.Text == "Yes")
+										{
 											((Button)button).PerformClick();
-									return;
+											return;
+										}
+									shown.Close();
 								}
-								if (!(shown is StartupScannerForm))
-									throw new InvalidOperationException(shown.Text + ": " + string.Join(" ", Array.ConvertAll(new ArrayList(shown.Controls).ToArray(), c => ((Control)c).Text)));
-								atPage(shown, ((TabControl)shown.Controls.Find("tabControlWizard", true)[0]).SelectedTab.Name);
-								StartJobTests.NextOrFinish(shown);
-							}
-							catch (Exception e)
-							{
-								failure = failure ?? e.ToString();
-								shown.Close();
-							}
-						}));
+								catch (Exception e)
+								{
+									failure = failure ?? shown.Text + ": " + e;
+									shown.Close();
+								}
+							}));
+						}
+						catch (InvalidOperationException)
+						{
+							// closed in the meantime
+						}
 					}
 				}
 			});
 			user.Start();
-			((MenuItem)Field(main, "menuItemFirstScan")).PerformClick();
+			command();
 			done = true;
 			user.Join();
 			Assert.True(failure == null, failure);
+		}
+
+		/// <summary>
+		/// Tools → Add Content from the main window, the user acting on each page of the wizard
+		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
+		/// Any other window (an error message) fails the test, but for the questions titled answerYesTo.
+		/// </summary>
+		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage, params string[] answerYesTo)
+		{
+			User(main, ((MenuItem)Field(main, "menuItemFirstScan")).PerformClick, () => false, delegate(Form shown)
+			{
+				if (Array.IndexOf(answerYesTo, shown.Text) >= 0)
+				{
+					foreach (Control button in shown.Controls)
+						if (button.Text == "Yes")
+							((Button)button).PerformClick();
+					return;
+				}
+				if (!(shown is StartupScannerForm))
+					throw new InvalidOperationException(string.Join(" ", Array.ConvertAll(new ArrayList(shown.Controls).ToArray(), c => ((Control)c).Text)));
+				atPage(shown, ((TabControl)shown.Controls.Find("tabControlWizard", true)[0]).SelectedTab.Name);
+				if (shown.Visible)
+					StartJobTests.NextOrFinish(shown);
+			});
 		}
 
 		/// <summary>The disk page: only the given folder, found from the root drive down, is ticked.</summary>
@@ -132,11 +213,33 @@ namespace MetaDataForms.Tests
 			at.Checked = true;
 		}
 
-		/// <summary>The Outlook page: the stores are opened, which ticks their contact folders.</summary>
+		/// <summary>The Outlook page: the stores are opened, which ticks their contact folders, and the Inbox and Calendar are ticked.</summary>
 		private static void OpenStores(Form wizard)
 		{
 			foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+			{
 				store.Expand();
+				foreach (TreeNode folder in store.Nodes)
+					if (folder.Text == "Inbox" || folder.Text == "Calendar")
+						folder.Checked = true;
+			}
+		}
+
+		/// <summary>What the window lists for the folder at path, which the user opens in the tree.</summary>
+		private static List<string> Listed(MetaDataExplorerMain main, string path)
+		{
+			TreeView tree = StartJobTests.Tree(main);
+			TreeNode at = null;
+			foreach (string part in path.Split('\\'))
+			{
+				at = Find(at == null ? tree.Nodes : at.Nodes, part);
+				at.Expand();
+			}
+			tree.SelectedNode = at;
+			List<string> names = new List<string>();
+			foreach (ListViewItem item in ((ListView)Field(main, "listViewMain")).Items)
+				names.Add(item.Text);
+			return names;
 		}
 
 		/// <summary>The folder tree of the database under path, with the items of each folder.</summary>
@@ -172,131 +275,153 @@ namespace MetaDataForms.Tests
 		}
 
 		[Fact]
-		public void ClearDataScansTheChosenFolderAndOutlookContactsAndDropsTheOldItems()
+		public void ClearDataScansTheChosenFolderAndOutlookFoldersAndDropsTheOldItems()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				FillOutlook();
+				string old = FillFolder("old.txt");
+				string folder = FillFolder("notes.txt", "Reports/report.txt", "Letters/letter.doc");
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					FillOutlook();
-					string old = FillFolder("old.txt");
-					string folder = FillFolder("notes.txt", "Reports/report.txt", "Letters/letter.doc");
-					StartProgram(delegate(MetaDataExplorerMain main)
-					{
-						MetaDatabase db = (MetaDatabase)Field(main, "db");
-						ClearAndScan(main, old);
-						Assert.Contains("[old.txt]", Dump(db, @"Jalrolio\Scanned Content"));
-						ClearAndScan(main, folder);
-						string scanned = Dump(db, @"Jalrolio\Scanned Content");
-						Assert.Equal("Scanned Content:\n  /: [letter.doc] [notes.txt] [report.txt]\n    tmp: [letter.doc] [notes.txt] [report.txt]\n"
-							+ "      " + Path.GetFileName(folder) + ": [letter.doc] [notes.txt] [report.txt]\n        Letters: [letter.doc]\n        Reports: [report.txt]\n", scanned);
-						Assert.Equal("Contacts: [Lee, Ann]\n  Lee, Ann: [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items\Contacts"));
-						// The window shows the one root again, at the calendar.
-						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
-						Assert.StartsWith(@"Jalrolio\Calendar", StartJobTests.Tree(main).SelectedNode.FullPath);
-					});
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					ClearAndScan(main, old);
+					Assert.Contains("[old.txt]", Dump(db, @"Jalrolio\Scanned Content"));
+					ClearAndScan(main, folder);
+					string scanned = Dump(db, @"Jalrolio\Scanned Content");
+					Assert.Equal("Scanned Content:\n  /: [letter.doc] [notes.txt] [report.txt]\n    tmp: [letter.doc] [notes.txt] [report.txt]\n"
+						+ "      " + Path.GetFileName(folder) + ": [letter.doc] [notes.txt] [report.txt]\n        Letters: [letter.doc]\n        Reports: [report.txt]\n", scanned);
+					Assert.Equal("Contacts: [Ann Lee] [Lee, Ann]\n  Lee, Ann: [Ann Lee] [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items\Contacts"));
+					// The window shows the one root again, at the calendar.
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					Assert.StartsWith(@"Jalrolio\Calendar", StartJobTests.Tree(main).SelectedNode.FullPath);
+					// Without an Outlook listener the Inbox and Calendar ticked beside the contacts
+					// are scanned too: the mail and the appointment list under Today with the files,
+					// the mail also in its sender's contact folder and at its date.
+					Assert.Equal(new string[] {"Ann Lee", "Dentist", "letter.doc", "notes.txt", "report.txt"}, Listed(main, @"Jalrolio\Calendar\Today"));
+					Assert.Equal(new string[] {"Ann Lee", "Lee, Ann"}, Listed(main, @"Jalrolio\Outlook Items\Contacts\Lee, Ann"));
+					Assert.Contains("Ann Lee", Listed(main, @"Jalrolio\Outlook Items\Outlook Calendar\" + DateTime.Now.ToString(@"yyyy\\MMMM\\dd")));
 				});
-			}
+			});
 		}
 
 		[Fact]
 		public void AddDataFilesTheNewFolderUnderScannedContentBesideTheOldItems()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				FillOutlook();
+				string old = FillFolder("old.txt");
+				string folder = FillFolder("notes.txt", "Reports/report.txt");
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					FillOutlook();
-					string old = FillFolder("old.txt");
-					string folder = FillFolder("notes.txt", "Reports/report.txt");
-					StartProgram(delegate(MetaDataExplorerMain main)
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					ClearAndScan(main, old);
+					AddContent(main, delegate(Form wizard, string page)
 					{
-						MetaDatabase db = (MetaDatabase)Field(main, "db");
-						ClearAndScan(main, old);
-						AddContent(main, delegate(Form wizard, string page)
-						{
-							if (page == "tabPageRescan")
-								Assert.True(((RadioButton)wizard.Controls.Find("radioButtonAddData", true)[0]).Checked);
-							else if (page == "tabPageDisk")
-								TickFolder(wizard, folder);
-						});
-						string scanned = Dump(db, @"Jalrolio\Scanned Content");
-						Assert.Contains("[old.txt]", scanned);
-						Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
-						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+						if (page == "tabPageRescan")
+							Assert.True(((RadioButton)wizard.Controls.Find("radioButtonAddData", true)[0]).Checked);
+						else if (page == "tabPageDisk")
+							TickFolder(wizard, folder);
 					});
+					string scanned = Dump(db, @"Jalrolio\Scanned Content");
+					Assert.Contains("[old.txt]", scanned);
+					Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
-			}
+			});
 		}
 
 		[Fact]
-		public void CancelInMidScanStopsTheFileThreadAndARescanFinishes()
+		public void CancelInMidScanStopsTheFileThreadAndARerunFinishesIt()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				string[] files = new string[2000];
+				for (int i = 0; i < files.Length; i++)
+					files[i] = "Many/file" + i + ".txt";
+				string folder = FillFolder(files);
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					string[] files = new string[2000];
-					for (int i = 0; i < files.Length; i++)
-						files[i] = "Many/file" + i + ".txt";
-					string folder = FillFolder(files);
-					StartProgram(delegate(MetaDataExplorerMain main)
+					Thread cancelled = null;
+					string afterCancel = null, restored = null;
+					bool rerun = false;
+					Action<Form, string> user = delegate(Form wizard, string page)
 					{
-						Thread cancelled = null;
-						string afterCancel = null;
-						AddContent(main, delegate(Form wizard, string page)
+						Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
+						Thread scan = (Thread)Field(wizard, "fileThread");
+						if (page == "tabPageRescan" && afterCancel == null)
+							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
+						else if (page == "tabPageRescan")
+							rerun = ((RadioButton)wizard.Controls.Find("radioButtonRerun", true)[0]).Checked = true;
+						else if (page == "tabPageDisk" && afterCancel == null)
+							TickFolder(wizard, folder);
+						else if (page == "tabPageDisk" && rerun && restored == null)
 						{
-							Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
-							Thread scan = (Thread)Field(wizard, "fileThread");
-							if (page == "tabPageRescan")
-								((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
-							else if (page == "tabPageDisk")
-								TickFolder(wizard, folder);
-							else if (cancelled == null && scan != null && scan.IsAlive)
+							// The cancelled scan's folder is ticked again, beside the first scan's
+							// defaults, which the user leaves out again.
+							TreeNode at = Find(((TreeView)wizard.Controls.Find("tvcDisks", true)[0]).Nodes, "/");
+							foreach (string part in folder.Trim('/').Split('/'))
 							{
-								cancelled = scan;
-								wizard.BeginInvoke(new MethodInvoker(((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick));
+								at.Expand();
+								at = Find(at.Nodes, part);
 							}
-							else if (cancelled != null && afterCancel == null && next.Text == "Rescan")
-								afterCancel = cancelled.Join(5000) + " " + wizard.Controls.Find("labelPhase", true)[0].Text;
-						}, "Cancel Scan");
-						Assert.Equal("True Scan cancelled by user.", afterCancel);
-						MetaDatabase db = (MetaDatabase)Field(main, "db");
-						Assert.Contains("    Many: [file0.txt] ", Dump(db, @"Jalrolio\Scanned Content"));
-						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
-					});
+							restored = at.Text + " " + at.Checked;
+							foreach (TreeNode top in ((TreeView)wizard.Controls.Find("tvcDisks", true)[0]).Nodes)
+								if (top.Text != "/")
+									top.Checked = false;
+						}
+						else if (cancelled == null && scan != null && scan.IsAlive)
+						{
+							cancelled = scan;
+							wizard.BeginInvoke(new MethodInvoker(((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick));
+						}
+						else if (cancelled != null && afterCancel == null && next.Text == "Rescan")
+						{
+							afterCancel = cancelled.Join(5000) + " " + wizard.Controls.Find("labelPhase", true)[0].Text;
+							// The user closes the wizard, to restart the cancelled scan later.
+							((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick();
+						}
+					};
+					// What the cancelled scan left may not be one root: the window offers a new scan.
+					AddContent(main, user, "Cancel Scan", "Error");
+					Assert.Equal("True Scan cancelled by user.", afterCancel);
+					if (!rerun)
+						AddContent(main, user);
+					Assert.Equal(Path.GetFileName(folder) + " True", restored);
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					// The rerun cleared what the cancelled scan had filed, and filed every file once.
+					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\') + @"\Many").IndexId).Count);
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
-			}
+			});
 		}
 
 		[Fact]
 		public void TheHiddenActBranchFilesTheActDatabase()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				string folder = FillFolder("notes.txt");
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					string folder = FillFolder("notes.txt");
-					StartProgram(delegate(MetaDataExplorerMain main)
+					AddContent(main, delegate(Form wizard, string page)
 					{
-						AddContent(main, delegate(Form wizard, string page)
+						if (page == "tabPageRescan")
+							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
+						else if (page == "tabPageDisk")
+							TickFolder(wizard, folder);
+						else if (page == "tabPageConfirm")
 						{
-							if (page == "tabPageRescan")
-								((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
-							else if (page == "tabPageDisk")
-								TickFolder(wizard, folder);
-							else if (page == "tabPageConfirm")
-							{
-								// The ACT! page's file box and the check box it sets, both out of the user's reach.
-								wizard.Controls.Find("tb_FileName", true)[0].Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
-								((CheckBox)wizard.Controls.Find("checkBoxAct", true)[0]).Checked = true;
-							}
-						});
-						Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
-						Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
+							// The ACT! page's file box and the check box it sets, both out of the user's reach.
+							wizard.Controls.Find("tb_FileName", true)[0].Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+							((CheckBox)wizard.Controls.Find("checkBoxAct", true)[0]).Checked = true;
+						}
 					});
+					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
+					Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
 				});
-			}
+			});
 		}
 
 		/// <summary>
@@ -334,35 +459,32 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void TheNewsPageSubscribesTheChosenFeeds()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				string folder = FillFolder("notes.txt");
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					string folder = FillFolder("notes.txt");
-					StartProgram(delegate(MetaDataExplorerMain main)
+					IWebProxy configured = WebRequest.DefaultWebProxy;
+					List<string> asked = ServeFeeds();
+					// Clear Data, so that Add Content starts anew at its first page, where the
+					// advanced scan leads through the news page.
+					((MenuItem)Field(main, "menuItemClearData")).PerformClick();
+					AddContent(main, delegate(Form wizard, string page)
 					{
-						IWebProxy configured = WebRequest.DefaultWebProxy;
-						List<string> asked = ServeFeeds();
-						// Clear Data, so that Add Content starts anew at its first page, where the
-						// advanced scan leads through the news page.
-						((MenuItem)Field(main, "menuItemClearData")).PerformClick();
-						AddContent(main, delegate(Form wizard, string page)
-						{
-							if (page == "tabPageWelcome")
-								((RadioButton)wizard.Controls.Find("radioButtonAdvancedScan", true)[0]).Checked = true;
-							else if (page == "tabPageDisk")
-								TickFolder(wizard, folder);
-							else if (page == "tabPageGroups")
-								foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
-									((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
-						}, "Continue?");
-						WebRequest.DefaultWebProxy = configured;
-						lock (asked)
-							Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
-						Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
-					});
+						if (page == "tabPageWelcome")
+							((RadioButton)wizard.Controls.Find("radioButtonAdvancedScan", true)[0]).Checked = true;
+						else if (page == "tabPageDisk")
+							TickFolder(wizard, folder);
+						else if (page == "tabPageGroups")
+							foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
+								((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
+					}, "Continue?");
+					WebRequest.DefaultWebProxy = configured;
+					lock (asked)
+						Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
+					Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
 				});
-			}
+			});
 		}
 
 		/// <summary>
@@ -371,91 +493,66 @@ namespace MetaDataForms.Tests
 		/// </summary>
 		private static string RunScannerForm(MetaDataExplorerMain main, string menuItem, Action<Form> fill)
 		{
-			string status = null, failure = null;
+			string status = null;
 			bool started = false;
-			Thread user = new Thread(delegate()
+			User(main, ((MenuItem)Field(main, menuItem)).PerformClick, () => status != null, delegate(Form form)
 			{
-				while (status == null && failure == null)
+				Button close = (Button)((Control)Field(form, "buttonClose"));
+				if (!started)
 				{
-					Thread.Sleep(300);
-					Form[] forms = new Form[Application.OpenForms.Count];
-					try { ((ICollection)Application.OpenForms).CopyTo(forms, 0); }
-					catch (ArgumentException) { continue; }
-					foreach (Form form in forms)
-						if (form != null && form != main && !(form is GettingStarted) && form.IsHandleCreated && form.Visible)
-							form.Invoke(new MethodInvoker(delegate()
-							{
-								try
-								{
-									Button close = (Button)((Control)Field(form, "buttonClose"));
-									if (!started)
-									{
-										fill(form);
-										started = true;
-										((Button)(Field(form, "buttonScan") ?? Field(form, "buttonCreate"))).PerformClick();
-									}
-									else if (close.Enabled && close.Text == "Close")
-									{
-										status = ((Control)Field(form, "labelStatus")).Text;
-										close.PerformClick();
-									}
-								}
-								catch (Exception e)
-								{
-									failure = form.Text + ": " + e;
-									form.Close();
-								}
-							}));
+					fill(form);
+					started = true;
+					((Button)(Field(form, "buttonScan") ?? Field(form, "buttonCreate"))).PerformClick();
+				}
+				else if (close.Enabled && close.Text == "Close")
+				{
+					status = ((Control)Field(form, "labelStatus")).Text;
+					close.PerformClick();
 				}
 			});
-			user.Start();
-			((MenuItem)Field(main, menuItem)).PerformClick();
-			user.Join();
-			Assert.True(failure == null, failure);
 			return status;
 		}
 
 		[Fact]
 		public void HiddenScannerFormsFileWhatTheirScannersFind()
 		{
-			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
+			Run(delegate(string server)
 			{
-				sqlServer.Run(delegate(string server)
+				FillOutlook();
+				string folder = FillFolder("plan.txt", "Drafts/draft.doc");
+				string mail = FillFolder("m1.eml");
+				File.WriteAllText(Path.Combine(mail, "m1.eml"), "From: Bob <bob@example.org>\nTo: ann@example.org\nSubject: Invoice\nDate: Wed, 2 Jul 2003 16:30:00 +0000\n\nDue soon.\n");
+				Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mail);
+				// The MAPI32 stand-in named as the mail client, as its install step (the build) does.
+				Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@"Software\Clients\Mail").SetValue("", "Mapi32 Mail");
+				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					FillOutlook();
-					string folder = FillFolder("plan.txt", "Drafts/draft.doc");
-					string mail = FillFolder("m1.eml");
-					File.WriteAllText(Path.Combine(mail, "m1.eml"), "From: Bob <bob@example.org>\nTo: ann@example.org\nSubject: Invoice\nDate: Wed, 2 Jul 2003 16:30:00 +0000\n\nDue soon.\n");
-					Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", mail);
-					StartProgram(delegate(MetaDataExplorerMain main)
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					Assert.Equal("Finished: 2 files scanned.", RunScannerForm(main, "menuItemScan", delegate(Form form) { ((Control)Field(form, "textBoxFolder")).Text = folder; }));
+					Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, Path.GetFileName(folder)));
+					Assert.Equal("Finished: 3 records scanned.", RunScannerForm(main, "menuItemActScanner", delegate(Form form) { ((Control)Field(form, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml"); }));
+					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, "ACT! Data"));
+					Assert.Equal("Finished: 1 items scanned.", RunScannerForm(main, "menuItemOutlookScanner", delegate(Form form)
 					{
-						MetaDatabase db = (MetaDatabase)Field(main, "db");
-						Assert.Equal("Finished: 2 files scanned.", RunScannerForm(main, "menuItemScan", delegate(Form form) { ((Control)Field(form, "textBoxFolder")).Text = folder; }));
-						Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, Path.GetFileName(folder)));
-						Assert.Equal("Finished: 3 records scanned.", RunScannerForm(main, "menuItemActScanner", delegate(Form form) { ((Control)Field(form, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml"); }));
-						Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, "ACT! Data"));
-						Assert.Equal("Finished: 1 items scanned.", RunScannerForm(main, "menuItemOutlookScanner", delegate(Form form)
+						foreach (TreeNode store in ((TreeView)Field(form, "treeViewFolders")).Nodes)
 						{
-							foreach (TreeNode store in ((TreeView)Field(form, "treeViewFolders")).Nodes)
-							{
-								store.Expand();
-								foreach (TreeNode sub in store.Nodes)
-									sub.Checked = sub.Text == "Contacts";
-							}
-						}));
-						Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, "Outlook Items"));
-						Assert.Equal("Finished: 1 messages scanned.", RunScannerForm(main, "menuItemMapiScanner", delegate(Form form) { }));
-						string client = Win32Library.MapiLibrary.GetMapiDefaultClientName();
-						Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
-						Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
-						// The folders made anew take in the roots of the scans.
-						Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
-						Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
-						Assert.NotNull(db.GetFolderByPath("ROOT", @"Jalrolio\" + client));
-						Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
-					});
+							store.Expand();
+							foreach (TreeNode sub in store.Nodes)
+								sub.Checked = sub.Text == "Contacts";
+						}
+					}));
+					Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, "Outlook Items"));
+					Assert.Equal("Finished: 1 messages scanned.", RunScannerForm(main, "menuItemMapiScanner", delegate(Form form) { }));
+					string client = Win32Library.MapiLibrary.GetMapiDefaultClientName();
+					Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
+					Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
+					// The folders made anew take in the roots of the scans.
+					Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					Assert.NotNull(db.GetFolderByPath("ROOT", @"Jalrolio\" + client));
+					Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
 				});
-			}
+			});
 		}
 
 		private static void StartProgram(Action<MetaDataExplorerMain> atMainWindow)
