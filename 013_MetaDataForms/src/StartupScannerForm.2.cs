@@ -628,9 +628,9 @@ namespace MetaDataForms
 						nodeExpanding.Nodes.Add(node);
 						if(!this.radioButtonAddData.Checked)
 							node.Checked = nodeExpanding.Checked;
-						// In add-data mode or on a rerun a folder saved by name is restored directly. Otherwise
+						// In add-data mode a folder saved by name is restored directly. Otherwise
 						// it inherits the stored subfolder flag of its parent.
-						if((this.rerun || this.radioButtonAddData.Checked) && this.directoryList.Contains(node.EntryID))
+						if(this.radioButtonAddData.Checked && this.directoryList.Contains(node.EntryID))
 						{
 							if(!rerun)
 								node.ForeColor = Color.Blue;

@@ -281,6 +281,13 @@ namespace SqlServerStandIn
 					return false;
 				}
 				type = header[0];
+				// A pooled connection taken again asks for a reset (status 0x08): as SQL Server
+				// does, the transaction that its last user left open is rolled back.
+				if((header[1] & 0x08) != 0 && transaction != null)
+				{
+					transaction.Rollback();
+					transaction = null;
+				}
 				byte[] data = new byte[(header[2] << 8 | header[3]) - 8];
 				if(!ReadFully(data))
 				{

@@ -344,7 +344,7 @@ namespace MetaDataForms.Tests
 				StartProgram(delegate(MetaDataExplorerMain main)
 				{
 					Thread cancelled = null;
-					string afterCancel = null, restored = null;
+					string afterCancel = null;
 					bool rerun = false;
 					Action<Form, string> user = delegate(Form wizard, string page)
 					{
@@ -354,23 +354,8 @@ namespace MetaDataForms.Tests
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
 						else if (page == "tabPageRescan")
 							rerun = ((RadioButton)wizard.Controls.Find("radioButtonRerun", true)[0]).Checked = true;
-						else if (page == "tabPageDisk" && afterCancel == null)
+						else if (page == "tabPageDisk")
 							TickFolder(wizard, folder);
-						else if (page == "tabPageDisk" && rerun && restored == null)
-						{
-							// The cancelled scan's folder is ticked again, beside the first scan's
-							// defaults, which the user leaves out again.
-							TreeNode at = Find(((TreeView)wizard.Controls.Find("tvcDisks", true)[0]).Nodes, "/");
-							foreach (string part in folder.Trim('/').Split('/'))
-							{
-								at.Expand();
-								at = Find(at.Nodes, part);
-							}
-							restored = at.Text + " " + at.Checked;
-							foreach (TreeNode top in ((TreeView)wizard.Controls.Find("tvcDisks", true)[0]).Nodes)
-								if (top.Text != "/")
-									top.Checked = false;
-						}
 						else if (cancelled == null && scan != null && scan.IsAlive)
 						{
 							cancelled = scan;
@@ -388,7 +373,6 @@ namespace MetaDataForms.Tests
 					Assert.Equal("True Scan cancelled by user.", afterCancel);
 					if (!rerun)
 						AddContent(main, user);
-					Assert.Equal(Path.GetFileName(folder) + " True", restored);
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					// The rerun cleared what the cancelled scan had filed, and filed every file once.
 					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\') + @"\Many").IndexId).Count);
