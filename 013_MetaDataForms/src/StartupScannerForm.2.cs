@@ -80,7 +80,7 @@ namespace MetaDataForms
 					// to zero.
 					dataMgr.InsertBatchSize = 0;
 				}
-				if(this.radioButtonClear.Checked)
+				if(this.radioButtonClear.Checked || this.rerun)
 				{
 					// In clear mode the saved folder lists start empty, so nothing is restored or
 					// marked blue.
