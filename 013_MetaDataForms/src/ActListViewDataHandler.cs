@@ -749,9 +749,8 @@ namespace MetaDataForms
 
 				ActListViewItem lvItem = null;
 
-				// Only "Regarding", "Type" and "Modified" are filled. With the activity columns,
-				// the type and date therefore land under "Contact" and "Company", and the last two
-				// columns stay empty.
+				// The ACT! scan keeps the contact's name as the item's path (its description); the
+				// company is not kept with an activity, so its cell stays blank.
 				foreach(ColumnHeader header in this.lView.Columns)
 				{
 					switch(header.Text)
@@ -765,6 +764,12 @@ namespace MetaDataForms
 							{
 								lvItem.SubItems.Add(metaDataItem.ItemName);
 							}
+							break;
+						case "Contact":
+							lvItem.SubItems.Add(metaDataItem.ItemDescription);
+							break;
+						case "Company":
+							lvItem.SubItems.Add("");
 							break;
 						case "Type":
 

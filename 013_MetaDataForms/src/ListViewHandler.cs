@@ -777,6 +777,7 @@ namespace MetaDataForms
 		
 		public virtual void MouseDown(object sender, MouseEventArgs e)
 		{
+			contextMenuPos = new Point(e.X, e.Y);
 		}
 
 		public virtual void MouseUp(object sender, MouseEventArgs e)

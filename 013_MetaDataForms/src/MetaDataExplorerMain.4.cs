@@ -1389,6 +1389,13 @@ namespace MetaDataForms
 		{
 			try
 			{
+				// a right-button drag asks Copy Here / Move Here first
+				if ((this.dragKeyState & 2) == 2)
+				{
+					this.dragDropArgs = e;
+					this.rightButtonDragMenu.Show(this.treeViewMain, this.treeViewMain.PointToClient(new Point(e.X, e.Y)));
+				}
+				else
 				this.treeViewHandler.DragDrop(sender, e);
 			}
 			catch (System.Exception exc)

@@ -810,7 +810,7 @@ namespace MetaDataForms
 					{
 						switch (listViewHandler.CurrentNode.nodeType)
 						{
-							case MetaDataFolderType.Companies :
+							case MetaDataFolderType.MDFolder_SubDirectories :
 							case MetaDataFolderType.Contacts :
 							case MetaDataFolderType.Groupings :
 							case MetaDataFolderType.Projects :
@@ -818,10 +818,10 @@ namespace MetaDataForms
 							case MetaDataFolderType.ContactsDir :
 							case MetaDataFolderType.GroupingsDir :
 							case MetaDataFolderType.ProjectsDir :
-							case MetaDataFolderType.Company :
-							case MetaDataFolderType.Contact :
-							case MetaDataFolderType.Grouping :
-							case MetaDataFolderType.Project :
+							case MetaDataFolderType.MDAttr_Company_Directory :
+							case MetaDataFolderType.MDAttr_Person_Directory :
+							case MetaDataFolderType.MDAttr_Grouping_Directory :
+							case MetaDataFolderType.MDAttr_Project_Directory :
 
 								this.labelHold.Text = listViewHandler.CurrentNode.Text;
 								doOperation = CreateListViewHold();

@@ -26,23 +26,23 @@ namespace MetaDataForms.Tests
 			return o.GetType().GetMethod(name, Any).Invoke(o, args);
 		}
 
-		static void Click(Form main, string menuItem)
+		internal static void Click(Form main, string menuItem)
 		{
 			((MenuItem)Field(main, menuItem)).PerformClick();
 			Application.DoEvents();
 		}
 
-		static void Toolbar(Form main, string button)
+		internal static void Toolbar(Form main, string button)
 		{
 			Call(main, "tbTreeView_ButtonClick", Field(main, "tbTreeView"), new ToolBarButtonClickEventArgs((ToolBarButton)Field(main, button)));
 		}
 
-		static string Selected(Form main)
+		internal static string Selected(Form main)
 		{
 			return StartJobTests.Tree(main).SelectedNode.FullPath;
 		}
 
-		static TreeNode Node(Form main, string path)
+		internal static TreeNode Node(Form main, string path)
 		{
 			TreeNodeCollection nodes = StartJobTests.Tree(main).Nodes;
 			TreeNode found = null;
@@ -59,18 +59,18 @@ namespace MetaDataForms.Tests
 			return found;
 		}
 
-		static void Select(Form main, string path)
+		internal static void Select(Form main, string path)
 		{
 			StartJobTests.Tree(main).SelectedNode = Node(main, path);
 			Application.DoEvents();
 		}
 
-		static ListView List(Form main)
+		internal static ListView List(Form main)
 		{
 			return (ListView)main.Controls.Find("listViewMain", true)[0];
 		}
 
-		static List<string> Items(Form main)
+		internal static List<string> Items(Form main)
 		{
 			List<string> names = new List<string>();
 			foreach (ListViewItem item in List(main).Items)
@@ -83,7 +83,7 @@ namespace MetaDataForms.Tests
 		/// Puts a folder of three files (one in a sub-folder) in through the program's file
 		/// scanner, as the File Scanner window does, and refreshes the tree; returns the folder.
 		/// </summary>
-		static string ScanFolder(Form main)
+		internal static string ScanFolder(Form main)
 		{
 			string dir = Path.Combine(Path.GetTempPath(), "scan" + Guid.NewGuid().ToString("N").Substring(0, 8));
 			Directory.CreateDirectory(Path.Combine(dir, "Letters"));
@@ -98,7 +98,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>Runs a command that opens a dialog of the given type, which answer fills in and closes.</summary>
-		static void Answering(string dialog, Action<Form> answer, MethodInvoker command)
+		internal static void Answering(string dialog, Action<Form> answer, MethodInvoker command)
 		{
 			bool answered = false;
 			Timer timer = new Timer();
@@ -119,14 +119,14 @@ namespace MetaDataForms.Tests
 			Assert.True(answered, dialog + " not shown");
 		}
 
-		static void Fill(Form dialog, string name, string button)
+		internal static void Fill(Form dialog, string name, string button)
 		{
 			dialog.Controls.Find("textBoxName", true)[0].Text = name;
 			((Button)dialog.Controls.Find(button, true)[0]).PerformClick();
 		}
 
 		/// <summary>Runs a job (a static method: it crosses into the program's AppDomain) on a fresh SQL Server stand-in.</summary>
-		static void Run(Action<string> job)
+		internal static void Run(Action<string> job)
 		{
 			using (MetaDataServices.Tests.SqlServerStandIn sqlServer = new MetaDataServices.Tests.SqlServerStandIn())
 				sqlServer.Run(job);
@@ -282,14 +282,14 @@ namespace MetaDataForms.Tests
 			Run(OrganizeSelectAllCopyPasteDeleteWorkspaceAndRenameJob);
 		}
 
-		static void Yes(Form box)
+		internal static void Yes(Form box)
 		{
 			foreach (Control button in box.Controls)
 				if (button is Button && button.Text.Replace("&", "") == "Yes")
 					((Button)button).PerformClick();
 		}
 
-		static void Pick(ListView list, string name)
+		internal static void Pick(ListView list, string name)
 		{
 			list.Focus();
 			foreach (ListViewItem item in list.Items)
@@ -336,7 +336,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>Drops data on a tree folder as the tree's drop event hands it on.</summary>
-		static void Drop(Form main, TreeNode target, DataObject data)
+		internal static void Drop(Form main, TreeNode target, DataObject data)
 		{
 			TreeView tree = StartJobTests.Tree(main);
 			System.Drawing.Point at = tree.PointToScreen(target.Bounds.Location);
@@ -475,8 +475,11 @@ namespace MetaDataForms.Tests
 				Click(main, "menuItemLarge");
 				Select(main, @"ACT! Data\Acme\Smith, John\ACT! Activities");
 				Assert.Equal(View.Details, List(main).View);
-				// John Smith's call and meeting
+				// John Smith's call and meeting, a cell for each column
 				Assert.Equal(2, List(main).Items.Count);
+				ListViewItem call = List(main).Items[0].Text == "Call about the order" ? List(main).Items[0] : List(main).Items[1];
+				Assert.Equal(new string[] {"Regarding", "Contact", "Company", "Type", "Modified"}, new string[] {List(main).Columns[0].Text, List(main).Columns[1].Text, List(main).Columns[2].Text, List(main).Columns[3].Text, List(main).Columns[4].Text});
+				Assert.Equal(new string[] {"Call about the order", "Smith, John", "", "ACT! Call"}, new string[] {call.SubItems[0].Text, call.SubItems[1].Text, call.SubItems[2].Text, call.SubItems[3].Text});
 			});
 		}
 
