@@ -749,12 +749,14 @@ namespace MetaDataForms
 
 				ActListViewItem lvItem = null;
 
-				// The ACT! scan keeps the contact's name as the item's path (its description); the
+				// Fills the activity columns and the default ones (Name, Description, Modified). The
+				// ACT! scan keeps the contact's name as the item's path (its description); the
 				// company is not kept with an activity, so its cell stays blank.
 				foreach(ColumnHeader header in this.lView.Columns)
 				{
 					switch(header.Text)
 					{
+						case "Name":
 						case "Regarding":
 							if(lvItem == null)
 							{
@@ -765,6 +767,7 @@ namespace MetaDataForms
 								lvItem.SubItems.Add(metaDataItem.ItemName);
 							}
 							break;
+						case "Description":
 						case "Contact":
 							lvItem.SubItems.Add(metaDataItem.ItemDescription);
 							break;

@@ -36,7 +36,11 @@ namespace MetaDataForms
                 // other drag type falls through without changes.
                 switch(targetNode.nodeType)
 				{
-					case MetaDataFolderType.UserDefinedFolder:
+					// the folders the user makes: companies, contacts, groupings, projects
+					case MetaDataFolderType.MDAttr_Company_Directory:
+					case MetaDataFolderType.MDAttr_Person_Directory:
+					case MetaDataFolderType.MDAttr_Grouping_Directory:
+					case MetaDataFolderType.MDAttr_Project_Directory:
                         switch (dragObjectType)
 						{
 							case "URL":

@@ -159,17 +159,15 @@ namespace MetaDataForms.Tests
 		{
 			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 			{
-				ScanFolder(main);
-				Select(main, @"Jalrolio\Calendar\Today");
-				Assert.Equal(3, Items(main).Count);
+				Select(main, @"Jalrolio\Groupings\Family");
+				Assert.Empty(Items(main));
 				string file = Path.Combine(Path.GetTempPath(), "later" + Guid.NewGuid().ToString("N").Substring(0, 8) + ".txt");
 				File.WriteAllText(file, "filed later");
-				// filed under Today by the drop command, outside the list
-				TreeNode today = StartJobTests.Tree(main).SelectedNode;
+				// filed under Family by the drop command, outside the list
 				DataObject data = new DataObject();
 				data.SetData(DataFormats.FileDrop, new string[] {file});
-				((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).DragDropOutsideObject((ExplorerNode)today, "FileObject", data);
-				Assert.Equal(3, Items(main).Count);
+				((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).DragDropOutsideObject((ExplorerNode)StartJobTests.Tree(main).SelectedNode, "FileObject", data);
+				Assert.Empty(Items(main));
 				Click(main, "menuItemRefresh");
 				Assert.Contains(Path.GetFileName(file), Items(main));
 			});

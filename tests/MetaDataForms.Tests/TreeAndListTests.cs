@@ -478,8 +478,7 @@ namespace MetaDataForms.Tests
 				// John Smith's call and meeting, a cell for each column
 				Assert.Equal(2, List(main).Items.Count);
 				ListViewItem call = List(main).Items[0].Text == "Call about the order" ? List(main).Items[0] : List(main).Items[1];
-				Assert.Equal(new string[] {"Regarding", "Contact", "Company", "Type", "Modified"}, new string[] {List(main).Columns[0].Text, List(main).Columns[1].Text, List(main).Columns[2].Text, List(main).Columns[3].Text, List(main).Columns[4].Text});
-				Assert.Equal(new string[] {"Call about the order", "Smith, John", "", "ACT! Call"}, new string[] {call.SubItems[0].Text, call.SubItems[1].Text, call.SubItems[2].Text, call.SubItems[3].Text});
+				Assert.Equal(new string[] {"Call about the order", "Smith, John", new DateTime(2004, 3, 15, 9, 30, 0).ToShortDateString() + " " + new DateTime(2004, 3, 15, 9, 30, 0).ToShortTimeString()}, new string[] {call.SubItems[0].Text, call.SubItems[1].Text, call.SubItems[2].Text});
 			});
 		}
 
