@@ -1392,6 +1392,8 @@ namespace MetaDataForms
 				// a right-button drag asks Copy Here / Move Here first
 				if ((this.dragKeyState & 2) == 2)
 				{
+					// the drag ends here: the menu's command does the drop
+					this.treeViewHandler.DragLeave(sender, e);
 					this.dragDropArgs = e;
 					this.rightButtonDragMenu.Show(this.treeViewMain, this.treeViewMain.PointToClient(new Point(e.X, e.Y)));
 				}

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
+using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 using static MetaDataForms.Tests.TreeAndListTests;
@@ -170,6 +171,77 @@ namespace MetaDataForms.Tests
 				Assert.Empty(Items(main));
 				Click(main, "menuItemRefresh");
 				Assert.Contains(Path.GetFileName(file), Items(main));
+			});
+		}
+
+		/// <summary>Drags the list's selection with the right button onto a tree folder and picks a command of the menu that shows.</summary>
+		static void RightDrag(Form main, TreeNode target, string command)
+		{
+			ListView list = List(main);
+			ListViewSelectedClipboardCollection dragged = new ListViewSelectedClipboardCollection();
+			dragged.ListViewItems = list.SelectedItems;
+			dragged.CurrentTreeNode = (ExplorerNode)StartJobTests.Tree(main).SelectedNode;
+			DataObject data = new DataObject();
+			data.SetData(typeof(ListViewSelectedClipboardCollection), dragged);
+			TreeView tree = StartJobTests.Tree(main);
+			Point at = tree.PointToScreen(target.Bounds.Location);
+			Call(main, "treeViewMain_DragEnter", tree, new DragEventArgs(data, 2, at.X + 2, at.Y + 2, DragDropEffects.All, DragDropEffects.Copy));
+			ContextMenu menu = (ContextMenu)Field(main, "rightButtonDragMenu");
+			bool shown = false;
+			string error = null;
+			Timer timer = new Timer();
+			timer.Interval = 300;
+			timer.Tick += delegate(object sender, EventArgs e)
+			{
+				// an error message instead of the menu fails the drag
+				foreach (Form form in new System.Collections.ArrayList(Application.OpenForms))
+					if (form.Visible && form != main && !(form is GettingStarted))
+					{
+						error = form.Text;
+						form.Close();
+					}
+				// the user clicks the command: the menu closes and the command runs
+				Control window = (Control)typeof(Menu).GetField("Wnd", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(menu);
+				if (window != null && window.Visible)
+				{
+					shown = true;
+					window.Hide();
+				}
+			};
+			timer.Start();
+			Call(main, "treeViewMain_DragDrop", tree, new DragEventArgs(data, 0, at.X + 2, at.Y + 2, DragDropEffects.All, DragDropEffects.Copy));
+			Assert.True(shown, "the Copy Here / Move Here menu shows");
+			((MenuItem)Field(main, command)).PerformClick();
+			Application.DoEvents();
+			timer.Dispose();
+			Assert.True(error == null, error);
+		}
+
+		[Fact]
+		public void RightDragOfListItemsAsksCopyHereOrMoveHere()
+		{
+			Run(RightDragOfListItemsAsksCopyHereOrMoveHereJob);
+		}
+
+		static void RightDragOfListItemsAsksCopyHereOrMoveHereJob(string server)
+		{
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				ScanFolder(main);
+				ListView list = List(main);
+				TreeNode family = Node(main, @"Jalrolio\Groupings\Family");
+				TreeNode friends = Node(main, @"Jalrolio\Groupings\Friends");
+				Select(main, @"Jalrolio\Projects");
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "dear.txt");
+				RightDrag(main, family, "menuItemCopyHere");
+				Select(main, @"Jalrolio\Groupings\Family");
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+				Select(main, @"Jalrolio\Calendar\Today");
+				Pick(list, "notes.doc");
+				RightDrag(main, friends, "menuItemMoveHere");
+				Assert.Equal(@"Jalrolio\Groupings\Friends", Selected(main));
+				Assert.Equal(new string[] {"notes.doc"}, Items(main));
 			});
 		}
 	}
