@@ -156,21 +156,35 @@ namespace MetaDataForms.Tests
 			Run(RefreshShowsWhatWasFiledAfterTheListWasShownJob);
 		}
 
+		/// <summary>Files a new file under a folder through the drop command, outside the list; returns its name.</summary>
+		static string FileUnder(Form main, TreeNode folder)
+		{
+			string file = Path.Combine(Path.GetTempPath(), "later" + Guid.NewGuid().ToString("N").Substring(0, 8) + ".txt");
+			File.WriteAllText(file, "filed later");
+			DataObject data = new DataObject();
+			data.SetData(DataFormats.FileDrop, new string[] {file});
+			((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).DragDropOutsideObject((ExplorerNode)folder, "FileObject", data);
+			return Path.GetFileName(file);
+		}
+
 		static void RefreshShowsWhatWasFiledAfterTheListWasShownJob(string server)
 		{
 			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 			{
 				Select(main, @"Jalrolio\Groupings\Family");
 				Assert.Empty(Items(main));
-				string file = Path.Combine(Path.GetTempPath(), "later" + Guid.NewGuid().ToString("N").Substring(0, 8) + ".txt");
-				File.WriteAllText(file, "filed later");
-				// filed under Family by the drop command, outside the list
-				DataObject data = new DataObject();
-				data.SetData(DataFormats.FileDrop, new string[] {file});
-				((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).DragDropOutsideObject((ExplorerNode)StartJobTests.Tree(main).SelectedNode, "FileObject", data);
+				string first = FileUnder(main, Node(main, @"Jalrolio\Groupings\Family"));
 				Assert.Empty(Items(main));
 				Click(main, "menuItemRefresh");
-				Assert.Contains(Path.GetFileName(file), Items(main));
+				Assert.Contains(first, Items(main));
+				// Refresh All rebuilds the tree and shows the start folder, the calendar's Today
+				Select(main, @"Jalrolio\Calendar\Today");
+				Assert.Contains(first, Items(main));
+				string second = FileUnder(main, Node(main, @"Jalrolio\Groupings\Family"));
+				Assert.DoesNotContain(second, Items(main));
+				Click(main, "menuItemRefreshAll");
+				Assert.Equal(@"Jalrolio\Calendar\Today", Selected(main));
+				Assert.Contains(second, Items(main));
 			});
 		}
 
