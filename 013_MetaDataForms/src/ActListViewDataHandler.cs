@@ -749,13 +749,14 @@ namespace MetaDataForms
 
 				ActListViewItem lvItem = null;
 
-				// Only "Regarding", "Type" and "Modified" are filled. With the activity columns,
-				// the type and date therefore land under "Contact" and "Company", and the last two
-				// columns stay empty.
+				// Fills the activity columns and the default ones (Name, Description, Modified). The
+				// ACT! scan keeps the contact's name as the item's path (its description); the
+				// company is not kept with an activity, so its cell stays blank.
 				foreach(ColumnHeader header in this.lView.Columns)
 				{
 					switch(header.Text)
 					{
+						case "Name":
 						case "Regarding":
 							if(lvItem == null)
 							{
@@ -765,6 +766,13 @@ namespace MetaDataForms
 							{
 								lvItem.SubItems.Add(metaDataItem.ItemName);
 							}
+							break;
+						case "Description":
+						case "Contact":
+							lvItem.SubItems.Add(metaDataItem.ItemDescription);
+							break;
+						case "Company":
+							lvItem.SubItems.Add("");
 							break;
 						case "Type":
 
