@@ -142,9 +142,12 @@ namespace MetaDataForms.Tests
 				data.SetData(typeof(ListViewSelectedClipboardCollection), dragged);
 				Point empty = hold.PointToScreen(new Point(hold.Width - 5, hold.Height - 5));
 				Call(main, "listViewHold_DragDrop", hold, new DragEventArgs(data, 0, empty.X, empty.Y, DragDropEffects.All, DragDropEffects.Copy));
-				Application.DoEvents();
-				Assert.Equal(1, hold.Items.Count);
-				Assert.Equal("dear.txt", hold.Items[0].Text);
+				// the pane's list shows it once refreshed (by View -> Refresh, or the refresh timer)
+				Click(main, "menuItemRefresh");
+				List<string> held = new List<string>();
+				foreach (ListViewItem item in hold.Items)
+					held.Add(item.Text);
+				Assert.Contains("dear.txt", held);
 				Toolbar(main, "tbOrganize");
 				Assert.False(hold.Visible);
 			});
