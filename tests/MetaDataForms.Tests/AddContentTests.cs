@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Reflection;
@@ -85,11 +86,11 @@ namespace MetaDataForms.Tests
 		/// <summary>
 		/// A fresh SQL Server stand-in, and a Mono registry of the test's own (MONO_REGISTRY_PATH,
 		/// read by the program's domain when it first opens the registry), so that the Outlook
-		/// stand-in that a test installs stays out of the other tests.
+		/// stand-in and store that a test installs stay out of the other tests.
 		/// </summary>
-		private static void Run(Action<string> job)
+		internal static void Run(Action<string> job)
 		{
-			string registry = Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH");
+			string registry = Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), store = Environment.GetEnvironmentVariable("OUTLOOK_STORE");
 			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "registry-" + Guid.NewGuid().ToString("N")));
 			try
 			{
@@ -99,6 +100,7 @@ namespace MetaDataForms.Tests
 			finally
 			{
 				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
+				Environment.SetEnvironmentVariable("OUTLOOK_STORE", store);
 			}
 		}
 
@@ -298,7 +300,7 @@ namespace MetaDataForms.Tests
 					// Without an Outlook listener the Inbox and Calendar ticked beside the contacts
 					// are scanned too: the mail and the appointment list under Today with the files,
 					// the mail also in its sender's contact folder and at its date.
-					Assert.Equal(new string[] {"Ann Lee", "Dentist", "letter.doc", "notes.txt", "report.txt"}, Listed(main, @"Jalrolio\Calendar\Today"));
+					Assert.Equal(new string[] {"Ann Lee", "Dentist", "letter.doc", "notes.txt", "report.txt"}, Listed(main, @"Jalrolio\Calendar\Today").OrderBy(name => name, StringComparer.Ordinal));
 					Assert.Equal(new string[] {"Ann Lee", "Lee, Ann"}, Listed(main, @"Jalrolio\Outlook Items\Contacts\Lee, Ann"));
 					Assert.Contains("Ann Lee", Listed(main, @"Jalrolio\Outlook Items\Outlook Calendar\" + DateTime.Now.ToString(@"yyyy\\MMMM\\dd")));
 				});

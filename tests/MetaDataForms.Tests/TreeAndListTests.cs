@@ -377,7 +377,7 @@ namespace MetaDataForms.Tests
 		[Fact]
 		public void BrowseScannedOutlookFolders()
 		{
-			Run(BrowseScannedOutlookFoldersJob);
+			AddContentTests.Run(BrowseScannedOutlookFoldersJob);
 		}
 
 		static void BrowseScannedOutlookFoldersJob(string server)
