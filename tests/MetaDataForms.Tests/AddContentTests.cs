@@ -42,6 +42,17 @@ namespace MetaDataForms.Tests
 			contact.Email1Address = "ann@example.org";
 			contact.CompanyName = "Lee Ltd";
 			contact.Save();
+			MailFromAnn(outlook);
+			AppointmentItemClass appointment = (AppointmentItemClass)outlook.CreateItem(OlItemType.olAppointmentItem);
+			appointment.Subject = "Dentist";
+			appointment.Start = DateTime.Now;
+			appointment.End = DateTime.Now.AddHours(1);
+			appointment.Save();
+		}
+
+		/// <summary>A mail from Ann Lee, received now, in the store's Inbox.</summary>
+		internal static void MailFromAnn(ApplicationClass outlook)
+		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
 			mail.Subject = "Roses";
 			mail.SenderName = "Ann Lee";
@@ -50,11 +61,6 @@ namespace MetaDataForms.Tests
 			mail.Save();
 			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
 			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
-			AppointmentItemClass appointment = (AppointmentItemClass)outlook.CreateItem(OlItemType.olAppointmentItem);
-			appointment.Subject = "Dentist";
-			appointment.Start = DateTime.Now;
-			appointment.End = DateTime.Now.AddHours(1);
-			appointment.Save();
 		}
 
 		/// <summary>A disk folder with documents in sub folders.</summary>

@@ -392,14 +392,7 @@ namespace MetaDataForms.Tests
 			contact.FullName = "Ann Lee";
 			contact.Email1Address = "ann@example.org";
 			contact.Save();
-			Microsoft.Office.Interop.Outlook.MailItemClass mail = (Microsoft.Office.Interop.Outlook.MailItemClass)outlook.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem);
-			mail.Subject = "Roses";
-			mail.SenderName = "Ann Lee";
-			mail.SenderEmailAddress = "ann@example.org";
-			mail.ReceivedTime = DateTime.Now;
-			mail.Save();
-			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
-			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
+			AddContentTests.MailFromAnn(outlook);
 			Assert.Empty(Run(delegate() { Click(main, "menuItemOutlookScanner"); }, "OutlookScannerForm", delegate(Form scanner)
 			{
 				foreach (TreeNode outlookStore in Field<TreeView>(scanner, "treeViewFolders").Nodes)

@@ -98,6 +98,24 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>Runs a command that opens a dialog of the given type, which answer fills in and closes.</summary>
+		/// <summary>A hidden scanner form from its menu item: set up, Scan, wait until it has finished, Close; its status.</summary>
+		static string ScanWith(MetaDataExplorerMain main, string form, string menuItem, Action<Form> setUp)
+		{
+			string status = null;
+			Answering(form, delegate(Form scanner)
+			{
+				setUp(scanner);
+				Button scan = (Button)Field(scanner, "buttonScan");
+				scan.PerformClick();
+				DateTime deadline = DateTime.Now.AddMinutes(1);
+				while (!scan.Enabled && DateTime.Now < deadline)
+					Application.DoEvents();
+				status = ((Label)Field(scanner, "labelStatus")).Text;
+				scanner.Close();
+			}, delegate() { Click(main, menuItem); });
+			return status;
+		}
+
 		internal static void Answering(string dialog, Action<Form> answer, MethodInvoker command)
 		{
 			bool answered = false;
@@ -422,17 +440,8 @@ namespace MetaDataForms.Tests
 				string status = null;
 				StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					// the hidden MAPI Scanner: Scan, wait until it has finished, Close
-					Answering("MapiScannerForm", delegate(Form scanner)
-					{
-						Button scan = (Button)Field(scanner, "buttonScan");
-						scan.PerformClick();
-						DateTime deadline = DateTime.Now.AddMinutes(1);
-						while (!scan.Enabled && DateTime.Now < deadline)
-							Application.DoEvents();
-						status = ((Label)Field(scanner, "labelStatus")).Text;
-						scanner.Close();
-					}, delegate() { Click(main, "menuItemMapiScanner"); });
+					// the hidden MAPI Scanner
+					status = ScanWith(main, "MapiScannerForm", "menuItemMapiScanner", delegate(Form scanner) { });
 					Assert.Equal("Finished: 1 messages scanned.", status);
 					// the scan files under the mail client's name, a root beside Jalrolio
 					string client = StartJobTests.Names(StartJobTests.Tree(main).Nodes).Find(delegate(string root) { return root != "Jalrolio"; });
@@ -458,19 +467,11 @@ namespace MetaDataForms.Tests
 		{
 			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 			{
-				// the hidden ACT! Scanner over the test's ACT database: Scan, wait until it has finished, Close
-				string status = null;
-				Answering("ActScannerForm", delegate(Form scanner)
+				// the hidden ACT! Scanner over the test's ACT database
+				string status = ScanWith(main, "ActScannerForm", "menuItemActScanner", delegate(Form scanner)
 				{
 					((TextBox)Field(scanner, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
-					Button scan = (Button)Field(scanner, "buttonScan");
-					scan.PerformClick();
-					DateTime deadline = DateTime.Now.AddMinutes(1);
-					while (!scan.Enabled && DateTime.Now < deadline)
-						Application.DoEvents();
-					status = ((Label)Field(scanner, "labelStatus")).Text;
-					scanner.Close();
-				}, delegate() { Click(main, "menuItemActScanner"); });
+				});
 				Assert.Equal("Finished: 3 records scanned.", status);
 				Click(main, "menuItemLarge");
 				Select(main, @"ACT! Data\Acme\Smith, John\ACT! Activities");
