@@ -12,4 +12,11 @@ export MONO_IOMAP=all
 dotnet build MetaDataOrganizer.sln
 # The tests start the program as a new user, whose first scan ticks My Documents: under Mono that is
 # $HOME, so they get an empty home of their own rather than the machine's.
-HOME=$(mktemp -d) xvfb-run -a dotnet test MetaDataOrganizer.sln --no-build --logger "console;verbosity=normal"
+export HOME=$(mktemp -d)
+# One test project at a time; the tests and projects that failed are named again at the end.
+failed="" log=$(mktemp)
+for project in tests/*/*.*proj; do
+  xvfb-run -a dotnet test "$project" --no-build --logger "console;verbosity=normal" 2>&1 | tee -a "$log" || failed="$failed $project"
+done
+if [ -n "$failed" ]; then grep -E "^ +Failed |Test Run Aborted|crashed" "$log"; echo "Failed test projects:$failed"; exit 1; fi
+echo "All test projects passed."

@@ -664,8 +664,11 @@ namespace MetaDataForms
 						node.ImageIndex = this.sysImageList.IconIndex(folderlist[i].FullName, true);
 						node.SelectedImageIndex = node.ImageIndex;
 						// This only tests for grandchildren to decide whether a placeholder is
-						// needed. They are not loaded here.
-						DirectoryInfo[] tempfolderlist = folderlist[i].GetDirectories();
+						// needed. They are not loaded here. A folder the user may not read (on
+						// Linux, /root for a user) shows without any.
+						DirectoryInfo[] tempfolderlist = new DirectoryInfo[0];
+						try { tempfolderlist = folderlist[i].GetDirectories(); }
+						catch (UnauthorizedAccessException) { }
 						if(tempfolderlist.GetLength(0) > 0)
 						{
 							node.Nodes.Add(new TreeNode("$CHILD$"));
