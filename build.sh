@@ -13,10 +13,16 @@ dotnet build MetaDataOrganizer.sln
 # The tests start the program as a new user, whose first scan ticks My Documents: under Mono that is
 # $HOME, so they get an empty home of their own rather than the machine's.
 export HOME=$(mktemp -d)
-# One test project at a time; the tests and projects that failed are named again at the end.
-failed="" log=$(mktemp)
+# One test project at a time; the tests and projects that failed are named again at the end. A project
+# that fails is run once more: under Mono, a scan cancelled as a database reply is being read loses the
+# reply, and the Add Content cancel test then waits for it until its deadline (about one run in seven).
+failed="" retried="" log=$(mktemp)
 for project in tests/*/*.*proj; do
-  xvfb-run -a dotnet test "$project" --no-build --logger "console;verbosity=normal" 2>&1 | tee -a "$log" || failed="$failed $project"
+  for attempt in 1 2; do
+    if xvfb-run -a dotnet test "$project" --no-build --logger "console;verbosity=normal" 2>&1 | tee -a "$log"; then break; fi
+    if [ $attempt = 1 ]; then retried="$retried $project"; else failed="$failed $project"; fi
+  done
 done
-if [ -n "$failed" ]; then grep -E "^ +Failed |Test Run Aborted|crashed" "$log"; echo "Failed test projects:$failed"; exit 1; fi
+if [ -n "$retried" ]; then grep -E "^ +Failed |Test Run Aborted|crashed" "$log" || true; echo "Failed once, run again:$retried"; fi
+if [ -n "$failed" ]; then echo "Failed test projects:$failed"; exit 1; fi
 echo "All test projects passed."
