@@ -30,6 +30,12 @@ namespace MetaDataForms
 			this.db = database;
 		}
 
+		/// <summary>Whether the name is added as a project rather than a grouping.</summary>
+		public bool ProjectChosen
+		{
+			get { return this.radioButtonProject.Checked; }
+		}
+
 		private void InitializeComponent()
 		{
 			this.radioButtonGrouping = new System.Windows.Forms.RadioButton();

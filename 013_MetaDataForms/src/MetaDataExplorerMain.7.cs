@@ -357,7 +357,13 @@ namespace MetaDataForms
 			try
 			{
 				FolderWizard wiz = new FolderWizard(db);
-				wiz.ShowDialog();
+				// After Finish the root nodes are rebuilt and the tree goes to the folder of the
+				// kind made, as after the group dialog.
+				if (wiz.ShowDialog() == DialogResult.OK)
+				{
+					treeViewHandler.PopulateRootNodes();
+					this.treeViewHandler.GoToNode(wiz.ProjectChosen ? "Jalrolio\\Projects" : "Jalrolio\\Groupings");
+				}
 			}
 			catch (Exception Exc)
 			{

@@ -1294,6 +1294,12 @@ namespace MetaDataForms
                                 bool isAssociations = false;
                                 switch (node.nodeType)
                                 {
+                                    case MetaDataServices.MetaDataFolderType.MDAttr_Project_Directory:
+                                        // A project lists the folders made under it, such as its
+                                        // search folders, before its attributes.
+                                        foreach (MetaDataServices.MetaDataFolder subFolder in db.GetSubFolders(node.uniqueId))
+                                            node.Nodes.Add(NewNodeWithImages(subFolder.FolderName, subFolder.FolderId, subFolder.IndexId, subFolder.FolderType));
+                                        break;
                                     case MetaDataServices.MetaDataFolderType.MDFolder_Person_Attributes:
                                     case MetaDataServices.MetaDataFolderType.MDFolder_Persons:
                                         isAssociations = true;

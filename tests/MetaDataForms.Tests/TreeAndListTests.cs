@@ -282,6 +282,13 @@ namespace MetaDataForms.Tests
 				Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, companies.Bounds.X + 2, companies.Bounds.Y + 2, 0));
 				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Acme", "buttonOK"); }, delegate() { Click(main, "menuItemContextTVAddNew"); });
 				Assert.Contains("Acme", StartJobTests.Names(Node(main, @"Jalrolio\Companies").Nodes));
+				// Groupings and Projects open the folder wizard; what it made shows at once, in the tree and the list
+				TreeNode groupings = Node(main, @"Jalrolio\Groupings");
+				Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, groupings.Bounds.X + 2, groupings.Bounds.Y + 2, 0));
+				Answering("FolderWizard", delegate(Form dialog) { Fill(dialog, "Book Club", "buttonFinish"); }, delegate() { Click(main, "menuItemContextTVAddNew"); });
+				Assert.Equal(@"Jalrolio\Groupings", Selected(main));
+				Assert.Contains("Book Club", Items(main));
+				Assert.Contains("Book Club", StartJobTests.Names(Node(main, @"Jalrolio\Groupings").Nodes));
 				TreeNode projects = Node(main, @"Jalrolio\Projects");
 				Call(main, "treeViewMain_MouseDown", StartJobTests.Tree(main), new MouseEventArgs(MouseButtons.Right, 1, projects.Bounds.X + 2, projects.Bounds.Y + 2, 0));
 				Answering("FolderWizard", delegate(Form dialog)
@@ -289,8 +296,21 @@ namespace MetaDataForms.Tests
 					((RadioButton)dialog.Controls.Find("radioButtonProject", true)[0]).Checked = true;
 					Fill(dialog, "Launch", "buttonFinish");
 				}, delegate() { Click(main, "menuItemContextTVAddNew"); });
-				Click(main, "menuItemRefreshAll");
+				Assert.Equal(@"Jalrolio\Projects", Selected(main));
+				Assert.Contains("Launch", Items(main));
 				Assert.Contains("Launch", StartJobTests.Names(Node(main, @"Jalrolio\Projects").Nodes));
+				// a search folder made on the project shows under it and lists what carries the project
+				Select(main, @"Jalrolio\Projects\Launch");
+				MetaDataManager manager = new MetaDataManager((MetaDatabase)Field(main, "db"), (MetaDataRuleServer)Field(main, "ruleServer"), 0);
+				manager.AttachItemToIndex((string)Field(Node(main, @"Jalrolio\Projects\Launch"), "indexId"), manager.CreateItem("/tmp/plan.txt", "plan.txt", 10, DateTime.Now, "Text Document"));
+				Answering("MetaDataSearchFolderForm", delegate(Form dialog)
+				{
+					((TextBox)Field(dialog, "textBoxName")).Text = "Launch news";
+					((Button)Field(dialog, "buttonOK")).PerformClick();
+				}, delegate() { Toolbar(main, "tbMetaDataSearch"); });
+				Assert.Contains("Launch news", StartJobTests.Names(Node(main, @"Jalrolio\Projects\Launch").Nodes));
+				Select(main, @"Jalrolio\Projects\Launch\Launch news");
+				Assert.Equal(new string[] {"plan.txt"}, Items(main));
 			});
 		}
 
