@@ -240,6 +240,7 @@ namespace MetaDataForms.Tests
 
 						Click(main, "menuItemAbout");
 						Form about = Find("AboutScreen");
+						Assert.Equal("Version 1.0", Field<Label>(about, "labelVersion").Text);
 						Assert.Equal("Unregistered copy", Field<Label>(about, "labelLicense").Text);
 						about.Close();
 
