@@ -1645,7 +1645,7 @@ namespace MetaDataForms
 					case MetaDataFolderType.MDDate_LastMonth:
 						db.GetAllIndexItemsForSpecialIndex(MetaDataSpecialIndexes.LastMonth, ref items);
 						break;
-					case MetaDataFolderType.MDFolder_FileGroup:
+					case MetaDataFolderType.MDFolder_Application_Attributes:
 						//get all files with the extensions of the file group
 						CommonFileExtensions groupExtensions = new CommonFileExtensions();
 						// For a file-group folder the index id holds the group name, and the
