@@ -263,9 +263,7 @@ namespace MetaDataForms
                     //now I have to do it :)
                     listBoxArray.Clear();
 
-                    // Removing items while iterating this collection can throw or skip items;
-                    // Items.Clear would also drop them all.
-                    foreach (ListViewItem item in lView.Items)
+                    foreach (ListViewItem item in new ArrayList(lView.Items))
                         item.Remove();
 
                     //get the file system items and add them to the view

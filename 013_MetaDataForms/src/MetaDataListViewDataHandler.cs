@@ -1590,7 +1590,7 @@ namespace MetaDataForms
 							if (clearListView)
 							{
 								this.listBoxArray.Clear();
-								foreach (ListViewItem lv in lView.Items)
+								foreach (ListViewItem lv in new ArrayList(lView.Items))
 									lv.Remove();
 							}
 
