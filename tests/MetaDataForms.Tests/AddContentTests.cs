@@ -64,7 +64,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>A disk folder with documents in sub folders.</summary>
-		private static string FillFolder(params string[] files)
+		internal static string FillFolder(params string[] files)
 		{
 			string folder = Path.Combine(Path.GetTempPath(), "content-" + Guid.NewGuid().ToString("N"));
 			foreach (string file in files)
@@ -207,7 +207,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>The disk page: only the given folder, found from the root drive down, is ticked.</summary>
-		private static void TickFolder(Form wizard, string folder)
+		internal static void TickFolder(Form wizard, string folder)
 		{
 			TreeView disks = (TreeView)wizard.Controls.Find("tvcDisks", true)[0];
 			foreach (TreeNode node in disks.Nodes)

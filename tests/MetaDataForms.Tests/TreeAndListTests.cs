@@ -197,6 +197,12 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 				Select(main, folder);
 				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
+				// moving back and forth, and View → Refresh, list the folder's own rows only
+				Select(main, folder + @"\Letters");
+				Assert.Equal(new string[] {"dear.txt"}, Items(main));
+				Select(main, folder);
+				Click(main, "menuItemRefresh");
+				Assert.Equal(new string[] {"budget.txt", "Letters", "notes.doc"}, Items(main));
 				Click(main, "menuItemShowAll");
 				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
 				Call(main, "listViewMain_ColumnClick", List(main), new ColumnClickEventArgs(0));
@@ -208,6 +214,38 @@ namespace MetaDataForms.Tests
 				Assert.Equal(View.LargeIcon, List(main).View);
 				Click(main, "menuItemDetails");
 				Assert.Equal(View.Details, List(main).View);
+			});
+		}
+
+		[Fact]
+		public void TypesFileGroupsListTheScannedFilesOfTheirExtensions()
+		{
+			AddContentTests.Run(TypesFileGroupsListTheScannedFilesOfTheirExtensionsJob);
+		}
+
+		static void TypesFileGroupsListTheScannedFilesOfTheirExtensionsJob(string server)
+		{
+			string folder = AddContentTests.FillFolder("Reports/plan.txt", "Reports/notes.txt", "Reports/letter.doc", "Reports/budget.xls", "Media/beach.jpg", "Media/song.mp3", "Media/photos.zip");
+			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
+			{
+				AddContentTests.AddContent(main, delegate(Form wizard, string page)
+				{
+					if (page == "tabPageDisk")
+						AddContentTests.TickFolder(wizard, folder);
+				});
+				// the scan ends on a list of all its files: a scanned folder shows its own only
+				Select(main, @"Jalrolio\Scanned Content\" + Path.GetFileName(folder) + @"\Reports");
+				Assert.Equal(new string[] {"budget.xls", "letter.doc", "notes.txt", "plan.txt"}, Items(main));
+				Select(main, @"Jalrolio\Types\Document Files");
+				Assert.Equal(new string[] {"letter.doc", "notes.txt", "plan.txt"}, Items(main));
+				Select(main, @"Jalrolio\Types\Image Files");
+				Assert.Equal(new string[] {"beach.jpg"}, Items(main));
+				Select(main, @"Jalrolio\Types\Audio Files");
+				Assert.Equal(new string[] {"song.mp3"}, Items(main));
+				Select(main, @"Jalrolio\Types\Zip Files");
+				Assert.Equal(new string[] {"photos.zip"}, Items(main));
+				Select(main, @"Jalrolio\Types\Microsoft Office Files");
+				Assert.Equal(new string[] {"budget.xls", "letter.doc"}, Items(main));
 			});
 		}
 
