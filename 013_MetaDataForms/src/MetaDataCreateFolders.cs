@@ -124,7 +124,7 @@ namespace MetaDataForms
 			this.labelGroups.Size = new System.Drawing.Size(320, 16);
 			this.labelGroups.Text = "Preset groups to create with the folders:";
 			this.checkedListBoxGroups.CheckOnClick = true;
-			this.checkedListBoxGroups.Items.AddRange(new object[] {"Personal", "Marketing", "Finance", "Sales", "HR", "Legal"});
+			this.checkedListBoxGroups.Items.AddRange(new object[] {"Personal", "Marketing", "Finance", "Account Management", "HR", "Legal"});
 			this.checkedListBoxGroups.Location = new System.Drawing.Point(12, 32);
 			this.checkedListBoxGroups.Size = new System.Drawing.Size(320, 100);
 			this.progressBar.Location = new System.Drawing.Point(12, 140);

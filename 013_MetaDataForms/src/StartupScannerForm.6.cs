@@ -289,7 +289,7 @@ namespace MetaDataForms
 
                 if (checkBoxSales.Checked)
                 {
-                    return_groups.Add("Sales");
+                    return_groups.Add("Account Management");
                 }
 
                 // An empty selection gives null rather than an empty array, so callers have to

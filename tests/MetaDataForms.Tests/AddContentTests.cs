@@ -468,13 +468,18 @@ namespace MetaDataForms.Tests
 						else if (page == "tabPageDisk")
 							TickFolder(wizard, folder);
 						else if (page == "tabPageGroups")
+						{
 							foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
 								((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
+							// The groups' box "Account Management: Leads, New Accounts ..."
+							((CheckBox)wizard.Controls.Find("checkBoxSales", true)[0]).Checked = true;
+						}
 					}, "Continue?");
 					WebRequest.DefaultWebProxy = configured;
 					lock (asked)
 						Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
 					Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
+					Assert.Equal("Projects:\n  Hot Leads:\n  Leads:\n  New Accounts:\n  Old Accounts:\n  Pending Accounts:\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\Projects"));
 				});
 			});
 		}
