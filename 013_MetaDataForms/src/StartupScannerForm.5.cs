@@ -775,7 +775,6 @@ namespace MetaDataForms
 
 
 				type = "folders";
-				// Without Outlook the email count label is left as it was.
 				if(outlookInstalled)
 				{
 					if(checkedNodesOutlook.Count == 1)
@@ -783,6 +782,10 @@ namespace MetaDataForms
 						type = "folder";
 					}
 					this.labelConfirmOutlook.Text = "You have selected "+checkedNodesOutlook.Count.ToString()+" email "+type+" to scan.";
+				}
+				else
+				{
+					this.labelConfirmOutlook.Text = "";
 				}
 
 				if(radioButtonQuickMode.Checked)
@@ -802,8 +805,8 @@ namespace MetaDataForms
 		}
 
 		/// <summary>
-		/// Prepares the ACT scan thread but does not start it. The thread is left unstarted if the
-		/// database file is missing.
+		/// Prepares the ACT scan thread but does not start it. If the database file is missing
+		/// there is no thread, and the ACT box is unticked so that the scan goes on without it.
 		/// </summary>
 		private void CreateACTScanningThread()
 		{
@@ -838,6 +841,7 @@ namespace MetaDataForms
 				else
 				{
 					MessageBox.Show("The database file "+this.tb_FileName.Text+" does not exist.  Please reselect your ACT! database.","ACT! Scanner",MessageBoxButtons.OKCancel, MessageBoxIcon.Information);
+					this.checkBoxAct.CheckState = CheckState.Unchecked;
 				}
 			}
 			catch(Exception ex)

@@ -185,7 +185,8 @@ namespace MetaDataForms.Tests
 		/// <summary>
 		/// Tools → Add Content from the main window, the user acting on each page of the wizard
 		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
-		/// Any other window (an error message) fails the test, but for the questions titled answerYesTo.
+		/// Any other window (an error message) fails the test, but for the questions (or notes, answered
+		/// OK) titled answerYesTo.
 		/// </summary>
 		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage, params string[] answerYesTo)
 		{
@@ -194,7 +195,7 @@ namespace MetaDataForms.Tests
 				if (Array.IndexOf(answerYesTo, shown.Text) >= 0)
 				{
 					foreach (Control button in shown.Controls)
-						if (button.Text == "Yes")
+						if (button.Text == "Yes" || button.Text == "OK")
 							((Button)button).PerformClick();
 					return;
 				}
@@ -397,7 +398,9 @@ namespace MetaDataForms.Tests
 				string folder = FillFolder("notes.txt");
 				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					AddContent(main, delegate(Form wizard, string page)
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					string actFile = Path.Combine(Path.GetTempPath(), "deleted-" + Guid.NewGuid().ToString("N") + ".xml");
+					Action<Form, string> user = delegate(Form wizard, string page)
 					{
 						if (page == "tabPageRescan")
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
@@ -405,12 +408,20 @@ namespace MetaDataForms.Tests
 							TickFolder(wizard, folder);
 						else if (page == "tabPageConfirm")
 						{
+							// Without Outlook the page tells of no email folders.
+							Assert.Equal("", wizard.Controls.Find("labelConfirmOutlook", true)[0].Text);
 							// The ACT! page's file box and the check box it sets, both out of the user's reach.
-							wizard.Controls.Find("tb_FileName", true)[0].Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+							wizard.Controls.Find("tb_FileName", true)[0].Text = actFile;
 							((CheckBox)wizard.Controls.Find("checkBoxAct", true)[0]).Checked = true;
 						}
-					});
-					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
+					};
+					// A file deleted since it was chosen: the wizard says so and scans the rest.
+					AddContent(main, user, "ACT! Scanner");
+					Assert.Contains("[notes.txt]", Dump(db, @"Jalrolio\Scanned Content"));
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					actFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+					AddContent(main, user);
+					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, @"Jalrolio\ACT! Data"));
 					Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
 				});
 			});
