@@ -271,6 +271,33 @@ namespace MetaDataServices
 		}
 
 		/// <summary>
+		/// This method files the folders that a scan attached to the ROOT level under the start folder, where the folder creation files them: disk folders under Jalrolio\Scanned Content, the Outlook Items folder under Jalrolio (a scan that added to it found it there).  Before the first folder creation they stay at the ROOT level.
+		/// </summary>
+		public void AttachRootFoldersToStart() {
+			try {
+				FlushAll();
+				MetaDataFolder start=db.GetFolderByPath("ROOT", "Jalrolio");
+				MetaDataFolder scanned=db.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content");
+				if (start==null || scanned==null) return;
+				foreach (MetaDataFolder folder in db.GetRootFolders()) {
+					MetaDataFolder parent=null;
+					if (folder.FolderType==MetaDataFolderType.OS_Drive || folder.FolderType==MetaDataFolderType.OS_Directory) parent=scanned;
+					else if (folder.FolderType==MetaDataFolderType.Outlook) parent=start;
+					else continue;
+					db.UpdateFolderRoot(folder.FolderId, false);
+					bool attached=false;
+					foreach (MetaDataFolder sub in db.GetSubFolders(parent.FolderId))
+						attached=attached || sub.FolderId==folder.FolderId;
+					if (!attached) AttachSubFolderToFolder(parent.FolderId, folder.FolderId);
+				}
+				FlushAll();
+			} catch (Exception ex) {
+				ExceptionHandler.HandleMethodException("Error attaching root folders to the start folder", ex);
+				throw ex;
+			}
+		}
+
+		/// <summary>
 		/// This method attaches the specified attr to the specified index with the relevance that is located within the specified attr.
 		/// </summary>
 		/// <param name="index">The attribute index to attach to.</param>

@@ -69,14 +69,7 @@ namespace MetaDataServices
 			scanner.DirectoryScanStart += this.DirectoryScanStart;
 			scanner.FinishedScan += delegate(object sender, FileScanFinishedArgs e)
 			{
-				MetaDataFolder scanned = dataMgr.Database.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content");
-				foreach (MetaDataFolder folder in dataMgr.Database.GetRootFolders())
-					if (scanned != null && (folder.FolderType == MetaDataFolderType.OS_Drive || folder.FolderType == MetaDataFolderType.OS_Directory))
-					{
-						dataMgr.Database.UpdateFolderRoot(folder.FolderId, false);
-						dataMgr.AttachSubFolderToFolder(scanned.FolderId, folder.FolderId);
-					}
-				dataMgr.FlushAll();
+				dataMgr.AttachRootFoldersToStart();
 				if (FinishedScan != null)
 					FinishedScan(sender, e);
 			};

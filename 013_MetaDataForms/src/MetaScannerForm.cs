@@ -68,6 +68,7 @@ namespace MetaDataForms
 
 		private void scanner_FinishedScan(object sender, FileScanFinishedArgs e)
 		{
+			dataMgr.AttachRootFoldersToStart();
 			SetStatus("Finished: " + e.FilesProcessed + " files scanned.", true);
 		}
 

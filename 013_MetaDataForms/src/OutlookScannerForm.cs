@@ -26,13 +26,14 @@ namespace MetaDataForms
 		private System.Windows.Forms.Button buttonClose;
 
 		/// <summary>
-		/// The folders of earlier scans stay: the scanner files its items under the same
-		/// "Outlook Items" root, so the root id is not needed here.
+		/// The folders of earlier scans stay: the manager looks for what is stored, so the scanner
+		/// files its items under the same "Outlook Items" folder, and the root id is not needed here.
 		/// </summary>
 		public OutlookScannerForm(MetaDatabase db, MetaDataManager dataMgr, ImageList smallImageList, ImageList largeImageList, string outlookRootNode)
 		{
 			InitializeComponent();
 			this.dataMgr = dataMgr;
+			this.dataMgr.QueryDatabaseForData = true;
 			this.iconHandler = new FileImageHandler(smallImageList, largeImageList);
 			this.treeViewFolders.ImageList = smallImageList;
 		}
@@ -148,6 +149,7 @@ namespace MetaDataForms
 
 		private void scanner_OutlookFinishedScan(object sender, OutlookScanner.OutlookFinishedScanArgs e)
 		{
+			dataMgr.AttachRootFoldersToStart();
 			// The scanner reports the count times 10000, as the Add Content wizard reads it.
 			SetStatus("Finished: " + e.FilesProcessed / 10000 + " items scanned.", true);
 		}

@@ -473,8 +473,9 @@ namespace MetaDataForms
 							}
 							timerLocked = false;
 							System.GC.Collect();
-							// Folder creation runs only in clear mode. When adding data, the phase
-							// is marked finished with full bars.
+							// Folder creation runs only in clear mode. When adding data, the new
+							// folders are filed under Jalrolio as the folder creation files them,
+							// and the phase is marked finished with full bars.
 							if(!radioButtonAddData.Checked)
 							{
 								metaThread.Start();
@@ -482,6 +483,7 @@ namespace MetaDataForms
 							}
 							else
 							{
+								dataMgr.AttachRootFoldersToStart();
 								labelViaFolderIndicator.ImageIndex = 3;
 								labelViaFoldersIndicatorText.Text = "Finished";
 								progressBarOverall.Value = progressBarOverall.Maximum;

@@ -50,8 +50,8 @@ namespace MetaDataForms.Tests
 			appointment.Save();
 		}
 
-		/// <summary>A mail from Ann Lee, received now, in the store's Inbox.</summary>
-		internal static void MailFromAnn(ApplicationClass outlook)
+		/// <summary>A mail from Ann Lee, received now, in the store's Inbox (or the folder named).</summary>
+		internal static void MailFromAnn(ApplicationClass outlook, string folder = "Inbox")
 		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
 			mail.Subject = "Roses";
@@ -60,7 +60,7 @@ namespace MetaDataForms.Tests
 			mail.ReceivedTime = DateTime.Now;
 			mail.Save();
 			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
-			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
+			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, folder, mail.EntryID + ".item"));
 		}
 
 		/// <summary>A disk folder with documents in sub folders.</summary>
@@ -326,13 +326,24 @@ namespace MetaDataForms.Tests
 				{
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					ClearAndScan(main, old);
+					// A mail folder made in Outlook after the first scan.
+					Directory.CreateDirectory(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Orders"));
+					MailFromAnn(new ApplicationClass(), "Orders");
 					AddContent(main, delegate(Form wizard, string page)
 					{
 						if (page == "tabPageRescan")
 							Assert.True(((RadioButton)wizard.Controls.Find("radioButtonAddData", true)[0]).Checked);
 						else if (page == "tabPageDisk")
 							TickFolder(wizard, folder);
+						else if (page == "tabPageOutlook")
+							foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+							{
+								store.Expand();
+								Find(store.Nodes, "Orders").Checked = true;
+							}
 					});
+					// The new mail folder is filed under the Outlook Items that the first scan made.
+					Assert.Contains("\n  Orders: [Ann Lee]\n", Dump(db, @"Jalrolio\Outlook Items"));
 					string scanned = Dump(db, @"Jalrolio\Scanned Content");
 					Assert.Contains("[old.txt]", scanned);
 					Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
@@ -537,7 +548,8 @@ namespace MetaDataForms.Tests
 				{
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					Assert.Equal("Finished: 2 files scanned.", RunScannerForm(main, "menuItemScan", delegate(Form form) { ((Control)Field(form, "textBoxFolder")).Text = folder; }));
-					Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, Path.GetFileName(folder)));
+					// The File and Outlook Scanners file under Jalrolio, as the wizard's scan does.
+					Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, @"Jalrolio\Scanned Content\" + Path.GetFileName(folder)));
 					Assert.Equal("Finished: 3 records scanned.", RunScannerForm(main, "menuItemActScanner", delegate(Form form) { ((Control)Field(form, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml"); }));
 					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, "ACT! Data"));
 					Assert.Equal("Finished: 1 items scanned.", RunScannerForm(main, "menuItemOutlookScanner", delegate(Form form)
@@ -549,11 +561,11 @@ namespace MetaDataForms.Tests
 								sub.Checked = sub.Text == "Contacts";
 						}
 					}));
-					Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, "Outlook Items"));
+					Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items"));
 					Assert.Equal("Finished: 1 messages scanned.", RunScannerForm(main, "menuItemMapiScanner", delegate(Form form) { }));
 					string client = Win32Library.MapiLibrary.GetMapiDefaultClientName();
 					Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
-					Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
+					Assert.Equal(new string[] {"ACT! Data", "Jalrolio", client}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
 					// The folders made anew take in the roots of the scans.
 					Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
