@@ -413,12 +413,6 @@ namespace MetaDataForms
 					desktopNode.Nodes.Add(new TreeNode("$CHILD$"));
 				}
 				}
-				if (this.rerun)
-				{
-					// On a rerun the meaning of autoselect is inverted, so the defaults are only
-					// auto-checked in the opposite case.
-					autoselect = !autoselect;
-				}
 				if (Directory.Exists(desktopPath)) {
 				if (autoselect)
 				{
@@ -532,12 +526,37 @@ namespace MetaDataForms
 						}
 					}
 				}
+				// On a rerun the saved folders below the top nodes are checked again as well.
+				if (this.rerun)
+					for(int i = 0; i < this.tvcDisks.Nodes.Count; i++)
+						this.CheckSavedSubNodes_disk(this.tvcDisks.Nodes[i]);
 			}
 			catch(Exception ex)
 			{
 				ExceptionHandler.HandleMethodException("Error populating the list view with the list of OutlookFolder", ex);
 			}
 			return;
+		}
+		/// <summary>
+		/// Fills in each node on the path of a saved folder, after the node itself was checked or
+		/// left as saved, so that the saved sub folders come back checked and the others not.
+		/// </summary>
+		private void CheckSavedSubNodes_disk(TreeNode treeNode)
+		{
+			DiskNode node = treeNode as DiskNode;
+			if(node == null)
+				return;
+			string below = node.EntryID.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
+			foreach(string saved in this.directoryList.Keys)
+			{
+				if(saved.StartsWith(below))
+				{
+					this.PopulateSubNodes_disk(node);
+					foreach(TreeNode child in node.Nodes)
+						this.CheckSavedSubNodes_disk(child);
+					break;
+				}
+			}
 		}
 		//This should be to close to private void PopulateTreeView()
 		//except that we issue many GetSubFolderInfo calls rather than just one
@@ -626,11 +645,11 @@ namespace MetaDataForms
 							continue;
 						DiskNode node = new DiskNode(folderlist[i].Name, folderlist[i].FullName, folderlist[i].FullName, true, false);
 						nodeExpanding.Nodes.Add(node);
-						if(!this.radioButtonAddData.Checked)
+						if(!this.radioButtonAddData.Checked && !this.rerun)
 							node.Checked = nodeExpanding.Checked;
-						// In add-data mode a folder saved by name is restored directly. Otherwise
-						// it inherits the stored subfolder flag of its parent.
-						if(this.radioButtonAddData.Checked && this.directoryList.Contains(node.EntryID))
+						// In add-data mode or on a rerun a folder saved by name is restored
+						// directly. Otherwise it inherits the stored subfolder flag of its parent.
+						if((this.rerun || this.radioButtonAddData.Checked) && this.directoryList.Contains(node.EntryID))
 						{
 							if(!rerun)
 								node.ForeColor = Color.Blue;

@@ -695,6 +695,9 @@ namespace MetaDataForms
 						//to make sure screen isn't cleared more than once
 						if (lastrescanoption == "none" || lastrescanoption == "clear")
 						{							
+							// The nodes of the trees shown before go with them, so that the
+							// checked nodes are those of the trees filled in anew.
+							checkedNodesDisk.Clear();
 							tvcDisks.Nodes.Clear();
 							
 							//Get last scanned directory list
@@ -703,6 +706,7 @@ namespace MetaDataForms
 							//get last scanned outlook folders
 							if (outlookInstalled)
 							{
+								checkedNodesOutlook.Clear();
 								outlookFolderList = mdPref.GetPrefHashtable("SCANNED OUTLOOK FOLDERS");
 								//populate items in folder list
 								PopulateTreeView();

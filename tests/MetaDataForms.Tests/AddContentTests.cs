@@ -208,7 +208,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>The disk page: only the given folder, found from the root drive down, is ticked.</summary>
-		private static void TickFolder(Form wizard, string folder)
+		private static TreeNode TickFolder(Form wizard, string folder)
 		{
 			TreeView disks = (TreeView)wizard.Controls.Find("tvcDisks", true)[0];
 			foreach (TreeNode node in disks.Nodes)
@@ -220,6 +220,7 @@ namespace MetaDataForms.Tests
 				at = Find(at.Nodes, part);
 			}
 			at.Checked = true;
+			return at;
 		}
 
 		/// <summary>The Outlook page: the stores are opened, which ticks their contact folders, and the Inbox and Calendar are ticked.</summary>
@@ -357,9 +358,11 @@ namespace MetaDataForms.Tests
 		{
 			Run(delegate(string server)
 			{
-				string[] files = new string[2000];
-				for (int i = 0; i < files.Length; i++)
+				FillOutlook();
+				string[] files = new string[2001];
+				for (int i = 0; i < 2000; i++)
 					files[i] = "Many/file" + i + ".txt";
+				files[2000] = "Skipped/skipped.txt";
 				string folder = FillFolder(files);
 				StartProgram(delegate(MetaDataExplorerMain main)
 				{
@@ -374,8 +377,13 @@ namespace MetaDataForms.Tests
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
 						else if (page == "tabPageRescan")
 							rerun = ((RadioButton)wizard.Controls.Find("radioButtonRerun", true)[0]).Checked = true;
-						else if (page == "tabPageDisk")
-							TickFolder(wizard, folder);
+						else if (page == "tabPageDisk" && afterCancel == null)
+						{
+							// The folder without its sub folder Skipped; the rerun ticks nothing.
+							TreeNode ticked = TickFolder(wizard, folder);
+							ticked.Expand();
+							Find(ticked.Nodes, "Skipped").Checked = false;
+						}
 						else if (cancelled == null && scan != null && scan.IsAlive)
 						{
 							cancelled = scan;
@@ -394,8 +402,12 @@ namespace MetaDataForms.Tests
 					if (!rerun)
 						AddContent(main, user);
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
-					// The rerun cleared what the cancelled scan had filed, and filed every file once.
-					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\') + @"\Many").IndexId).Count);
+					// The rerun cleared what the cancelled scan had filed, and filed every file once,
+					// over the folders saved for the cancelled scan, disk and Outlook.
+					string scanned = @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\');
+					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", scanned + @"\Many").IndexId).Count);
+					Assert.Null(db.GetFolderByPath("ROOT", scanned + @"\Skipped"));
+					Assert.Equal("Contacts: [Ann Lee] [Lee, Ann]\n  Lee, Ann: [Ann Lee] [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items\Contacts"));
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
 			});
