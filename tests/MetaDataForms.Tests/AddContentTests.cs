@@ -327,27 +327,31 @@ namespace MetaDataForms.Tests
 				{
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					ClearAndScan(main, old);
-					// A mail folder made in Outlook after the first scan.
-					Directory.CreateDirectory(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Orders"));
-					MailFromAnn(new ApplicationClass(), "Orders");
 					AddContent(main, delegate(Form wizard, string page)
 					{
 						if (page == "tabPageRescan")
 							Assert.True(((RadioButton)wizard.Controls.Find("radioButtonAddData", true)[0]).Checked);
 						else if (page == "tabPageDisk")
 							TickFolder(wizard, folder);
-						else if (page == "tabPageOutlook")
+					});
+					string scanned = Dump(db, @"Jalrolio\Scanned Content");
+					Assert.Contains("[old.txt]", scanned);
+					Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					// A mail folder made in Outlook since, added alone: it is filed under the
+					// Outlook Items that the first scan made, and the tree keeps its one root.
+					Directory.CreateDirectory(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Orders"));
+					MailFromAnn(new ApplicationClass(), "Orders");
+					AddContent(main, delegate(Form wizard, string page)
+					{
+						if (page == "tabPageOutlook")
 							foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
 							{
 								store.Expand();
 								Find(store.Nodes, "Orders").Checked = true;
 							}
 					});
-					// The new mail folder is filed under the Outlook Items that the first scan made.
 					Assert.Contains("\n  Orders: [Ann Lee]\n", Dump(db, @"Jalrolio\Outlook Items"));
-					string scanned = Dump(db, @"Jalrolio\Scanned Content");
-					Assert.Contains("[old.txt]", scanned);
-					Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
 			});
