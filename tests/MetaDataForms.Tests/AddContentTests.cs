@@ -50,8 +50,8 @@ namespace MetaDataForms.Tests
 			appointment.Save();
 		}
 
-		/// <summary>A mail from Ann Lee, received now, in the store's Inbox.</summary>
-		internal static void MailFromAnn(ApplicationClass outlook)
+		/// <summary>A mail from Ann Lee, received now, in the store's Inbox (or the folder named).</summary>
+		internal static void MailFromAnn(ApplicationClass outlook, string folder = "Inbox")
 		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
 			mail.Subject = "Roses";
@@ -60,7 +60,7 @@ namespace MetaDataForms.Tests
 			mail.ReceivedTime = DateTime.Now;
 			mail.Save();
 			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
-			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, "Inbox", mail.EntryID + ".item"));
+			File.Move(Path.Combine(store, "Drafts", mail.EntryID + ".item"), Path.Combine(store, folder, mail.EntryID + ".item"));
 		}
 
 		/// <summary>A disk folder with documents in sub folders.</summary>
@@ -185,7 +185,8 @@ namespace MetaDataForms.Tests
 		/// <summary>
 		/// Tools → Add Content from the main window, the user acting on each page of the wizard
 		/// (atPage gets the wizard and its page's name) and going on with Next, then Finished.
-		/// Any other window (an error message) fails the test, but for the questions titled answerYesTo.
+		/// Any other window (an error message) fails the test, but for the questions (or notes, answered
+		/// OK) titled answerYesTo.
 		/// </summary>
 		internal static void AddContent(MetaDataExplorerMain main, Action<Form, string> atPage, params string[] answerYesTo)
 		{
@@ -194,7 +195,7 @@ namespace MetaDataForms.Tests
 				if (Array.IndexOf(answerYesTo, shown.Text) >= 0)
 				{
 					foreach (Control button in shown.Controls)
-						if (button.Text == "Yes")
+						if (button.Text == "Yes" || button.Text == "OK")
 							((Button)button).PerformClick();
 					return;
 				}
@@ -207,7 +208,7 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>The disk page: only the given folder, found from the root drive down, is ticked.</summary>
-		internal static void TickFolder(Form wizard, string folder)
+		internal static TreeNode TickFolder(Form wizard, string folder)
 		{
 			TreeView disks = (TreeView)wizard.Controls.Find("tvcDisks", true)[0];
 			foreach (TreeNode node in disks.Nodes)
@@ -219,6 +220,7 @@ namespace MetaDataForms.Tests
 				at = Find(at.Nodes, part);
 			}
 			at.Checked = true;
+			return at;
 		}
 
 		/// <summary>The Outlook page: the stores are opened, which ticks their contact folders, and the Inbox and Calendar are ticked.</summary>
@@ -336,6 +338,21 @@ namespace MetaDataForms.Tests
 					Assert.Contains("[old.txt]", scanned);
 					Assert.Contains("\n  " + Path.GetFileName(folder) + ": [notes.txt] [report.txt]\n    Reports: [report.txt]\n", scanned);
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					// A mail folder made in Outlook since, added alone: it is filed under the
+					// Outlook Items that the first scan made, and the tree keeps its one root.
+					Directory.CreateDirectory(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Orders"));
+					MailFromAnn(new ApplicationClass(), "Orders");
+					AddContent(main, delegate(Form wizard, string page)
+					{
+						if (page == "tabPageOutlook")
+							foreach (TreeNode store in ((TreeView)wizard.Controls.Find("tvcOutlook", true)[0]).Nodes)
+							{
+								store.Expand();
+								Find(store.Nodes, "Orders").Checked = true;
+							}
+					});
+					Assert.Contains("\n  Orders: [Ann Lee]\n", Dump(db, @"Jalrolio\Outlook Items"));
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
 			});
 		}
@@ -345,9 +362,11 @@ namespace MetaDataForms.Tests
 		{
 			Run(delegate(string server)
 			{
-				string[] files = new string[2000];
-				for (int i = 0; i < files.Length; i++)
+				FillOutlook();
+				string[] files = new string[2001];
+				for (int i = 0; i < 2000; i++)
 					files[i] = "Many/file" + i + ".txt";
+				files[2000] = "Skipped/skipped.txt";
 				string folder = FillFolder(files);
 				StartProgram(delegate(MetaDataExplorerMain main)
 				{
@@ -362,8 +381,13 @@ namespace MetaDataForms.Tests
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
 						else if (page == "tabPageRescan")
 							rerun = ((RadioButton)wizard.Controls.Find("radioButtonRerun", true)[0]).Checked = true;
-						else if (page == "tabPageDisk")
-							TickFolder(wizard, folder);
+						else if (page == "tabPageDisk" && afterCancel == null)
+						{
+							// The folder without its sub folder Skipped; the rerun ticks nothing.
+							TreeNode ticked = TickFolder(wizard, folder);
+							ticked.Expand();
+							Find(ticked.Nodes, "Skipped").Checked = false;
+						}
 						else if (cancelled == null && scan != null && scan.IsAlive)
 						{
 							cancelled = scan;
@@ -382,8 +406,12 @@ namespace MetaDataForms.Tests
 					if (!rerun)
 						AddContent(main, user);
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
-					// The rerun cleared what the cancelled scan had filed, and filed every file once.
-					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\') + @"\Many").IndexId).Count);
+					// The rerun cleared what the cancelled scan had filed, and filed every file once,
+					// over the folders saved for the cancelled scan, disk and Outlook.
+					string scanned = @"Jalrolio\Scanned Content\/" + folder.Replace('/', '\\');
+					Assert.Equal(2000, db.GetAllIndexItems(db.GetFolderByPath("ROOT", scanned + @"\Many").IndexId).Count);
+					Assert.Null(db.GetFolderByPath("ROOT", scanned + @"\Skipped"));
+					Assert.Equal("Contacts: [Ann Lee] [Lee, Ann]\n  Lee, Ann: [Ann Lee] [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items\Contacts"));
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 				});
 			});
@@ -397,7 +425,9 @@ namespace MetaDataForms.Tests
 				string folder = FillFolder("notes.txt");
 				StartProgram(delegate(MetaDataExplorerMain main)
 				{
-					AddContent(main, delegate(Form wizard, string page)
+					MetaDatabase db = (MetaDatabase)Field(main, "db");
+					string actFile = Path.Combine(Path.GetTempPath(), "deleted-" + Guid.NewGuid().ToString("N") + ".xml");
+					Action<Form, string> user = delegate(Form wizard, string page)
 					{
 						if (page == "tabPageRescan")
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
@@ -405,12 +435,20 @@ namespace MetaDataForms.Tests
 							TickFolder(wizard, folder);
 						else if (page == "tabPageConfirm")
 						{
+							// Without Outlook the page tells of no email folders.
+							Assert.Equal("", wizard.Controls.Find("labelConfirmOutlook", true)[0].Text);
 							// The ACT! page's file box and the check box it sets, both out of the user's reach.
-							wizard.Controls.Find("tb_FileName", true)[0].Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+							wizard.Controls.Find("tb_FileName", true)[0].Text = actFile;
 							((CheckBox)wizard.Controls.Find("checkBoxAct", true)[0]).Checked = true;
 						}
-					});
-					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
+					};
+					// A file deleted since it was chosen: the wizard says so and scans the rest.
+					AddContent(main, user, "ACT! Scanner");
+					Assert.Contains("[notes.txt]", Dump(db, @"Jalrolio\Scanned Content"));
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					actFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+					AddContent(main, user);
+					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, @"Jalrolio\ACT! Data"));
 					Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
 				});
 			});
@@ -468,13 +506,18 @@ namespace MetaDataForms.Tests
 						else if (page == "tabPageDisk")
 							TickFolder(wizard, folder);
 						else if (page == "tabPageGroups")
+						{
 							foreach (string site in new string[] {"Cnet", "WPPolitics", "Yahoo", "ESPN", "BBC", "WSJMarkets"})
 								((CheckBox)wizard.Controls.Find("checkBox" + site, true)[0]).Checked = site == "Cnet" || site == "BBC";
+							// The groups' box "Account Management: Leads, New Accounts ..."
+							((CheckBox)wizard.Controls.Find("checkBoxSales", true)[0]).Checked = true;
+						}
 					}, "Continue?");
 					WebRequest.DefaultWebProxy = configured;
 					lock (asked)
 						Assert.Equal(new string[] {"http://news.bbc.co.uk/rss/newsonline_world_edition/front_page/rss091.xml", "http://news.com.com/2547-1_3-0-5.xml"}, new SortedSet<string>(asked));
 					Assert.Equal("News Sites:\n  BBC News | News Front Page | World Edition: [news.bbc.co.uk]\n  CNET News.com: [news.com.com]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\News Sites"));
+					Assert.Equal("Projects:\n  Hot Leads:\n  Leads:\n  New Accounts:\n  Old Accounts:\n  Pending Accounts:\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\Projects"));
 				});
 			});
 		}
@@ -521,7 +564,8 @@ namespace MetaDataForms.Tests
 				{
 					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					Assert.Equal("Finished: 2 files scanned.", RunScannerForm(main, "menuItemScan", delegate(Form form) { ((Control)Field(form, "textBoxFolder")).Text = folder; }));
-					Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, Path.GetFileName(folder)));
+					// The File and Outlook Scanners file under Jalrolio, as the wizard's scan does.
+					Assert.Equal(Path.GetFileName(folder) + ": [draft.doc] [plan.txt]\n  Drafts: [draft.doc]\n", Dump(db, @"Jalrolio\Scanned Content\" + Path.GetFileName(folder)));
 					Assert.Equal("Finished: 3 records scanned.", RunScannerForm(main, "menuItemActScanner", delegate(Form form) { ((Control)Field(form, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml"); }));
 					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, "ACT! Data"));
 					Assert.Equal("Finished: 1 items scanned.", RunScannerForm(main, "menuItemOutlookScanner", delegate(Form form)
@@ -533,11 +577,11 @@ namespace MetaDataForms.Tests
 								sub.Checked = sub.Text == "Contacts";
 						}
 					}));
-					Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, "Outlook Items"));
+					Assert.Contains("\n  Contacts: [Lee, Ann]\n", Dump(db, @"Jalrolio\Outlook Items"));
 					Assert.Equal("Finished: 1 messages scanned.", RunScannerForm(main, "menuItemMapiScanner", delegate(Form form) { }));
 					string client = Win32Library.MapiLibrary.GetMapiDefaultClientName();
 					Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
-					Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
+					Assert.Equal(new string[] {"ACT! Data", "Jalrolio", client}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
 					// The folders made anew take in the roots of the scans.
 					Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
