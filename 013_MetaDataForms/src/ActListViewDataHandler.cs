@@ -195,6 +195,7 @@ namespace MetaDataForms
 					}
 					
 					break;
+				case "FILE":
 				case "ACT! Note":
 					try
 					{
@@ -301,6 +302,8 @@ namespace MetaDataForms
 						case "ACT! Activity":
 							AddActivityItem(item);
 							break;
+						// The ACT! scan files a note's attachment that exists as a "FILE" item.
+						case "FILE":
 						case "ACT! Note":
 							this.AddNoteItem(item);
 							break;
@@ -856,6 +859,7 @@ namespace MetaDataForms
 				{
 					switch(header.Text)
 					{
+						case "Name":
 						case "Subject":
 							if(lvItem == null)
 							{
@@ -865,6 +869,13 @@ namespace MetaDataForms
 							{
 								lvItem.SubItems.Add(metaDataItem.ItemName);
 							}
+							break;
+						case "Description":
+						case "Contact":
+							lvItem.SubItems.Add(metaDataItem.ItemDescription);
+							break;
+						case "Company":
+							lvItem.SubItems.Add("");
 							break;
 						case "Type":
 

@@ -425,6 +425,12 @@ namespace MetaDataForms
 						break;
 					}
 				}
+				// Add Content's folder creation moves "ACT! Data" under Jalrolio.
+				MetaDataFolder actFolder = null;
+				if(actRootNode == null)
+					actFolder = db.GetFolderByPath("ROOT", @"Jalrolio\ACT! Data");
+				if(actFolder != null)
+					actRootNode = actFolder.FolderId;
 				// With no "ACT! Data" root there is nothing to delete, so scanning starts without
 				// asking. Otherwise the user must confirm, and the default button is No.
 				if(actRootNode == null)
@@ -440,6 +446,14 @@ namespace MetaDataForms
 					ActScannerForm actScanner = new ActScannerForm(db, mdManager, actRootNode);
 					actScanner.ShowDialog();
 					actScanner.Dispose();
+					// The rescan of the folders under Jalrolio takes their place there.
+					MetaDataFolder rescanned = db.GetFolderByPath("ROOT", "ACT! Data");
+					if(actFolder != null && rescanned != null)
+					{
+						db.UpdateFolderRoot(rescanned.FolderId, false);
+						mdManager.AttachSubFolderToFolder(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, rescanned.FolderId);
+						mdManager.FlushAll();
+					}
 					treeViewHandler.PopulateRootNodes();
 				}
 			}

@@ -412,6 +412,16 @@ namespace MetaDataForms.Tests
 					});
 					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
 					Assert.Contains("ACT! Data", StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes));
+					// The hidden ACT! Scanner, over the database the wizard saved, warns and files it anew in place of those folders.
+					string warning = null;
+					TreeAndListTests.Answering("MessageBoxForm", delegate(Form box) { warning = box.Text; TreeAndListTests.Yes(box); }, delegate()
+					{
+						Assert.Equal("Finished: 3 records scanned.", TreeAndListTests.ScanWith(main, "ActScannerForm", "menuItemActScanner", delegate(Form scanner) { }));
+					});
+					Assert.Equal("WARNING!", warning);
+					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
+					Assert.Single(StartJobTests.Names(StartJobTests.Tree(main).Nodes[0].Nodes).FindAll(name => name == "ACT! Data"));
+					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump((MetaDatabase)Field(main, "db"), @"Jalrolio\ACT! Data"));
 				});
 			});
 		}

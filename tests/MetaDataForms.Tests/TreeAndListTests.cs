@@ -99,7 +99,7 @@ namespace MetaDataForms.Tests
 
 		/// <summary>Runs a command that opens a dialog of the given type, which answer fills in and closes.</summary>
 		/// <summary>A hidden scanner form from its menu item: set up, Scan, wait until it has finished, Close; its status.</summary>
-		static string ScanWith(MetaDataExplorerMain main, string form, string menuItem, Action<Form> setUp)
+		internal static string ScanWith(MetaDataExplorerMain main, string form, string menuItem, Action<Form> setUp)
 		{
 			string status = null;
 			Answering(form, delegate(Form scanner)
@@ -472,6 +472,24 @@ namespace MetaDataForms.Tests
 			Run(BrowseScannedActRecordsJob);
 		}
 
+		/// <summary>The test's ACT database in a folder of its own, beside the file that its attachment note names.</summary>
+		static string ActDatabase()
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "act-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(folder);
+			File.WriteAllText(Path.Combine(folder, "contract.txt"), "signed");
+			File.WriteAllText(Path.Combine(folder, "ActDatabase.xml"), File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml")).Replace(">contract.txt<", ">" + Path.Combine(folder, "contract.txt") + "<"));
+			return Path.Combine(folder, "ActDatabase.xml");
+		}
+
+		static string[] Cells(ListViewItem row)
+		{
+			List<string> cells = new List<string>();
+			foreach (ListViewItem.ListViewSubItem cell in row.SubItems)
+				cells.Add(cell.Text);
+			return cells.ToArray();
+		}
+
 		static void BrowseScannedActRecordsJob(string server)
 		{
 			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
@@ -479,7 +497,7 @@ namespace MetaDataForms.Tests
 				// the hidden ACT! Scanner over the test's ACT database
 				string status = ScanWith(main, "ActScannerForm", "menuItemActScanner", delegate(Form scanner)
 				{
-					((TextBox)Field(scanner, "textBoxFile")).Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml");
+					((TextBox)Field(scanner, "textBoxFile")).Text = ActDatabase();
 				});
 				Assert.Equal("Finished: 3 records scanned.", status);
 				Click(main, "menuItemLarge");
@@ -488,7 +506,22 @@ namespace MetaDataForms.Tests
 				// John Smith's call and meeting, a cell for each column
 				Assert.Equal(2, List(main).Items.Count);
 				ListViewItem call = List(main).Items[0].Text == "Call about the order" ? List(main).Items[0] : List(main).Items[1];
-				Assert.Equal(new string[] {"Call about the order", "Smith, John", new DateTime(2004, 3, 15, 9, 30, 0).ToShortDateString() + " " + new DateTime(2004, 3, 15, 9, 30, 0).ToShortTimeString()}, new string[] {call.SubItems[0].Text, call.SubItems[1].Text, call.SubItems[2].Text});
+				Assert.Equal(new string[] {"Call about the order", "Smith, John", new DateTime(2004, 3, 15, 9, 30, 0).ToShortDateString() + " " + new DateTime(2004, 3, 15, 9, 30, 0).ToShortTimeString()}, Cells(call));
+				// his note, with its subject and contact
+				Select(main, @"ACT! Data\Acme\Smith, John\ACT! Notes");
+				Assert.Equal(new string[] {"Order confirmed by phone", "Smith, John", new DateTime(2004, 3, 15, 10, 0, 0).ToShortDateString() + " " + new DateTime(2004, 3, 15, 10, 0, 0).ToShortTimeString()}, Cells(List(main).Items[0]));
+				// Mary Jones' attachment note is listed by its file, and opens her record in ACT!
+				Select(main, @"ACT! Data\Unfiled Contacts\Jones, Mary\ACT! Notes");
+				Assert.Equal(new string[] {"contract.txt"}, Items(main));
+				Pick(List(main), "contract.txt");
+				Call(Field(main, "listViewHandler"), "DoubleClick", List(main), EventArgs.Empty);
+				Form act = null;
+				foreach (Form form in Application.OpenForms)
+					if (form.Visible && form.Text == "ACT! - C2")
+						act = form;
+				Assert.True(act != null, "the ACT! contact view is not shown");
+				Assert.Contains("Regarding: Signed contract", act.Controls[0].Text);
+				act.Close();
 			});
 		}
 
