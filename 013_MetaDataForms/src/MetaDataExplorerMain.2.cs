@@ -443,6 +443,13 @@ namespace MetaDataForms
 				}
 				if(continueScanning)
 				{
+					// A rescan files into the indexes of the last one, which hold its items: as Add
+					// Content does over existing data, the manager looks them up.
+					if(actRootNode != null)
+					{
+						mdManager.QueryDatabaseForData = true;
+						mdManager.InsertBatchSize = 0;
+					}
 					ActScannerForm actScanner = new ActScannerForm(db, mdManager, actRootNode);
 					actScanner.ShowDialog();
 					actScanner.Dispose();
