@@ -458,7 +458,6 @@ namespace MetaDataForms.Tests
 					});
 					Assert.Equal("WARNING!", warning);
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
-					MetaDatabase db = (MetaDatabase)Field(main, "db");
 					Assert.Single(db.GetSubFolders(db.GetFolderByPath("ROOT", "Jalrolio").FolderId).Cast<MetaDataFolder>().Where(sub => sub.FolderName == "ACT! Data"));
 					Assert.Contains("\n    Smith, John: [Call about the order] [Order confirmed by phone] [Quarterly review]\n", Dump(db, @"Jalrolio\ACT! Data"));
 				});
