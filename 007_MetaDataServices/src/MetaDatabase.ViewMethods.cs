@@ -40,10 +40,11 @@ namespace MetaDataServices
 				unassignedSql = " ";
 				if (unassigned)
 				{
-					unassignedSql = "and f.fldrid not in " +
-						" (select sh.childfldrid from VPFOLDER p, " +
-						" VPFOLDERHIERARCHY sh " +
-						" where p.fldrid = sh.parentfldrid " + 
+					// A contact is left out by its name, so its own folder under Contacts goes too.
+					unassignedSql = "and f.fldrname not in " +
+						" (select c.fldrname from VPFOLDER p, " +
+						" VPFOLDERHIERARCHY sh, VPFOLDER c " +
+						" where p.fldrid = sh.parentfldrid and c.fldrid = sh.childfldrid " + 
 						" and p.fldrtype in (" + 
 						((int)MetaDataFolderType.BlackberryEmailFolder).ToString() + "," +
 						((int)MetaDataFolderType.GoodForMobilityEmailFolder).ToString() + "," +
@@ -716,7 +717,7 @@ namespace MetaDataServices
 
 				string sql = "SELECT F.FLDRNAME FROM VPFOLDER F, VPATTRINDEXELEMENT EE WHERE F.ATCID = EE.ATCID AND EE.ATID " +
 					" IN (SELECT  E.ATID FROM VPATTRINDEXELEMENT E , VPATTRINDEXOBJECT I WHERE E.ATCID " +
-					" = I.ATCID AND I.OBJID = '" + this.EscapeLiteral(outlookItemId) + "') AND FLDRTYPE IN (" + ((int)MetaDataFolderType.ContactList).ToString() +
+					" = I.ATCID AND I.OBJID = '" + this.EscapeLiteral(outlookItemId) + "') AND FLDRTYPE IN (" + ((int)MetaDataFolderType.MDAttr_Person_Directory).ToString() +
 					") GROUP BY F.FLDRNAME" ;
 				this.gIDbCommand.CommandText = sql;
 				

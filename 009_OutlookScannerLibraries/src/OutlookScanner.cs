@@ -966,7 +966,7 @@ namespace OutlookScannerLibraries
 							
 							Hashtable contactAttrList = (Hashtable)attrList.Clone();
 							
-							MetaDataAttr mda = dataMgr.CreateAttr(item.ItemName,MetaDataAttr.AttrTypes.ContactList,AttrIndexRelevance.Primary);
+							MetaDataAttr mda = dataMgr.CreateAttr(item.ItemName,MetaDataAttr.AttrTypes.Person,AttrIndexRelevance.High);
 							// After merging, two raw names can resolve to the same attribute. In
 							// that case only the address is added as an alias.
 							object descriptionObject = contactList[mda.AttrName.ToUpper()];
@@ -980,7 +980,7 @@ namespace OutlookScannerLibraries
 								MetaDataAttr descriptionAttr;
 								if((item.ItemDescription!=null)&&(item.ItemDescription.Trim().Length>0)&&(!item.ItemName.ToUpper().Equals(item.ItemDescription.ToUpper())))
 								{
-									descriptionAttr = dataMgr.CreateAttr(item.ItemDescription,MetaDataAttr.AttrTypes.ContactDescription, AttrIndexRelevance.Secondary);
+									descriptionAttr = dataMgr.CreateAttr(item.ItemDescription,MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.Normal);
 									if(!contactAttrList.Contains(descriptionAttr.AttrName.ToUpper()))
 									{
 										contactAttrList.Add(descriptionAttr.AttrName.ToUpper(),descriptionAttr);
@@ -1003,7 +1003,7 @@ namespace OutlookScannerLibraries
 									companyName = dataMgr.RuleServer.GetAttrNameByMergeAttrName(companyName);
 									if(!contactAttrList.Contains(companyName.ToUpper()))
 									{
-										MetaDataAttr companyAttr = dataMgr.CreateAttr(companyName,MetaDataAttr.AttrTypes.CompanyAttribute, AttrIndexRelevance.Primary);
+										MetaDataAttr companyAttr = dataMgr.CreateAttr(companyName,MetaDataAttr.AttrTypes.Company, AttrIndexRelevance.High);
 										if(!contactAttrList.Contains(companyAttr.AttrName.ToUpper()))
 										{
 											contactAttrList.Add(companyAttr.AttrName.ToUpper(),companyAttr);
@@ -1029,7 +1029,7 @@ namespace OutlookScannerLibraries
 									
 											if(!contactAttrList.Contains(domain.ToUpper()))
 											{
-												MetaDataAttr companyAttr = dataMgr.CreateAttr(domain, MetaDataAttr.AttrTypes.CompanyAttribute, AttrIndexRelevance.Primary);
+												MetaDataAttr companyAttr = dataMgr.CreateAttr(domain, MetaDataAttr.AttrTypes.Company, AttrIndexRelevance.High);
 												if(!contactAttrList.Contains(companyAttr.AttrName.ToUpper()))
 												{
 													contactAttrList.Add(companyAttr.AttrName.ToUpper(),companyAttr);
@@ -1091,7 +1091,7 @@ namespace OutlookScannerLibraries
 						// separate description index.
 						if((item.ItemDescription!=null)&&(item.ItemDescription.Trim().Length>0)&&(!contactList.Contains(item.ItemDescription.ToUpper())))
 						{
-							MetaDataAttr descriptionAttr = dataMgr.CreateAttr(item.ItemDescription,MetaDataAttr.AttrTypes.ContactDescription, AttrIndexRelevance.Secondary);
+							MetaDataAttr descriptionAttr = dataMgr.CreateAttr(item.ItemDescription,MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.Normal);
 							Hashtable descriptionAttrList = (Hashtable)attrList.Clone();
 							
 							if(!descriptionAttrList.Contains(descriptionAttr.AttrName.ToUpper()))
@@ -1312,14 +1312,14 @@ namespace OutlookScannerLibraries
 							
 							Hashtable itemAttrList = (Hashtable)attrList.Clone();
 							
-							// When there is no sender address, a ContactDescription synonym of the
+							// When there is no sender address, an EmailAddress synonym of the
 							// name is used. If none exists, the name itself stands in as the
 							// address.
 							if((senderEmail==null)||(senderEmail.Trim().Length==0))
 							{
 								if((senderName!=null)&&(senderName.Trim().Length>0))
 								{
-									senderEmail = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName,MetaDataAttr.AttrTypes.ContactDescription);
+									senderEmail = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName,MetaDataAttr.AttrTypes.EmailAddress);
 									if(senderEmail==null)
 									{
 										senderEmail = senderName;
@@ -1331,12 +1331,12 @@ namespace OutlookScannerLibraries
 							{
 								if((senderEmail!=null)&&(senderEmail.Trim().Length>0))
 								{
-									senderName = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderEmail, MetaDataAttr.AttrTypes.ContactList);
+									senderName = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderEmail, MetaDataAttr.AttrTypes.Person);
 								}
 							}
 							else if(senderName.IndexOf("@")>0)
 							{
-								string senderText = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName, MetaDataAttr.AttrTypes.ContactList);
+								string senderText = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName, MetaDataAttr.AttrTypes.Person);
 								if(senderText!=null)
 								{
 									if((senderEmail==null)||(senderEmail.Trim().Length==0))
@@ -1620,7 +1620,7 @@ namespace OutlookScannerLibraries
 												{
 													if((senderName!=null)&&(senderName.Trim().Length>0))
 													{
-														senderEmail = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName,MetaDataAttr.AttrTypes.ContactDescription);
+														senderEmail = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName,MetaDataAttr.AttrTypes.EmailAddress);
 														if(senderEmail==null)
 														{
 															senderEmail = senderName;
@@ -1632,7 +1632,7 @@ namespace OutlookScannerLibraries
 												{
 													if((senderEmail!=null)&&(senderEmail.Trim().Length>0))
 													{
-														senderName = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderEmail, MetaDataAttr.AttrTypes.ContactList);
+														senderName = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderEmail, MetaDataAttr.AttrTypes.Person);
 													}
 													else
 													{
@@ -1641,7 +1641,7 @@ namespace OutlookScannerLibraries
 												}
 												else if(senderName.IndexOf("@")>0)
 												{
-													string senderText = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName, MetaDataAttr.AttrTypes.ContactList);
+													string senderText = dataMgr.RuleServer.GetFirstSynonymNameForAttrName(senderName, MetaDataAttr.AttrTypes.Person);
 													if(senderText!=null)
 													{
 														if((senderEmail==null)||(senderEmail.Trim().Length==0))
@@ -1921,7 +1921,7 @@ namespace OutlookScannerLibraries
 					}
 					#endregion
 
-					MetaDataAttr to2 = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.ContactList, AttrIndexRelevance.Primary);
+					MetaDataAttr to2 = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.Person, AttrIndexRelevance.High);
 					key = to2.AttrName.ToUpper();
 					if(!localAttrList.Contains(key))
 					{
@@ -2564,27 +2564,27 @@ namespace OutlookScannerLibraries
 				{
 					if((mailItem.ItemName.ToUpper().Equals(emailKey)) && (senderKey!=null) && !emailAttrList.Contains(senderKey))
 					{
-						senderEmailAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.ContactDescription, AttrIndexRelevance.Secondary);
+						senderEmailAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.Normal);
 						emailAttrList.Add(senderKey,senderEmailAttr);
 					}
 					else
 					{
 						if((senderKey!=null) && !emailAttrList.Contains(senderKey))
 						{
-							senderAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.ContactList, AttrIndexRelevance.Primary);			
+							senderAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.Person, AttrIndexRelevance.High);			
 							emailAttrList.Add(senderKey,senderAttr);
 						}
 				
 						if(!emailAttrList.Contains(emailKey))
 						{
-							senderEmailAttr = dataMgr.CreateAttr(emailAddress, MetaDataAttr.AttrTypes.ContactDescription, AttrIndexRelevance.Secondary);
+							senderEmailAttr = dataMgr.CreateAttr(emailAddress, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.Normal);
 							// CreateAttr can hand back an attribute that already exists as a
-							// ContactList name. It is forced to ContactDescription here, and every
+							// Person name. It is forced to EmailAddress here, and every
 							// index saved for this address in unassignedEmailList gets the
 							// sender's name attribute added to it.
-							if(senderEmailAttr.AttrType==MetaDataAttr.AttrTypes.ContactList)
+							if(senderEmailAttr.AttrType==MetaDataAttr.AttrTypes.Person)
 							{
-								senderEmailAttr.AttrType = MetaDataAttr.AttrTypes.ContactDescription;
+								senderEmailAttr.AttrType = MetaDataAttr.AttrTypes.EmailAddress;
 								if(unassignedEmailList.Contains(emailKey))
 								{
 									Hashtable currentList = (Hashtable)unassignedEmailList[emailKey];
@@ -2603,7 +2603,7 @@ namespace OutlookScannerLibraries
 												indexList.Remove(mdai.AttrIndexCodeString);
 											}
 											indexList.Add(mdai.AttrIndexCodeString,mdai);
-											dataMgr.AttachAttrToIndex(mdai.AttrIndexId,senderAttr.AttrId,AttrIndexRelevance.Primary);
+											dataMgr.AttachAttrToIndex(mdai.AttrIndexId,senderAttr.AttrId,AttrIndexRelevance.High);
 										}
 									}
 									// The address has now been resolved, so later recipients with
@@ -2649,7 +2649,7 @@ namespace OutlookScannerLibraries
 							{
 								emailAttrList.Remove(domain.ToUpper());
 							}
-							MetaDataAttr domainAttr = dataMgr.CreateAttr(domain, MetaDataAttr.AttrTypes.CompanyAttribute, AttrIndexRelevance.Primary);
+							MetaDataAttr domainAttr = dataMgr.CreateAttr(domain, MetaDataAttr.AttrTypes.Company, AttrIndexRelevance.High);
 							emailAttrList.Add(domain.ToUpper(),domainAttr);															
 						}
 						else if(emailKey.Equals(senderKey))
@@ -2669,7 +2669,7 @@ namespace OutlookScannerLibraries
 				{						
 					if(!emailAttrList.Contains(senderKey))
 					{
-						senderEmailAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.ContactDescription, AttrIndexRelevance.Secondary);
+						senderEmailAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.Normal);
 						emailAttrList.Add(senderKey,senderEmailAttr);
 					}
 				}

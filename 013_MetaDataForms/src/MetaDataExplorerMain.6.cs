@@ -398,6 +398,17 @@ namespace MetaDataForms
                             // no mail. An empty list goes on to the "no address" prompt.
                             ArrayList subFolders = db.GetSubFolders(listViewItem.UniqueId);
 
+                            // A project's children are its attributes, as its tree node shows
+                            // them; groupings keep their sub-folders.
+                            if (itemType.StartsWith("MDAttr_Project"))
+                            {
+                                subFolders = new ArrayList();
+                                foreach (MetaDataVirtualFolder attr in db.GetSubAttrs(listViewItem.UniqueApplicationId))
+                                {
+                                    subFolders.Add(new MetaDataFolder(attr.AttrId, attr.FolderName, attr.FolderType, attr.IndexId));
+                                }
+                            }
+
                             if (subFolders == null)
                             {
                                 return;
@@ -416,6 +427,7 @@ namespace MetaDataForms
                                 {
                                     case MetaDataFolderType.WebMail:
                                     case MetaDataFolderType.Proposal:
+                                    case MetaDataFolderType.MDAttr_EmailAddress:
                                         {
                                             childEmails.Add(mFolder.FolderName);
                                             break;
@@ -432,6 +444,8 @@ namespace MetaDataForms
                                     case MetaDataFolderType.Grouping:
                                     case MetaDataFolderType.Faq:
                                     case MetaDataFolderType.Application:
+                                    case MetaDataFolderType.MDAttr_Company:
+                                    case MetaDataFolderType.MDAttr_Person:
                                         {
                                             ArrayList vEmailAttrs = db.GetSubAttrsByType(mFolder.IndexId, MetaDataAttr.AttrTypes.EmailAddress, AttrIndexRelevance.High);
                                             if (vEmailAttrs.Count > 0)

@@ -905,10 +905,11 @@ namespace MetaDataForms
 
 				if (mdlvItem.ItemType == "Outlook Mail")
 				{
-					// The contacts linked to the mail item are looked up by its item ID.
+					// The contacts linked to the mail item are looked up by its item ID. With none,
+					// the one empty name stays and ends in the warning below.
 					string[] contactsfound = new string[] {""};
 
-					contactsfound = db.GetContactByOutlookItemID(mdlvItem.UniqueId);
+					contactsfound = db.GetContactByOutlookItemID(mdlvItem.UniqueId) ?? contactsfound;
 
 					string selectedcontact = "";
 

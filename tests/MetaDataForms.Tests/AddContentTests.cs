@@ -43,6 +43,7 @@ namespace MetaDataForms.Tests
 			contact.CompanyName = "Lee Ltd";
 			contact.Save();
 			MailFromAnn(outlook);
+			MailFrom(outlook, "Zed Nobody", "zed@acme.example");
 			AppointmentItemClass appointment = (AppointmentItemClass)outlook.CreateItem(OlItemType.olAppointmentItem);
 			appointment.Subject = "Dentist";
 			appointment.Start = DateTime.Now;
@@ -53,10 +54,16 @@ namespace MetaDataForms.Tests
 		/// <summary>A mail from Ann Lee, received now, in the store's Inbox.</summary>
 		internal static void MailFromAnn(ApplicationClass outlook)
 		{
+			MailFrom(outlook, "Ann Lee", "ann@example.org");
+		}
+
+		/// <summary>A mail from the sender, received now, in the store's Inbox.</summary>
+		internal static void MailFrom(ApplicationClass outlook, string sender, string address)
+		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
 			mail.Subject = "Roses";
-			mail.SenderName = "Ann Lee";
-			mail.SenderEmailAddress = "ann@example.org";
+			mail.SenderName = sender;
+			mail.SenderEmailAddress = address;
 			mail.ReceivedTime = DateTime.Now;
 			mail.Save();
 			string store = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders");
@@ -250,6 +257,13 @@ namespace MetaDataForms.Tests
 			return names;
 		}
 
+		/// <summary>The folders that the tree shows under path, which the user opens.</summary>
+		private static List<string> Folders(MetaDataExplorerMain main, string path)
+		{
+			Listed(main, path);
+			return StartJobTests.Names(StartJobTests.Tree(main).SelectedNode.Nodes);
+		}
+
 		/// <summary>The folder tree of the database under path, with the items of each folder.</summary>
 		private static string Dump(MetaDatabase db, string path)
 		{
@@ -306,9 +320,21 @@ namespace MetaDataForms.Tests
 					// Without an Outlook listener the Inbox and Calendar ticked beside the contacts
 					// are scanned too: the mail and the appointment list under Today with the files,
 					// the mail also in its sender's contact folder and at its date.
-					Assert.Equal(new string[] {"Ann Lee", "Dentist", "letter.doc", "notes.txt", "report.txt"}, Listed(main, @"Jalrolio\Calendar\Today").OrderBy(name => name, StringComparer.Ordinal));
+					Assert.Equal(new string[] {"Ann Lee", "Dentist", "Zed Nobody", "letter.doc", "notes.txt", "report.txt"}, Listed(main, @"Jalrolio\Calendar\Today").OrderBy(name => name, StringComparer.Ordinal));
 					Assert.Equal(new string[] {"Ann Lee", "Lee, Ann"}, Listed(main, @"Jalrolio\Outlook Items\Contacts\Lee, Ann"));
 					Assert.Contains("Ann Lee", Listed(main, @"Jalrolio\Outlook Items\Outlook Calendar\" + DateTime.Now.ToString(@"yyyy\\MMMM\\dd")));
+					// Companies lists the contact's company and those of the senders' domains, Contacts
+					// the contact and the senders, each with their mail.
+					Assert.Equal(new string[] {"Acme", "Example", "Lee Ltd"}, Folders(main, @"Jalrolio\Companies"));
+					Assert.Contains("Lee, Ann", Folders(main, @"Jalrolio\Companies\Lee Ltd\Contacts"));
+					Assert.Equal(new string[] {"Lee, Ann", "Nobody, Zed"}, Folders(main, @"Jalrolio\Contacts"));
+					Assert.Contains("Ann Lee", Listed(main, @"Jalrolio\Contacts\Lee, Ann"));
+					Assert.Contains("Zed Nobody", Listed(main, @"Jalrolio\Contacts\Nobody, Zed"));
+					// Go to Contact on Ann's mail in Today opens her folder under Contacts.
+					List<string> today = Listed(main, @"Jalrolio\Calendar\Today");
+					((ListView)Field(main, "listViewMain")).Items[today.IndexOf("Ann Lee")].Focused = true;
+					User(main, ((MenuItem)Field(main, "menuItem5")).PerformClick, () => false, delegate(Form shown) { throw new InvalidOperationException(shown.Text); });
+					Assert.Equal(@"Jalrolio\Contacts\Lee, Ann", StartJobTests.Tree(main).SelectedNode.FullPath);
 				});
 			});
 		}
@@ -539,7 +565,7 @@ namespace MetaDataForms.Tests
 					Assert.Contains(" Inbox: [Bob]\n    Bob: [Bob]\n", Dump(db, client));
 					Assert.Equal(new string[] {"ACT! Data", Path.GetFileName(folder), "Jalrolio", client, "Outlook Items"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes).ToArray());
 					// The folders made anew take in the roots of the scans.
-					Assert.Equal("50 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
+					Assert.Equal("77 folders created.", RunScannerForm(main, "menuItemCreateMetaData", delegate(Form form) { }));
 					Assert.Equal(new string[] {"Jalrolio"}, StartJobTests.Names(StartJobTests.Tree(main).Nodes));
 					Assert.NotNull(db.GetFolderByPath("ROOT", @"Jalrolio\" + client));
 					Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);

@@ -351,7 +351,8 @@ namespace MetaDataForms.Tests
 
 		// Job 18, Go to Contact and Show Contacts: a mail from a contact, scanned by the hidden
 		// Outlook scanner, leads from the list to the contact's folder under Contacts: at once where
-		// it has one contact, through SelectContact where the user asks to choose.
+		// it has one contact, through SelectContact where the user asks to choose, which offers
+		// the mail's own people only. A mail whose sender has no folder there gets a warning.
 		[Fact]
 		public void GoToContactAndShowContactsOpenTheSendersFolder()
 		{
@@ -393,6 +394,7 @@ namespace MetaDataForms.Tests
 			contact.Email1Address = "ann@example.org";
 			contact.Save();
 			AddContentTests.MailFromAnn(outlook);
+			AddContentTests.MailFrom(outlook, "Zed Nobody", "zed@acme.example");
 			Assert.Empty(Run(delegate() { Click(main, "menuItemOutlookScanner"); }, "OutlookScannerForm", delegate(Form scanner)
 			{
 				foreach (TreeNode outlookStore in Field<TreeView>(scanner, "treeViewFolders").Nodes)
@@ -411,7 +413,7 @@ namespace MetaDataForms.Tests
 			// The scanner refilled the tree: the user opens Jalrolio again and finds the mail in
 			// the calendar's Today (the Outlook folders themselves list in the Outlook view).
 			tree.Nodes[0].Expand();
-			Action focusMail = delegate()
+			Action<string> focusMail = delegate(string sender)
 			{
 				foreach (TreeNode folder in tree.Nodes[0].Nodes)
 					if (folder.Text == "Calendar")
@@ -422,13 +424,13 @@ namespace MetaDataForms.Tests
 								tree.SelectedNode = day;
 					}
 				Assert.Equal("Today", tree.SelectedNode.Text);
-				list.Items[ListNames(main).IndexOf("Ann Lee")].Focused = true;
+				list.Items[ListNames(main).IndexOf(sender)].Focused = true;
 			};
-			focusMail();
+			focusMail("Ann Lee");
 			Assert.Empty(Run(delegate() { Click(main, "menuItem5"); }, null, null));
 			Assert.Equal(@"Jalrolio\Contacts\Lee, Ann", tree.SelectedNode.FullPath);
 
-			focusMail();
+			focusMail("Ann Lee");
 			List<string> contacts = new List<string>();
 			Assert.Empty(Run(delegate() { Click(main, "menuItemShowContact"); }, "SelectContact", delegate(Form select)
 			{
@@ -438,6 +440,11 @@ namespace MetaDataForms.Tests
 			}));
 			Assert.Equal(new string[] {"Lee, Ann"}, contacts.ToArray());
 			Assert.Equal(@"Jalrolio\Contacts\Lee, Ann", tree.SelectedNode.FullPath);
+
+			// Zed Nobody has no contact folder: Go to Contact warns and stays.
+			focusMail("Zed Nobody");
+			Assert.Equal(new string[] {"Unable to find a contact."}, Run(delegate() { Click(main, "menuItem5"); }, null, null).ToArray());
+			Assert.Equal(@"Jalrolio\Calendar\Today", tree.SelectedNode.FullPath);
 		}
 
 		// Job 18, Web Service: the setup keeps the address of the news service (the stand-in on

@@ -294,8 +294,8 @@ namespace MetaDataForms.Tests
 		// by the address of the mail filed with them: Tools > Send Email on the contact mails its
 		// one address; the tree's context Send Email on the project offers the addresses of its
 		// sub-folders in Select Email; the list's context Send Email, right-clicked below the
-		// project's items, does the same for the list's folder. Each mail is made in Outlook and
-		// shown.
+		// project's items, does the same for the list's folder, and so does it on the project's row
+		// in the Projects list. Each mail is made in Outlook and shown.
 		[Fact]
 		public void SendEmailToAContactAndAProjectFromTheMenuTreeAndList()
 		{
@@ -347,20 +347,31 @@ namespace MetaDataForms.Tests
 				typeof(MetaDataExplorerMain).GetMethod("listViewMain_MouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
 					.Invoke(main, new object[] {list, new MouseEventArgs(MouseButtons.Right, 1, 5, list.ClientSize.Height - 5, 0)});
 				Click(main, "menuItemContextSendEmail");
+				// A right click on the project's row in the Projects list.
+				tree.SelectedNode = launch.Parent;
+				list.Focus();
+				System.Drawing.Point row = list.FindItemWithText("Launch").Bounds.Location;
+				typeof(MetaDataExplorerMain).GetMethod("listViewMain_MouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+					.Invoke(main, new object[] {list, new MouseEventArgs(MouseButtons.Right, 1, row.X + 2, row.Y + 2, 0)});
+				Click(main, "menuItemContextSendEmail");
 			}, delegate(Form form)
 			{
 				if (!(form is SelectEmail))
 					return false;
+				List<string> offers = new List<string>();
 				foreach (object offered in ((CheckedListBox)form.Controls.Find("checkedListBoxEmail", true)[0]).Items)
-					pickers.Add((string)offered);
+					offers.Add((string)offered);
+				pickers.Add(string.Join(" ", offers.ToArray()));
 				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
 				return true;
 			});
-			Assert.Equal(new string[] {"Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note"}, windows);
-			Assert.NotEmpty(pickers);
-			Assert.All(pickers, delegate(string offered) { Assert.Equal("ann@lee.example", offered); });
+			Assert.Equal(new string[] {"Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note", "SelectEmail: Select Email Addresses", "Form: IPM.Note",
+				"SelectEmail: Select Email Addresses", "Form: IPM.Note"}, windows);
+			Assert.Equal(3, pickers.Count);
+			Assert.All(pickers, delegate(string offered) { Assert.Equal(pickers[0], offered); });
+			Assert.All(pickers[0].Split(' '), delegate(string offered) { Assert.Equal("ann@lee.example", offered); });
 			string[] drafts = Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Personal Folders", "Drafts"), "*.item");
-			Assert.Equal(3, drafts.Length);
+			Assert.Equal(4, drafts.Length);
 			foreach (string draft in drafts)
 				Assert.Contains("ann@lee.example", File.ReadAllText(draft));
 		}

@@ -420,15 +420,17 @@ namespace MetaDataForms.Tests
 				Select(main, @"Jalrolio\Outlook Items\Outlook Calendar");
 				Assert.Equal(View.Details, List(main).View);
 				Assert.Equal(new string[] {"Lee, Ann"}, Items(main));
-				// Unassigned: a "Contacts" folder leaves out the contacts that an Outlook contacts folder holds
+				// Unassigned: a "Contacts" folder leaves out the contacts that an Outlook contacts folder
+				// holds, Jalrolio's too, where the scan's contact has a folder of her own
 				Answering("CreateGroup", delegate(Form dialog) { Fill(dialog, "Bob Stone", "buttonOK"); }, delegate() { Context(main, @"Jalrolio\Contacts", "menuItemContextTVAddNew"); });
 				Click(main, "menuItemUnassigned");
 				Click(main, "menuItemRefreshAll");
 				Assert.Empty(Folders(main, @"Jalrolio\Outlook Items\Contacts"));
-				Assert.Contains("Bob Stone", Folders(main, @"Jalrolio\Contacts"));
+				Assert.Equal(new string[] {"Bob Stone"}, Folders(main, @"Jalrolio\Contacts").ToArray());
 				Click(main, "menuItemUnassigned");
 				Click(main, "menuItemRefreshAll");
 				Assert.Equal(new string[] {"Lee, Ann"}, Folders(main, @"Jalrolio\Outlook Items\Contacts").ToArray());
+				Assert.Equal(new string[] {"Bob Stone", "Lee, Ann"}, Folders(main, @"Jalrolio\Contacts").ToArray());
 			});
 		}
 
