@@ -1012,14 +1012,20 @@ namespace MetaDataForms
 
 				int i = 0;
 
-				// The loop stops at the first child whose text equals the contact name. The node
-				// at the final index is then selected.
+				// The loop stops at the first child whose text equals the contact name, and that
+				// node is then selected. A contact the tree doesn't show (Unassigned) is not found.
 				for (i=0; i< thisFolder.Nodes.Count; i++)
 				{
 					if (thisFolder.Nodes[i].Text.Equals(contactname))
 					{
 						break;
 					}
+				}
+				if (i == thisFolder.Nodes.Count)
+				{
+					treeViewMain.ResumeLayout();
+					MessageBox.Show("Unable to find a contact.","Warning!",MessageBoxButtons.OK,MessageBoxIcon.Error);
+					return;
 				}
 				treeViewMain.SelectedNode = thisFolder.Nodes[i];
 				thisFolder.Nodes[i].Expand();

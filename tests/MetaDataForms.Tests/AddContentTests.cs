@@ -54,11 +54,11 @@ namespace MetaDataForms.Tests
 		/// <summary>A mail from Ann Lee, received now, in the store's Inbox (or the folder named).</summary>
 		internal static void MailFromAnn(ApplicationClass outlook, string folder = "Inbox")
 		{
-			MailFrom(outlook, "Ann Lee", "ann@example.org");
+			MailFrom(outlook, "Ann Lee", "ann@example.org", folder);
 		}
 
 		/// <summary>A mail from the sender, received now, in the store's Inbox.</summary>
-		internal static void MailFrom(ApplicationClass outlook, string sender, string address)
+		internal static void MailFrom(ApplicationClass outlook, string sender, string address, string folder = "Inbox")
 		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
 			mail.Subject = "Roses";
