@@ -1,9 +1,11 @@
 // Stand-in for the Google Desktop search server, which is not to be had here. Started as
 // GoogleDesktop.exe [folder [port]], it serves the XML search API on the loopback by searching the
-// names and text of the files under the folder (the user's documents folder by default), and
-// writes the registry values the search library looks for: Software\Google\Google Desktop
-// install_dir (this program's folder) and its API key's search_url. The port is the given one, else
-// the one of the last start while it is free, else any free port.
+// names and text of the files under the folder (the user's documents folder by default) and, where
+// the Outlook stand-in is installed, the subject, sender and text of the mail in its store; a mail
+// hit's page (cache?id=<EntryID>) shows the mail with a "View in Outlook" link whose address carries
+// id=<EntryID>_<StoreID>. It writes the registry values the search library looks for:
+// Software\Google\Google Desktop install_dir (this program's folder) and its API key's search_url.
+// The port is the given one, else the one of the last start while it is free, else any free port.
 // The search library finds the server by the process name GoogleDesktop; Mono names a process after
 // its runtime's file, so the server runs under a copy of the Mono runtime named GoogleDesktop, made
 // beside this program on its first start, and a start under any other name hands over to it.
@@ -16,6 +18,7 @@ using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml;
+using Microsoft.Office.Interop.Outlook;
 using Microsoft.Win32;
 
 namespace GoogleDesktop
@@ -23,6 +26,7 @@ namespace GoogleDesktop
 	public class GoogleDesktopServer
 	{
 		private const string DesktopKey = @"Software\Google\Google Desktop";
+		private const string OutlookKey = @"SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\OUTLOOK.EXE";
 		private static readonly string[] TypeIcons = { "doc", "xls", "ppt", "pdf", "txt", "html", "jpg" };
 
 		public static void Main(string[] args)
@@ -54,7 +58,10 @@ namespace GoogleDesktop
 				HttpListenerContext context = listener.GetContext();
 				try
 				{
-					Answer(context, folder);
+					if (context.Request.Url.AbsolutePath == "/cache")
+						Page(context, address);
+					else
+						Answer(context, folder, address);
 				}
 				catch (Exception e)
 				{
@@ -99,10 +106,11 @@ namespace GoogleDesktop
 		}
 
 		/// <summary>
-		/// q: the words, all of which a file's name or text must hold; start (-1 for the first
-		/// page) and num page the hits, newest first; count is the number of all hits.
+		/// q: the words, all of which a file's name or text, or a mail's subject, sender or text must
+		/// hold; start (-1 for the first page) and num page the hits, newest first; count is the
+		/// number of all hits.
 		/// </summary>
-		private static void Answer(HttpListenerContext context, string folder)
+		private static void Answer(HttpListenerContext context, string folder, string address)
 		{
 			string query = context.Request.QueryString["q"] ?? "";
 			string[] words = query.Split((char[])null, StringSplitOptions.RemoveEmptyEntries);
@@ -111,7 +119,11 @@ namespace GoogleDesktop
 
 			ArrayList hits = new ArrayList();
 			if (words.Length > 0)
+			{
 				Find(folder, words, hits);
+				if (Registry.LocalMachine.OpenSubKey(OutlookKey) != null)
+					FindMail(new ApplicationClass().Session.Folders, words, hits);
+			}
 			hits.Sort(new NewestFirst());
 
 			context.Response.ContentType = "text/xml; charset=utf-8";
@@ -120,6 +132,20 @@ namespace GoogleDesktop
 			xml.WriteAttributeString("count", hits.Count.ToString());
 			for (int i = start; i < hits.Count && i < start + num; i++)
 			{
+				MailItemClass mail = hits[i] as MailItemClass;
+				if (mail != null)
+				{
+					xml.WriteStartElement("result");
+					xml.WriteElementString("category", "email");
+					xml.WriteElementString("cache_url", address + "cache?id=" + mail.EntryID);
+					xml.WriteElementString("title", mail.Subject);
+					xml.WriteElementString("from", mail.SenderName);
+					xml.WriteElementString("snippet", Snippet(mail.Body, words));
+					xml.WriteElementString("icon", "/email.gif");
+					xml.WriteElementString("time", mail.ReceivedTime.ToFileTimeUtc().ToString());
+					xml.WriteEndElement();
+					continue;
+				}
 				FileInfo file = (FileInfo)hits[i];
 				string type = Path.GetExtension(file.Name).ToLower().TrimStart('.');
 				if (type == "htm")
@@ -176,6 +202,39 @@ namespace GoogleDesktop
 			}
 		}
 
+		private static void FindMail(Folders folders, string[] words, ArrayList hits)
+		{
+			for (int i = 1; i <= folders.Count; i++)
+			{
+				Items items = folders[i].Items;
+				for (int j = 1; j <= items.Count; j++)
+				{
+					MailItemClass mail = items[j] as MailItemClass;
+					if (mail == null)
+						continue;
+					string text = (mail.Subject + " " + mail.SenderName + " " + mail.Body).ToLower();
+					bool all = true;
+					foreach (string word in words)
+						all = all && text.Contains(word.ToLower());
+					if (all)
+						hits.Add(mail);
+				}
+				FindMail(folders[i].Folders, words, hits);
+			}
+		}
+
+		/// <summary>A mail hit's page: the mail, and the link that opens it in Outlook.</summary>
+		private static void Page(HttpListenerContext context, string address)
+		{
+			MailItemClass mail = (MailItemClass)new ApplicationClass().Session.GetItemFromID(context.Request.QueryString["id"], null);
+			string link = address + "outlook?id=" + mail.EntryID + "_" + ((MAPIFolder)mail.Parent).StoreID;
+			byte[] page = Encoding.UTF8.GetBytes("<html><head><title>" + WebUtility.HtmlEncode(mail.Subject) + "</title></head><body><b>"
+				+ WebUtility.HtmlEncode(mail.Subject) + "</b><br>From: " + WebUtility.HtmlEncode(mail.SenderName) + "<pre>" + WebUtility.HtmlEncode(mail.Body)
+				+ "</pre><a href=\"" + WebUtility.HtmlEncode(link) + "\">View in Outlook</a></body></html>");
+			context.Response.ContentType = "text/html; charset=utf-8";
+			context.Response.OutputStream.Write(page, 0, page.Length);
+		}
+
 		private static string Text(FileInfo file)
 		{
 			try
@@ -218,8 +277,18 @@ namespace GoogleDesktop
 		{
 			public int Compare(object x, object y)
 			{
-				int newer = ((FileInfo)y).LastWriteTimeUtc.CompareTo(((FileInfo)x).LastWriteTimeUtc);
-				return newer != 0 ? newer : string.CompareOrdinal(((FileInfo)x).FullName, ((FileInfo)y).FullName);
+				int newer = Time(y).CompareTo(Time(x));
+				return newer != 0 ? newer : string.CompareOrdinal(Name(x), Name(y));
+			}
+
+			private static DateTime Time(object hit)
+			{
+				return hit is FileInfo ? ((FileInfo)hit).LastWriteTimeUtc : ((MailItemClass)hit).ReceivedTime.ToUniversalTime();
+			}
+
+			private static string Name(object hit)
+			{
+				return hit is FileInfo ? ((FileInfo)hit).FullName : ((MailItemClass)hit).EntryID;
 			}
 		}
 	}

@@ -1,7 +1,10 @@
 // Stand-in for the MSHTML document types (mshtml), the HTML engine of Internet Explorer, which is not
 // to be had here: only the members GoogleSearchLibraries calls. A document keeps the text written to
-// it as its body's HTML and text; it builds no element tree, so it has no links, forms or children.
+// it as its body's HTML and text; its links are the anchors of that HTML, each with its text and
+// address; it builds no other element tree, so it has no forms or children.
 using System.Collections;
+using System.Net;
+using System.Text.RegularExpressions;
 
 namespace mshtml
 {
@@ -47,14 +50,24 @@ namespace mshtml
 		private HTMLBodyClass bodyElement = new HTMLBodyClass();
 		private string address = "about:blank";
 
+		/// <summary>The anchors with an href, in the order of the HTML; their text without tags.</summary>
 		public IHTMLElementCollection links
 		{
-			get { return new HTMLElementCollection(); }
+			get
+			{
+				ArrayList anchors = new ArrayList();
+				foreach (Match anchor in Regex.Matches(bodyElement.innerHTML, @"<a\s[^>]*?href\s*=\s*(?:""([^""]*)""|'([^']*)')[^>]*>(.*?)</a\s*>", RegexOptions.IgnoreCase | RegexOptions.Singleline))
+				{
+					string text = WebUtility.HtmlDecode(Regex.Replace(anchor.Groups[3].Value, "<[^>]*>", ""));
+					anchors.Add(new HTMLAnchorElementClass(WebUtility.HtmlDecode(anchor.Groups[1].Value + anchor.Groups[2].Value), text));
+				}
+				return new HTMLElementCollection(anchors);
+			}
 		}
 
 		public IHTMLElementCollection forms
 		{
-			get { return new HTMLElementCollection(); }
+			get { return new HTMLElementCollection(new ArrayList()); }
 		}
 
 		public IHTMLElement body
@@ -102,7 +115,7 @@ namespace mshtml
 
 		public object children
 		{
-			get { return new HTMLElementCollection(); }
+			get { return new HTMLElementCollection(new ArrayList()); }
 		}
 
 		public void click()
@@ -115,21 +128,78 @@ namespace mshtml
 		}
 	}
 
+	/// <summary>An anchor of a document's HTML: its text and its address as written.</summary>
+	public class HTMLAnchorElementClass : IHTMLElement, IHTMLAnchorElement
+	{
+		private string address;
+		private string text;
+
+		internal HTMLAnchorElementClass(string address, string text)
+		{
+			this.address = address;
+			this.text = text;
+		}
+
+		public string href
+		{
+			get { return address; }
+			set { address = value; }
+		}
+
+		public string innerText
+		{
+			get { return text; }
+			set { text = value; }
+		}
+
+		public string innerHTML
+		{
+			get { return text; }
+			set { text = value; }
+		}
+
+		public string tagName
+		{
+			get { return "A"; }
+		}
+
+		public object children
+		{
+			get { return new HTMLElementCollection(new ArrayList()); }
+		}
+
+		public void click()
+		{
+		}
+
+		public object getAttribute(string strAttributeName, int lFlags)
+		{
+			return strAttributeName.ToLower() == "href" ? address : null;
+		}
+	}
+
 	internal class HTMLElementCollection : IHTMLElementCollection
 	{
+		private ArrayList elements;
+
+		internal HTMLElementCollection(ArrayList elements)
+		{
+			this.elements = elements;
+		}
+
 		public int length
 		{
-			get { return 0; }
+			get { return elements.Count; }
 		}
 
 		public object item(object name, object index)
 		{
-			return null;
+			return index is int && (int)index < elements.Count ? elements[(int)index] : null;
 		}
 
 		public IEnumerator GetEnumerator()
 		{
-			return new object[0].GetEnumerator();
+			return elements.GetEnumerator();
 		}
 	}
 }
