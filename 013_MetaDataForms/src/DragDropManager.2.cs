@@ -103,6 +103,8 @@ namespace MetaDataForms
                         break;
                     case MetaDataFolderType.UnsortedFolder:
                     case MetaDataFolderType.MDSpecial_Workspace:
+                    case MetaDataFolderType.MDAttr_Grouping_Directory:
+                    case MetaDataFolderType.MDAttr_Project_Directory:
                         // ResultType is a plain integer code. The same code groups appear in every
                         // folder-type branch below.
                         switch (gItem.ResultType)
