@@ -108,6 +108,13 @@ namespace GoogleSearchLibraries
                 this.SuspendLayout();
 
                 GoogleResults.GoogleResultDataTable dTable = (GoogleResults.GoogleResultDataTable)this.DataSource;
+                BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
+                int position = manager.Position;
+
+                // Mono's grid keeps its old rows through a load into its bound table, and its
+                // current cell then breaks; it is unbound for the load and bound again after it, on
+                // the row that was current (the first when there was none).
+                this.DataSource = null;
 
                 // Turns off notifications and constraint checks while the batch is added;
                 // EndLoadData turns them back on once the loop is done.
@@ -119,14 +126,11 @@ namespace GoogleSearchLibraries
                 }
 
                 dTable.EndLoadData();
-                // Mono leaves a read-only grid that was bound while empty with no rows and no
-                // current row after the load; binding again and moving to the first row shows them.
-                BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
-                if (manager.Position < 0 && manager.Count > 0)
+                this.DataSource = dTable;
+                if (manager.Count > 0)
                 {
-                    this.DataSource = null;
-                    this.DataSource = dTable;
-                    manager.Position = 0;
+                    manager.Position = Math.Max(position, 0);
+                    this.CurrentRowIndex = manager.Position;
                 }
 
                 this.ResumeLayout();
