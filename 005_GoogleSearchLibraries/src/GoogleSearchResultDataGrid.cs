@@ -109,12 +109,7 @@ namespace GoogleSearchLibraries
 
                 GoogleResults.GoogleResultDataTable dTable = (GoogleResults.GoogleResultDataTable)this.DataSource;
                 BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
-                int position = manager.Position;
-
-                // Mono's grid keeps its old rows through a load into its bound table, and its
-                // current cell then breaks; it is unbound for the load and bound again after it, on
-                // the row that was current (the first when there was none).
-                this.DataSource = null;
+                bool empty = manager.Position < 0;
 
                 // Turns off notifications and constraint checks while the batch is added;
                 // EndLoadData turns them back on once the loop is done.
@@ -125,12 +120,21 @@ namespace GoogleSearchLibraries
                     dTable.AddGoogleResultRow(row);
                 }
 
-                dTable.EndLoadData();
-                this.DataSource = dTable;
-                if (manager.Count > 0)
+                // Mono's read-only grid breaks its current cell for good when rows come into its
+                // bound list while that is empty (no current row): it is unbound while the load
+                // ends and bound again after it, on the first row.
+                if (empty)
                 {
-                    manager.Position = Math.Max(position, 0);
-                    this.CurrentRowIndex = manager.Position;
+                    this.DataSource = null;
+                }
+                dTable.EndLoadData();
+                if (empty)
+                {
+                    this.DataSource = dTable;
+                    if (manager.Count > 0)
+                    {
+                        manager.Position = 0;
+                    }
                 }
 
                 this.ResumeLayout();

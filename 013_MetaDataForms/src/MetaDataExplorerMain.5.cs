@@ -268,13 +268,19 @@ namespace MetaDataForms
 				if(moveData != null && moveData.DefaultView != null)
 				{
 					// An empty filter string removes all row filtering. The label count then
-					// reflects the full result set. Mono's grid breaks its current cell when its
-					// bound rows are filtered: it is unbound meanwhile and put on the first row.
-					dataGridGoogle.DataSource = null;
+					// reflects the full result set. Mono's grid breaks its current cell when rows
+					// come into its bound list while that is empty: it is unbound for such a filter
+					// and put on the first row.
+					bool empty = dataGridGoogle.BindingContext[moveData].Position < 0;
+					if(empty)
+						dataGridGoogle.DataSource = null;
 					moveData.DefaultView.RowFilter = filter;
-					dataGridGoogle.DataSource = moveData;
-					if(moveData.DefaultView.Count > 0)
-						dataGridGoogle.BindingContext[moveData].Position = 0;
+					if(empty)
+					{
+						dataGridGoogle.DataSource = moveData;
+						if(moveData.DefaultView.Count > 0)
+							dataGridGoogle.BindingContext[moveData].Position = 0;
+					}
 					labelHold.Text = "Results from Google Desktop Search - " + moveData.DefaultView.Count.ToString() + " items";
 				}
 			}
