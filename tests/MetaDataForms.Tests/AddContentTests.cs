@@ -51,10 +51,10 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>A mail from Ann Lee, received now, in the store's Inbox.</summary>
-		internal static void MailFromAnn(ApplicationClass outlook)
+		internal static void MailFromAnn(ApplicationClass outlook, string subject = "Roses")
 		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
-			mail.Subject = "Roses";
+			mail.Subject = subject;
 			mail.SenderName = "Ann Lee";
 			mail.SenderEmailAddress = "ann@example.org";
 			mail.ReceivedTime = DateTime.Now;

@@ -248,13 +248,7 @@ namespace MetaDataForms.Tests
 		private static void SendEmailToCompany(MetaDataExplorerMain main)
 		{
 			InstallOutlook();
-			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form)
-			{
-				((TextBox)form.Controls.Find("textBoxName", true)[0]).Text = "Acme";
-				((ComboBox)form.Controls.Find("comboBoxType", true)[0]).SelectedIndex = 0;
-				((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
-				return true;
-			});
+			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Acme", 0); });
 			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
 			MetaDataServices.MetaDataManager manager = new MetaDataServices.MetaDataManager(db, MetaDataServices.MetaDataRuleServer.GetRuleServer(), 0);
 			MetaDataServices.MetaDataAttr company = manager.CreateAttr("Acme", MetaDataServices.MetaDataAttr.AttrTypes.Company, MetaDataServices.AttrIndexRelevance.High);
@@ -315,13 +309,7 @@ namespace MetaDataForms.Tests
 		{
 			InstallOutlook();
 			foreach (string[] group in new string[][] {new string[] {"Lee, Ann", "1"}, new string[] {"Launch", "3"}})
-				Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form)
-				{
-					((TextBox)form.Controls.Find("textBoxName", true)[0]).Text = group[0];
-					((ComboBox)form.Controls.Find("comboBoxType", true)[0]).SelectedIndex = int.Parse(group[1]);
-					((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
-					return true;
-				});
+				Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, group[0], int.Parse(group[1])); });
 			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
 			MetaDataServices.MetaDataManager manager = new MetaDataServices.MetaDataManager(db, MetaDataServices.MetaDataRuleServer.GetRuleServer(), 0);
 			MetaDataServices.MetaDataAttr person = manager.CreateAttr("Lee, Ann", MetaDataServices.MetaDataAttr.AttrTypes.Person, MetaDataServices.AttrIndexRelevance.High);
@@ -496,9 +484,11 @@ namespace MetaDataForms.Tests
 		}
 	
 		// Job 13: the toolbar's desktop search starts the stand-in, which isn't running, once the
-		// user says OK; searches page by page; filters by type and by text; a double-click opens
-		// the current result (an executable here, which the shell runs); the selected results
-		// dropped on Workspace are filed in its index.
+		// user says OK; searches the files and the Outlook mail page by page; filters by type and
+		// by text; a double-click opens the result clicked (an executable here, which the shell
+		// runs); the result clicked, dropped on Workspace, a grouping or a project, is filed in its
+		// index; a mail dropped on Companies files its sender under Contacts and the sender's
+		// company under Companies.
 		[Fact]
 		public void DesktopSearchPaneFindsFiltersOpensAndFilesResults()
 		{
@@ -516,10 +506,14 @@ namespace MetaDataForms.Tests
 
 		private static void DesktopSearch(MetaDataExplorerMain main)
 		{
+			InstallOutlook();
+			AddContentTests.MailFromAnn(new Microsoft.Office.Interop.Outlook.ApplicationClass(), "The budget");
 			string folder = NewFolder("desktop");
+			// Listed newest first: minutes.doc, budget.txt, the mail, open-budget.
+			string open = Browser(folder, "open-budget");
+			File.SetLastWriteTime(open, DateTime.Now.AddDays(-1));
 			File.WriteAllText(Path.Combine(folder, "budget.txt"), "The acme budget.");
 			File.WriteAllText(Path.Combine(folder, "minutes.doc"), "The budget was approved.");
-			string open = Browser(folder, "open-budget");
 			TcpListener free = new TcpListener(IPAddress.Loopback, 0);
 			free.Start();
 			int port = ((IPEndPoint)free.LocalEndpoint).Port;
@@ -527,6 +521,7 @@ namespace MetaDataForms.Tests
 			StartDesktopSearch(folder, port);
 			StopDesktopSearch();
 			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("GOOGLE RESULT CHUNK SIZE", 2);
+			MetaDataServices.MetaDataPref.GetMetaDataPref().SetPref("LIMIT EMAILS TO OUTLOOK CONTACTS", false);
 			GoogleSearchLibraries.GoogleSearchResultDataGrid grid = (GoogleSearchLibraries.GoogleSearchResultDataGrid)Member(main, "dataGridGoogle");
 			Label label = (Label)Member(main, "labelHold");
 			List<string> labels = new List<string>();
@@ -560,49 +555,74 @@ namespace MetaDataForms.Tests
 				labels.Add(label.Text);
 				((TextBox)Member(main, "textBoxGoogleFilter")).Text = "open";
 				labels.Add(label.Text);
-				grid.CurrentRowIndex = 0;
-				typeof(GoogleSearchLibraries.GoogleSearchResultDataGrid).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {EventArgs.Empty});
+				types.SelectedIndex = 3;
 				((TextBox)Member(main, "textBoxGoogleFilter")).Text = "";
+				labels.Add(label.Text);
+				types.SelectedIndex = 0;
+				// The last row clicked and double-clicked is opened.
+				Click(grid, 3);
+				Assert.Empty(Answering(delegate()
+				{
+					typeof(GoogleSearchLibraries.GoogleSearchResultDataGrid).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {EventArgs.Empty});
+				}));
 			}
 			finally
 			{
 				StopDesktopSearch();
 			}
-			Assert.Equal(new string[] {"Results from Google Desktop Search - 3 items", "Results from Google Desktop Search - 0 items", "Results from Google Desktop Search - 3 items", "Results from Google Desktop Search - 1 items"}, labels);
+			Assert.Equal(new string[] {"Results from Google Desktop Search - 4 items", "Results from Google Desktop Search - 0 items", "Results from Google Desktop Search - 3 items", "Results from Google Desktop Search - 1 items", "Results from Google Desktop Search - 1 items"}, labels);
 			Assert.Equal(new string[] {open}, Ran(folder, 1));
 			foreach (System.Data.DataRow row in ((System.Data.DataTable)grid.DataSource).Rows)
 				Assert.InRange((int)row["ResultIcon"], 0, grid.GridImageList.Images.Count - 1);
 
+			// Each row clicked is dropped on a folder: the files on Workspace, a grouping and a
+			// project, the mail on Companies, where it is filed through Outlook.
+			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Trips", 2); });
+			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Launch", 3); });
 			TreeView tree = StartJobTests.Tree(main);
-			TreeNode workspace = null;
-			foreach (TreeNode node in tree.Nodes[0].Nodes)
-				if (node.Text == "Workspace")
-					workspace = node;
-			MethodInfo mouse = typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance);
-			System.Drawing.Rectangle cell = grid.GetCellBounds(1, 1);
-			mouse.Invoke(grid, new object[] {new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)});
-			typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)});
-			DataObject data = new DataObject();
-			GoogleSelectedClipboardCollection selection = new GoogleSelectedClipboardCollection();
-			selection.SelectedRows = (GoogleSearchLibraries.GoogleResults.GoogleResultRow[])new ArrayList(grid.GetSelectedRows()).ToArray(typeof(GoogleSearchLibraries.GoogleResults.GoogleResultRow));
-			data.SetData(selection.GetType(), selection);
-			System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(workspace.Bounds.X + 2, workspace.Bounds.Y + 2));
-			Answering(delegate()
+			List<string> dropped = new List<string>();
+			foreach (object[] drop in new object[][] {new object[] {1, Child(tree.Nodes[0], "Workspace")}, new object[] {0, Child(Child(tree.Nodes[0], "Groupings"), "Trips")}, new object[] {3, Child(Child(tree.Nodes[0], "Projects"), "Launch")}, new object[] {2, Child(tree.Nodes[0], "Companies")}})
 			{
-				typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
-					.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
-			});
+				Click(grid, (int)drop[0]);
+				DataObject data = new DataObject();
+				GoogleSelectedClipboardCollection selection = new GoogleSelectedClipboardCollection();
+				selection.SelectedRows = (GoogleSearchLibraries.GoogleResults.GoogleResultRow[])new ArrayList(grid.GetSelectedRows()).ToArray(typeof(GoogleSearchLibraries.GoogleResults.GoogleResultRow));
+				foreach (GoogleSearchLibraries.GoogleResults.GoogleResultRow row in selection.SelectedRows)
+					dropped.Add(row.ResultTitle);
+				data.SetData(selection.GetType(), selection);
+				TreeNode target = (TreeNode)drop[1];
+				System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + 2));
+				Assert.Empty(Answering(delegate()
+				{
+					typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
+						.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
+				}));
+			}
+			Assert.Equal(new string[] {"budget.txt", "minutes.doc", "open-budget", "The budget"}, dropped);
 			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
 			List<string> filed = new List<string>();
-			foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetSubFolderByName(db.GetFolderByPath("ROOT", "Jalrolio").FolderId, "Workspace").IndexId))
-				filed.Add(item.ItemName);
-			filed.Sort();
-			List<string> selected = new List<string>();
-			foreach (GoogleSearchLibraries.GoogleResults.GoogleResultRow row in selection.SelectedRows)
-				selected.Add(row.ResultTitle);
-			selected.Sort();
-			Assert.Single(selected);
-			Assert.Equal(selected, filed);
+			foreach (string path in new string[] {@"Jalrolio\Workspace", @"Jalrolio\Groupings\Trips", @"Jalrolio\Projects\Launch", @"Jalrolio\Contacts\Lee, Ann", @"Jalrolio\Companies\Example\Contacts\Lee, Ann"})
+				foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetFolderByPath("ROOT", path).IndexId))
+					filed.Add(path + ": " + item.ItemName);
+			Assert.Equal(new string[] {@"Jalrolio\Workspace: budget.txt", @"Jalrolio\Groupings\Trips: minutes.doc", @"Jalrolio\Projects\Launch: open-budget", @"Jalrolio\Contacts\Lee, Ann: Ann Lee", @"Jalrolio\Companies\Example\Contacts\Lee, Ann: Ann Lee"}, filed);
+		}
+
+		/// <summary>Clicks the row of the desktop search grid, as the mouse does.</summary>
+		private static void Click(GoogleSearchLibraries.GoogleSearchResultDataGrid grid, int row)
+		{
+			System.Drawing.Rectangle cell = grid.GetCellBounds(row, 1);
+			MouseEventArgs mouse = new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0);
+			typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {mouse});
+			typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {mouse});
+		}
+
+		/// <summary>Fills File > New > Folder: the name and the type, by its place in the list.</summary>
+		private static bool NewGroup(Form form, string name, int type)
+		{
+			((TextBox)form.Controls.Find("textBoxName", true)[0]).Text = name;
+			((ComboBox)form.Controls.Find("comboBoxType", true)[0]).SelectedIndex = type;
+			((Button)form.Controls.Find("buttonOK", true)[0]).PerformClick();
+			return true;
 		}
 
 		/// <summary>Ends the desktop search servers of this start: those that run with its registry.</summary>
