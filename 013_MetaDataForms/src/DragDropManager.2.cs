@@ -40,7 +40,7 @@ namespace MetaDataForms
 
                 switch (targetNode.nodeType)
                 {
-                    case MetaDataFolderType.Folder:
+                    case MetaDataFolderType.MDFolder_SubDirectories:
                         // The null check comes first because indexId can be null on folder nodes,
                         // and calling Equals on null would throw.
                         if (targetNode.indexId != null &&
