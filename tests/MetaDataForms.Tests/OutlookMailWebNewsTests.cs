@@ -525,6 +525,7 @@ namespace MetaDataForms.Tests
 			GoogleSearchLibraries.GoogleSearchResultDataGrid grid = (GoogleSearchLibraries.GoogleSearchResultDataGrid)Member(main, "dataGridGoogle");
 			Label label = (Label)Member(main, "labelHold");
 			List<string> labels = new List<string>();
+			List<string> dropped = new List<string>();
 			try
 			{
 				Assert.Equal(new string[] {"MessageBoxForm: Google Desktop Not Running: Google Desktop does not appear to be running.  Jalrolio will try and start it before proceeding."}, Answering(delegate()
@@ -565,6 +566,29 @@ namespace MetaDataForms.Tests
 				{
 					typeof(GoogleSearchLibraries.GoogleSearchResultDataGrid).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {EventArgs.Empty});
 				}));
+
+				// Each row clicked is dropped on a folder: the files on Workspace, a grouping and a
+				// project, the mail on Companies, where it is filed through Outlook.
+				Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Trips", 2); });
+				Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Launch", 3); });
+				TreeView tree = StartJobTests.Tree(main);
+				foreach (object[] drop in new object[][] {new object[] {1, Child(tree.Nodes[0], "Workspace")}, new object[] {0, Child(Child(tree.Nodes[0], "Groupings"), "Trips")}, new object[] {3, Child(Child(tree.Nodes[0], "Projects"), "Launch")}, new object[] {2, Child(tree.Nodes[0], "Companies")}})
+				{
+					Click(grid, (int)drop[0]);
+					DataObject data = new DataObject();
+					GoogleSelectedClipboardCollection selection = new GoogleSelectedClipboardCollection();
+					selection.SelectedRows = (GoogleSearchLibraries.GoogleResults.GoogleResultRow[])new ArrayList(grid.GetSelectedRows()).ToArray(typeof(GoogleSearchLibraries.GoogleResults.GoogleResultRow));
+					foreach (GoogleSearchLibraries.GoogleResults.GoogleResultRow row in selection.SelectedRows)
+						dropped.Add(row.ResultTitle);
+					data.SetData(selection.GetType(), selection);
+					TreeNode target = (TreeNode)drop[1];
+					System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + 2));
+					Assert.Empty(Answering(delegate()
+					{
+						typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
+							.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
+					}));
+				}
 			}
 			finally
 			{
@@ -574,36 +598,18 @@ namespace MetaDataForms.Tests
 			Assert.Equal(new string[] {open}, Ran(folder, 1));
 			foreach (System.Data.DataRow row in ((System.Data.DataTable)grid.DataSource).Rows)
 				Assert.InRange((int)row["ResultIcon"], 0, grid.GridImageList.Images.Count - 1);
-
-			// Each row clicked is dropped on a folder: the files on Workspace, a grouping and a
-			// project, the mail on Companies, where it is filed through Outlook.
-			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Trips", 2); });
-			Answering(delegate() { Click(main, "menuItemNewGroup"); }, delegate(Form form) { return NewGroup(form, "Launch", 3); });
-			TreeView tree = StartJobTests.Tree(main);
-			List<string> dropped = new List<string>();
-			foreach (object[] drop in new object[][] {new object[] {1, Child(tree.Nodes[0], "Workspace")}, new object[] {0, Child(Child(tree.Nodes[0], "Groupings"), "Trips")}, new object[] {3, Child(Child(tree.Nodes[0], "Projects"), "Launch")}, new object[] {2, Child(tree.Nodes[0], "Companies")}})
-			{
-				Click(grid, (int)drop[0]);
-				DataObject data = new DataObject();
-				GoogleSelectedClipboardCollection selection = new GoogleSelectedClipboardCollection();
-				selection.SelectedRows = (GoogleSearchLibraries.GoogleResults.GoogleResultRow[])new ArrayList(grid.GetSelectedRows()).ToArray(typeof(GoogleSearchLibraries.GoogleResults.GoogleResultRow));
-				foreach (GoogleSearchLibraries.GoogleResults.GoogleResultRow row in selection.SelectedRows)
-					dropped.Add(row.ResultTitle);
-				data.SetData(selection.GetType(), selection);
-				TreeNode target = (TreeNode)drop[1];
-				System.Drawing.Point at = tree.PointToScreen(new System.Drawing.Point(target.Bounds.X + 2, target.Bounds.Y + 2));
-				Assert.Empty(Answering(delegate()
-				{
-					typeof(MetaDataExplorerMain).GetMethod("treeViewMain_DragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
-						.Invoke(main, new object[] {tree, new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)});
-				}));
-			}
 			Assert.Equal(new string[] {"budget.txt", "minutes.doc", "open-budget", "The budget"}, dropped);
 			MetaDataServices.MetaDatabase db = (MetaDataServices.MetaDatabase)Member(main, "db");
 			List<string> filed = new List<string>();
 			foreach (string path in new string[] {@"Jalrolio\Workspace", @"Jalrolio\Groupings\Trips", @"Jalrolio\Projects\Launch", @"Jalrolio\Contacts\Lee, Ann", @"Jalrolio\Companies\Example\Contacts\Lee, Ann"})
-				foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(db.GetFolderByPath("ROOT", path).IndexId))
-					filed.Add(path + ": " + item.ItemName);
+			{
+				MetaDataServices.MetaDataFolder found = db.GetFolderByPath("ROOT", path);
+				if (found == null)
+					filed.Add(path + ": no folder");
+				else
+					foreach (MetaDataServices.MetaDataItem item in db.GetAllIndexItems(found.IndexId))
+						filed.Add(path + ": " + item.ItemName);
+			}
 			Assert.Equal(new string[] {@"Jalrolio\Workspace: budget.txt", @"Jalrolio\Groupings\Trips: minutes.doc", @"Jalrolio\Projects\Launch: open-budget", @"Jalrolio\Contacts\Lee, Ann: Ann Lee", @"Jalrolio\Companies\Example\Contacts\Lee, Ann: Ann Lee"}, filed);
 		}
 
