@@ -108,6 +108,8 @@ namespace GoogleSearchLibraries
                 this.SuspendLayout();
 
                 GoogleResults.GoogleResultDataTable dTable = (GoogleResults.GoogleResultDataTable)this.DataSource;
+                BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
+                bool empty = manager.Position < 0;
 
                 // Turns off notifications and constraint checks while the batch is added;
                 // EndLoadData turns them back on once the loop is done.
@@ -118,15 +120,21 @@ namespace GoogleSearchLibraries
                     dTable.AddGoogleResultRow(row);
                 }
 
-                dTable.EndLoadData();
-                // Mono leaves a read-only grid that was bound while empty with no rows and no
-                // current row after the load; binding again and moving to the first row shows them.
-                BindingManagerBase manager = this.BindingContext[this.DataSource, this.DataMember];
-                if (manager.Position < 0 && manager.Count > 0)
+                // Mono's read-only grid breaks its current cell for good when rows come into its
+                // bound list while that is empty (no current row): it is unbound while the load
+                // ends and bound again after it, on the first row.
+                if (empty)
                 {
                     this.DataSource = null;
+                }
+                dTable.EndLoadData();
+                if (empty)
+                {
                     this.DataSource = dTable;
-                    manager.Position = 0;
+                    if (manager.Count > 0)
+                    {
+                        manager.Position = 0;
+                    }
                 }
 
                 this.ResumeLayout();

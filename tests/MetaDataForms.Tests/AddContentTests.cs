@@ -52,16 +52,16 @@ namespace MetaDataForms.Tests
 		}
 
 		/// <summary>A mail from Ann Lee, received now, in the store's Inbox (or the folder named).</summary>
-		internal static void MailFromAnn(ApplicationClass outlook, string folder = "Inbox")
+		internal static void MailFromAnn(ApplicationClass outlook, string folder = "Inbox", string subject = "Roses")
 		{
-			MailFrom(outlook, "Ann Lee", "ann@example.org", folder);
+			MailFrom(outlook, "Ann Lee", "ann@example.org", folder, subject);
 		}
 
 		/// <summary>A mail from the sender, received now, in the store's Inbox.</summary>
-		internal static void MailFrom(ApplicationClass outlook, string sender, string address, string folder = "Inbox")
+		internal static void MailFrom(ApplicationClass outlook, string sender, string address, string folder = "Inbox", string subject = "Roses")
 		{
 			MailItemClass mail = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
-			mail.Subject = "Roses";
+			mail.Subject = subject;
 			mail.SenderName = sender;
 			mail.SenderEmailAddress = address;
 			mail.ReceivedTime = DateTime.Now;
