@@ -16,10 +16,11 @@ export HOME=$(mktemp -d)
 # One test project at a time; the tests and projects that failed are named again at the end. A project
 # that fails is run once more: under Mono, a scan cancelled as a database reply is being read loses the
 # reply, and the Add Content cancel test then waits for it until its deadline (about one run in seven).
+# A run that still hangs is ended after 25 minutes (the window tests take about 8).
 failed="" retried="" log=$(mktemp)
 for project in tests/*/*.*proj; do
   for attempt in 1 2; do
-    if xvfb-run -a dotnet test "$project" --no-build --logger "console;verbosity=normal" 2>&1 | tee -a "$log"; then break; fi
+    if timeout -k 30 1500 xvfb-run -a dotnet test "$project" --no-build --logger "console;verbosity=normal" 2>&1 | tee -a "$log"; then break; fi
     if [ $attempt = 1 ]; then retried="$retried $project"; else failed="$failed $project"; fi
   done
 done

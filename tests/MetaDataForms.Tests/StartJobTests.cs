@@ -26,6 +26,7 @@ namespace MetaDataForms.Tests
 		{
 			bool registerShown = false, ended = false;
 			string failure = null;
+			MetaDataExplorerMain program = null;
 			Thread user = new Thread(delegate()
 			{
 				DateTime deadline = DateTime.Now.AddMinutes(3);
@@ -57,6 +58,7 @@ namespace MetaDataForms.Tests
 								shown.Invoke(new MethodInvoker(delegate() { NextOrFinish(shown); }));
 							else if (shown is MetaDataExplorerMain)
 							{
+								program = (MetaDataExplorerMain)shown;
 								shown.Invoke(new MethodInvoker(delegate() { atMainWindow((MetaDataExplorerMain)shown); shown.Close(); }));
 								return;
 							}
@@ -81,6 +83,18 @@ namespace MetaDataForms.Tests
 			typeof(MetaDataExplorerMain).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
 			ended = true;
 			user.Join();
+			// The news check that the program starts 5 s after its start (its news timer) goes on in the
+			// thread pool after the window has closed: under Mono, unloading the program's domain while
+			// its web request is open waits for ever. The test waits for the check to end first.
+			if (program != null)
+			{
+				System.Timers.Timer news = (System.Timers.Timer)TreeAndListTests.Field(program, "newsTimer");
+				object watcher = TreeAndListTests.Field(program, "rssWatcher");
+				if (news != null)
+					news.Stop();
+				for (DateTime until = DateTime.Now.AddMinutes(2); watcher != null && (bool)TreeAndListTests.Field(watcher, "checkingNews") && DateTime.Now < until; )
+					Thread.Sleep(100);
+			}
 			Assert.True(failure == null, failure);
 			Assert.True(registerShown, "the licence stand-in refuses, so the register dialog shows");
 		}

@@ -73,7 +73,19 @@ namespace MetaDataServices.Tests
 			}
 			finally
 			{
-				AppDomain.Unload(domain);
+				// Under Mono an unload that waits for a thread of the program's that doesn't end waits for
+				// ever: after two minutes the test run ends, to be run again, rather than hang.
+				Exception failed = null;
+				System.Threading.Thread unload = new System.Threading.Thread(delegate()
+				{
+					try { AppDomain.Unload(domain); }
+					catch (Exception e) { failed = e; }
+				});
+				unload.Start();
+				if (!unload.Join(TimeSpan.FromMinutes(2)))
+					Environment.FailFast("The program's application domain did not unload within two minutes.");
+				if (failed != null)
+					throw failed;
 			}
 		}
 
