@@ -183,11 +183,10 @@ namespace GoogleSearchLibraries
 						
 					
 						// The desktop query URL is the fixed local host and port, then searchId as
-						// the path, then the query. Only spaces are encoded, as '+'. Other
-						// characters go into the URL unchanged.
+						// the path, then the URL-encoded query.
 						string url = "http://127.0.0.1:4664" + this.searchId + "?q=";
 				
-						string reqText	= searchText.Replace(" ", "+");
+						string reqText	= HttpUtility.UrlEncode(searchText);
 						url = url + reqText + "&ie=UTF-8";
 						ArrayList resultsItems = GetResults(url, 
 							ref invalidResult);
@@ -249,7 +248,7 @@ namespace GoogleSearchLibraries
 					{
 						string tmpUrl = this.searchId;
 						
-						string reqText	= searchText.Replace(" ", "+");
+						string reqText	= HttpUtility.UrlEncode(searchText);
 						// searchId serves as the base URL, and the query is appended to it
 						// directly. On the first call start is -1.
 						tmpUrl = tmpUrl + reqText + "&format=xml&start=" + 
@@ -272,6 +271,10 @@ namespace GoogleSearchLibraries
 							currentPos = 0;
 						}
 						currentPos = currentPos + resultsItems.Count;
+						if(resultsItems.Count == 0)
+						{
+							currentPos = totalResults;
+						}
 
 						if(resultsItems==null)
 						{
