@@ -150,7 +150,6 @@ namespace GoogleSearchLibraries
 				// later searches; the current loop keeps paging with the same result set.
 				if(newSearchId)
 				{
-					results=null;
 					searchId=GetSearchId(googleVersion);
 				}
 				while(searchResults!=null)
