@@ -51,7 +51,7 @@ namespace GoogleSearchLibraries
 
         /// <summary>
         /// Shared by Open and GetId across all results, so one hidden Internet Explorer instance is
-        /// created lazily and then reused; GetId can call Quit on it without clearing the field.
+        /// created lazily and then reused; GetId clears the field when it calls Quit on it.
         /// </summary>
         private static SHDocVw.IWebBrowserApp iBrowserApp ;
 
@@ -93,6 +93,11 @@ namespace GoogleSearchLibraries
                             Thread.Sleep(20);
                             htmlDoc = (mshtml.IHTMLDocument2)iBrowserApp.Document;
                             bool busy = iBrowserApp.Busy;
+                            if (htmlDoc == null || htmlDoc.body == null)
+                            {
+                                i += 20;
+                                continue;
+                            }
                             // Ready only when not busy, the body has content, and the document URL
                             // matches the requested URL ignoring case; a redirect to another URL
                             // keeps waiting until the timeout.
@@ -272,6 +277,7 @@ namespace GoogleSearchLibraries
                             }
                         }
                         iBrowserApp.Quit();
+                        iBrowserApp = null;
                     }
                     else
                     {
