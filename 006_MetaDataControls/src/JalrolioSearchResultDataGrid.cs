@@ -728,9 +728,9 @@ namespace MetaDataControls
         {
             try
             {
-                // This assumes DataSource is a DataTable. A DataView source throws
-                // InvalidCastException, which is then logged and rethrown.
-                DataTable table = (DataTable)this.DataSource;
+                // DataSource may be a DataTable or a DataView. A DataView source is resolved to
+                // its underlying table.
+                DataTable table = this.DataSource is DataView ? ((DataView)this.DataSource).Table : (DataTable)this.DataSource;
 
                 //check to see if row is out of bounds
                 if (row > table.DefaultView.Count)
@@ -835,7 +835,7 @@ namespace MetaDataControls
                     return null;
                 }
     
-                DataTable table = (DataTable)this.DataSource;
+                DataTable table = this.DataSource is DataView ? ((DataView)this.DataSource).Table : (DataTable)this.DataSource;
 
                 DataRow[] rows = new DataRow[selectedRows.Count];
                 int i = 0;
