@@ -91,7 +91,7 @@ namespace MetaDataControls
 			try
 			{
 				//keep checked nodes collection up to date
-				if((e.Node.Checked == true) && checkedNodes.Contains(e.Node.FullPath) == false)
+				if((e.Node.Checked == true) && (e.Node is MetaDataCheckedTreeNode) && checkedNodes.Contains(e.Node.FullPath) == false)
 					checkedNodes.Add(e.Node.FullPath, e.Node);
 				else
 					if((e.Node.Checked == false) && checkedNodes.Contains(e.Node.FullPath))
