@@ -146,6 +146,17 @@ namespace MetaDataControls
 				{
 					components.Dispose();
 				}
+				if (nodePulseHash != null)
+				{
+					foreach (SearchNodePulse pulse in nodePulseHash.Values)
+					{
+						if (pulse.NodeTimer != null)
+						{
+							pulse.NodeTimer.Dispose();
+						}
+					}
+					nodePulseHash.Clear();
+				}
 			}
 			base.Dispose( disposing );
 		}
@@ -430,6 +441,21 @@ namespace MetaDataControls
 		{
 			try
 			{
+				if (this.IsDisposed || !this.IsHandleCreated)
+				{
+					return;
+				}
+				if (this.InvokeRequired)
+				{
+					try
+					{
+						this.BeginInvoke(new System.Threading.TimerCallback(TimerOnTick), new object[] { node });
+					}
+					catch (InvalidOperationException)
+					{
+					}
+					return;
+				}
 				// A null state object clears the whole pulse table without disposing the timers it
 				// holds.
 				if (node == null)
