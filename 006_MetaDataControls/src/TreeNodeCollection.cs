@@ -396,7 +396,7 @@ namespace MetaDataControls
 		return this.collectionBase.GetType();
 		}
 
-		public int IndexOf(TreeNode node)
+		public virtual int IndexOf(TreeNode node)
 		{
 		return this.collectionBase.IndexOf(node);
 		}
@@ -437,7 +437,13 @@ namespace MetaDataControls
 				if(value != searchPosition && searchVisible)
 				{
 					//hide current search node
-					this.collectionBase.Remove(searchNode);
+					if(searchNode != null)
+						this.collectionBase.Remove(searchNode);
+					else
+					{
+						searchNode				= new MetaDataSearchNode();
+						searchNode.ImageIndex	= searchImageIndex;
+					}
 
 					//update position
 					if(value == SearchNodePositions.Bottom)
@@ -614,8 +620,14 @@ namespace MetaDataControls
 			{
 				collectionBase.Clear();
 				// The placeholder goes with Clear but searchVisible stays true, so the next bottom
-				// Add recreates it.
+				// Add recreates it; at the top it is recreated here.
 				searchNode = null;
+				if(searchVisible && searchPosition == SearchNodePositions.Top)
+				{
+					searchNode				= new MetaDataSearchNode();
+					searchNode.ImageIndex	= searchImageIndex;
+					this.collectionBase.Insert(0,searchNode);
+				} // if
 			}
 			catch( Exception exc )
 			{
@@ -764,5 +776,13 @@ namespace MetaDataControls
 				throw exc;
 			} // catch
 		} // function RemoveAt
+
+		public override int IndexOf(TreeNode node)
+		{
+			int index = this.collectionBase.IndexOf(node);
+			if(index >= 0 && searchVisible && searchPosition == SearchNodePositions.Top)
+				return(index-1);
+			return(index);
+		}
 	} // MetaDataSearchTreeNodeCollection
 }
