@@ -141,9 +141,8 @@ namespace MetaDataServices
 		{
 			try
 			{
-				// A null name reaches Trim and throws NullReferenceException instead of
-				// ArgumentNullException; a blank name passes this check.
-				if (folderName == null && folderName.Trim().Length == 0)
+				// A null or blank name is rejected with ArgumentNullException.
+				if (folderName == null || folderName.Trim().Length == 0)
 					throw new ArgumentNullException("folderName");
 				fldrId = folderId;
 				// Truncates the name to the same limit as the FolderName setter.
