@@ -74,7 +74,7 @@ namespace MetaDataServices
 					FlushAll();
 					bufferData=false;
 				} else {
-					bufferData=true;
+					bufferData=(itemBuffer!=null);
 					// indexBuffer is never resized here and keeps the size it was built with.
 					if (fldrBuffer!=null)
 						fldrBuffer.BufferSize=value;
@@ -574,9 +574,9 @@ namespace MetaDataServices
 							db.InsertObject(attr);
 					} else {
 						// The stored row is rewritten only when the stored type ranks lower than
-						// the requested one. The record sent is the one already read, so its type
-						// does not change here.
+						// the requested one, and it is written with the requested type.
 						if (bufferData==false && ((int)attr.AttrType)<((int)attrType)) {
+							attr.AttrType=attrType;
 							db.UpdateObject(attr);
 							status="UPDATED";
 						}
