@@ -317,6 +317,8 @@ namespace MetaDataServices
 				else
 				{
 
+					int ruleIndex = -1;
+
 					lock (this)
 					{
 
@@ -346,6 +348,14 @@ namespace MetaDataServices
 								h.Add(targetAttr.AttrName.ToUpper(), targetAttr);
 								synonymTable.Rows.Add(dr);
 							}
+							else
+							{
+								foreach (DataRow cur in synonymTable.Rows)
+								{
+									if (((string)cur["SynonymAttr"]).ToUpper().Equals(synonymAttr.AttrName.ToUpper()) && ((string)cur["TargetAttr"]).ToUpper().Equals(targetAttr.AttrName.ToUpper()))
+										dr = cur;
+								}
+							}
 							synonymRules[synonymAttr.AttrName.ToUpper()] = h;
 
 						}
@@ -362,11 +372,13 @@ namespace MetaDataServices
 						// flag that server has unfinalized rule changes
 						changed = true;
 
+						ruleIndex = synonymTable.Rows.IndexOf(dr);
+
 					}
 
-					// As with merge rules, the index is the position of the last row, which is
-					// only the new row when a row was actually added.
-					outRule = new MetaDataSynonymRule(synonymAttr.AttrName, synonymAttr.AttrId, synonymAttr.AttrTypeString, targetAttr.AttrName, targetAttr.AttrId, targetAttr.AttrTypeString, (synonymTable.Rows.Count-1));
+					// As with merge rules, the index is the position of the rule's row, which is
+					// the existing row when the rule was already present.
+					outRule = new MetaDataSynonymRule(synonymAttr.AttrName, synonymAttr.AttrId, synonymAttr.AttrTypeString, targetAttr.AttrName, targetAttr.AttrId, targetAttr.AttrTypeString, ruleIndex);
 
 				}
 
@@ -402,6 +414,7 @@ namespace MetaDataServices
 					{
 						// Relies on RuleIndex still matching the row's current position in the
 						// table.
+						RemoveSynonymFromIndex(synonymTable.Rows[rule.RuleIndex]);
 						synonymTable.Rows.RemoveAt(rule.RuleIndex);
 						changed = true;
 					}
@@ -442,10 +455,19 @@ namespace MetaDataServices
 					lock (this)
 					{
 
-						if (synonymRules.Contains(synonymAttr))
+						if (synonymRules.Contains(synonymAttr.ToUpper()))
 						{
-							DataRow dr = (DataRow)synonymRules[synonymAttr];
-							synonymTable.Rows.Remove(dr);
+							ArrayList rows = new ArrayList();
+							foreach (DataRow dr in synonymTable.Rows)
+							{
+								if (((string)dr["SynonymAttr"]).ToUpper().Equals(synonymAttr.ToUpper()))
+									rows.Add(dr);
+							}
+							foreach (DataRow dr in rows)
+							{
+								synonymTable.Rows.Remove(dr);
+							}
+							synonymRules.Remove(synonymAttr.ToUpper());
 							changed = true;
 						}
 
@@ -480,6 +502,7 @@ namespace MetaDataServices
 
 					lock (this)
 					{
+						mergeRules.Remove(((string)mergeTable.Rows[rule.RuleIndex]["MergedAttr"]).ToUpper());
 						mergeTable.Rows.RemoveAt(rule.RuleIndex);
 						changed = true;
 					}
@@ -519,10 +542,11 @@ namespace MetaDataServices
 					lock (this)
 					{
 
-						if (mergeRules.Contains(mergeAttr))
+						if (mergeRules.Contains(mergeAttr.ToUpper()))
 						{
-							DataRow dr = (DataRow)mergeRules[mergeAttr];
+							DataRow dr = (DataRow)mergeRules[mergeAttr.ToUpper()];
 							mergeTable.Rows.Remove(dr);
+							mergeRules.Remove(mergeAttr.ToUpper());
 							changed = true;
 						}
 					}
@@ -755,14 +779,16 @@ namespace MetaDataServices
 					lock (this)
 					{
 
-						// The dataset is cleared only when the file existed, and the in-memory
-						// indexes are left as they are.
+						// The file is deleted when it exists, and the dataset and the in-memory
+						// indexes are cleared.
 						if (f.Exists)
 						{
 							f.Delete();
-							ds.Clear();
-							changed = true;
 						}
+						ds.Clear();
+						synonymRules.Clear();
+						mergeRules.Clear();
+						changed = true;
 
 					}
 
@@ -948,7 +974,17 @@ namespace MetaDataServices
 							MetaDataAttr outAttrObj = new MetaDataAttr((string)dr["TargetAttrId"], (string)dr["TargetAttr"], (string)dr["TargetAttrType"]);
 
 							// see if there are still more matches
-							MetaDataAttr recurseOut = GetAttrByMergeAttr(outAttrObj.AttrName);
+							MetaDataAttr recurseOut = null;
+							Hashtable seen = new Hashtable();
+							seen.Add(attrName.ToUpper(), null);
+							string next = outAttrObj.AttrName;
+							while (! seen.Contains(next.ToUpper()) && mergeRules[next.ToUpper()] != null)
+							{
+								seen.Add(next.ToUpper(), null);
+								DataRow nr = (DataRow)mergeRules[next.ToUpper()];
+								recurseOut = new MetaDataAttr((string)nr["TargetAttrId"], (string)nr["TargetAttr"], (string)nr["TargetAttrType"]);
+								next = recurseOut.AttrName;
+							}
 
 							if (recurseOut != null)
 							{
@@ -1043,11 +1079,11 @@ namespace MetaDataServices
 
 							if (recurseOut != null)
 							{
-								return outAttrName;
+								return recurseOut;
 							}
 							else
 							{
-								return recurseOut;
+								return outAttrName;
 							}
 
 						}
@@ -1111,6 +1147,21 @@ namespace MetaDataServices
 		}
 
 		#endregion public methods
+
+		/// <summary>
+		/// Removes the target of a synonym row from the synonym index.
+		/// </summary>
+		private void RemoveSynonymFromIndex(DataRow dr)
+		{
+			string key = ((string)dr["SynonymAttr"]).ToUpper();
+			Hashtable h = (Hashtable)synonymRules[key];
+			if (h != null)
+			{
+				h.Remove(((string)dr["TargetAttr"]).ToUpper());
+				if (h.Count == 0)
+					synonymRules.Remove(key);
+			}
+		}
 
 
 		/// <summary>
