@@ -225,8 +225,8 @@ namespace MetaDataServices
 					else
 					{
 						// Reached when the object equals one of the two middle elements; it is
-						// placed at the end of the current range.
-						return end;
+						// placed between them.
+						return midIntPlus1;
 					}
 
 
