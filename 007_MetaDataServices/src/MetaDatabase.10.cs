@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data;
+using System.Globalization;
 using MetaDataExceptionManagement;
 
 namespace MetaDataServices {
@@ -22,7 +23,7 @@ namespace MetaDataServices {
 				if (! IsDbOpen()) {
 					Open();
 				}
-				sOldestDate = oldestDate.ToString("MM/dd/yyyy");
+				sOldestDate = oldestDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture);
 				sSqlQuery = "DELETE FROM VPATTRINDEXOBJECT WHERE OBJID IN (SELECT O.OBJID FROM VPOBJECT O WHERE O.OBJTYPE = '" +
 					EscapeSqlValue(itemType) + "'AND O.OBJMODIFIED < '" + sOldestDate + "')";
 				this.gIDbCommand.CommandText = sSqlQuery;
