@@ -64,7 +64,7 @@ namespace MetaDataServices
 					oldID = EscapeLiteral((string)idEnum.Key);
 					sqlStr = "UPDATE VPATTRINDEXOBJECT SET ATCID = '" + newID +
 						"' WHERE ATCID = '" + oldID + "' AND OBJID NOT IN " +
-						"(SELECT OBJID FROM VPATTRINDEXOBJECT WHERE ATCID = '" + oldID + "')";
+						"(SELECT OBJID FROM VPATTRINDEXOBJECT WHERE ATCID = '" + newID + "')";
 					this.RunNonQuery(sqlStr);
 					// Folders are repointed to the kept index before the old index row is deleted,
 					// so no folder is left referring to a removed ATCID.
