@@ -32,7 +32,7 @@ namespace MetaDataServices {
 							"DECLARE VARIABLE TATCID VARCHAR(50); \r\n" +
 							"DECLARE VARIABLE TMIN INTEGER; \r\n" +
 							"DECLARE VARIABLE TMAX INTEGER; \r\n" +
-							"DECLARE VARIABLE OLDNAME VARCHAR(50); \r\n" +
+							"DECLARE VARIABLE OLDNAME VARCHAR(255); \r\n" +
 							"begin \r\n" +
 							"atname = ''; \r\n" +
 							"oldname = ''; \r\n" +
