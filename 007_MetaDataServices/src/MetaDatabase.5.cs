@@ -446,7 +446,7 @@ namespace MetaDataServices
 					string objType        = gIDReader.GetString(3);
 
 					// PATCH:  For some reason the firebird database fails here is a workaround!
-					System.DateTime mod = DateTime.ParseExact("1/1/1900", "M/d/yyyy", null);
+					System.DateTime mod = DateTime.ParseExact("1/1/1900", "M/d/yyyy", System.Globalization.CultureInfo.InvariantCulture);
 					// A NULL modified date becomes 1/1/1900 instead of reaching GetDateTime, which
 					// throws on NULL; ParseExact with the fixed "M/d/yyyy" pattern gives the same
 					// date under any culture.
