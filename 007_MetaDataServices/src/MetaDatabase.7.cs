@@ -335,7 +335,7 @@ namespace MetaDataServices
                     "VPATTRINDEX I "+
                     "WHERE I.ATCID IN "+
                     "(SELECT O.ATCID FROM VPATTRINDEXOBJECT O " +
-                    "WHERE O.OBJID IN ('"+EscapeSqlValue(itemId)+"')";
+                    "WHERE O.OBJID IN ('"+EscapeSqlValue(itemId)+"'))";
                 this.gIDbCommand.CommandText = sql;
 
                 ArrayList idList = new ArrayList(100);
