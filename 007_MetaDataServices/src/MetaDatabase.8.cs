@@ -357,10 +357,9 @@ namespace MetaDataServices
 
 				// avoid sql injection errors
 				preferenceName = CheckData( preferenceName );
-				// The key is passed through CheckData here and again when prefKeyText is built, so
-				// it is escaped twice; any change to CheckData must stay correct when applied to
-				// its own output.
-				prefListValue.PrefKey = CheckData( prefListValue.PrefKey );
+				// The key is passed through CheckData once here into a local, so the caller's
+				// object keeps its original key.
+				string prefKey = CheckData( prefListValue.PrefKey );
 
 				// default
 				string prefKeyText = "NULL";
@@ -372,7 +371,7 @@ namespace MetaDataServices
 
 				// avoid sql injection errors - check nulls
 				if( prefListValue.PrefKey != null && prefListValue.PrefKey.Trim().Length > 0 )
-					prefKeyText = "'" + CheckData( prefListValue.PrefKey ) + "'";
+					prefKeyText = "'" + prefKey + "'";
 				// Blank or whitespace-only values are stored as SQL NULL rather than as empty
 				// strings, so reading them back yields null.
 				if( prefListValue.PrefValue1 != null && prefListValue.PrefValue1.Trim().Length > 0 )
