@@ -115,8 +115,8 @@ namespace MetaDataServices
 				if(IsDbOpen() == false)
 					Open();
 				
-				// Each query must return the id in column 0 and the name in column 1, because both
-				// are read with GetString. A query with a single column fails on the second read.
+				// Each query returns the id in column 0 and the name in column 1, both read as text.
+				// A query with a single column uses the id as the name.
 				switch(sType)
 				{
 					case "Folders":
@@ -137,8 +137,8 @@ namespace MetaDataServices
 
 				while(gIDReader.Read()) 
 				{
-					sId = gIDReader.GetString(0);
-					sName = gIDReader.GetString(1);
+					sId = Convert.ToString(gIDReader.GetValue(0));
+					sName = gIDReader.FieldCount > 1 ? Convert.ToString(gIDReader.GetValue(1)) : sId;
 					// Hashtable.Add throws if two rows share a name, which aborts the whole load.
 					searchTokens.Add(sName, sId);
 				}
@@ -413,11 +413,14 @@ namespace MetaDataServices
 		/// <returns>null if error encountered</returns>
 		public DataTable GetDataTableForSQL(string sSQL, int commandTimeOut, ref string errorMessage)
 		{
+			int oldTimeout = -1;
 			try
 			{
 				if(IsDbOpen() == false)
 					Open();
                 
+				oldTimeout = gIDbCommand.CommandTimeout;
+				gIDbCommand.CommandTimeout = commandTimeOut;
 				gIDbCommand.CommandText = sSQL;
 				DataSet returnDataset = new DataSet();
 				gIDAdapt.SelectCommand = gIDbCommand;
@@ -433,6 +436,11 @@ namespace MetaDataServices
 				// instead of catching.
 				errorMessage = ex.Message;
 				return null;
+			}
+			finally
+			{
+				if(oldTimeout >= 0)
+					gIDbCommand.CommandTimeout = oldTimeout;
 			}
 		}
 
