@@ -165,14 +165,9 @@ namespace MetaDataServices
 				sql = "SELECT " + unassignedFolderId + " F.FLDRNAME, F.FLDRID, F.FLDRTYPE, F.ATCID, " + sqlTEMP + "FROM VPFOLDER F, VPFOLDERHIERARCHY H " + "WHERE F.FLDRID = H.CHILDFLDRID " + orderBy + unassignedSql + "order by F.FLDRNAME";
 
 				gIDbCommand.CommandText = sql;
-				SqlDataAdapter dataAdapter = new SqlDataAdapter(sql, gIDbConn.ConnectionString);
-
-				
 				DataTable folderDataTable = new DataTable("folders");
-				dataAdapter.Fill(folderDataTable);
-
-
 				this.gIDReader = this.gIDbCommand.ExecuteReader();
+				folderDataTable.Load(this.gIDReader);
 
 				this.gIDReader.Close();
 				this.gIDReader.Dispose();
@@ -365,6 +360,7 @@ namespace MetaDataServices
 			MetaDataFolderType folderType;
 			MetaDataFolder folder;
 			ArrayList folders;
+			ArrayList folderNames;
 			string tempPath;
 
 			try
@@ -374,6 +370,7 @@ namespace MetaDataServices
 					this.Open();
 				}
 				folders = new ArrayList();
+				folderNames = new ArrayList();
 				sql = "SELECT F.FLDRNAME, F.FLDRID, F.FLDRTYPE FROM VPFOLDER F, VPFOLDERHIERARCHY H " +
 					"WHERE F.FLDRID = H.CHILDFLDRID " +
 					"AND H.PARENTFLDRID = '" + this.EscapeLiteral(folderId) + "' " +
@@ -392,6 +389,7 @@ namespace MetaDataServices
 						folder = new MetaDataFolder(fid, path + name, folderType);
 						list.Add(folder);
 						folders.Add(fid);
+						folderNames.Add(name);
 					}
 					catch (Exception)
 					{ continue; } // go to the next folder
@@ -404,7 +402,7 @@ namespace MetaDataServices
 				for (i = 0; i < folders.Count; i++)
 				{
 					fid = (string)folders[i];
-					tempPath = path + fid + "\\";
+					tempPath = path + (string)folderNames[i] + "\\";
 					GetFolders(tempPath, fid, list); //recursion
 				}
 			}
