@@ -450,6 +450,7 @@ namespace MetaDataServices
 						this.gIDbConn.Open();
 						//Create the new database
 						this.CreateDB();
+						this.gIDbConn.ChangeDatabase("MetaDataDB");
 						//Wait 3 seconds - Seems to prevent timing issues on some MSDE installations
 						Thread.Sleep(3000);
 						//Create Tables and Structures
@@ -540,13 +541,13 @@ namespace MetaDataServices
 				  // gives 300 seconds. It stays at that value for the rest of this method.
 				  gIDbCommand.CommandTimeout=queryTimeout*10;
 				  gIDbCommand.ExecuteNonQuery();
-				  sql = "ALTER DATABASE "+MetaDataGlobals.DATABASENAME+" SET COMPATIBILITY_LEVEL = 80 GO";
+				  sql = "ALTER DATABASE "+MetaDataGlobals.DATABASENAME+" SET COMPATIBILITY_LEVEL = 80;";
 				  gIDbCommand.CommandText = sql;
 				  gIDbCommand.ExecuteNonQuery();
-				  sql = "exec sp_dbcmptlevel '"+MetaDataGlobals.DATABASENAME+"', 80, 'RESET' GO ";
+				  sql = "exec sp_dbcmptlevel '"+MetaDataGlobals.DATABASENAME+"', 80, 'RESET'; ";
 				  gIDbCommand.CommandText = sql;
                   gIDbCommand.ExecuteNonQuery();
-				  sql =  "exec sp_dbcmptlevel '"+MetaDataGlobals.DATABASENAME+"', 80, 'SET' GO UPDATE statistics "+MetaDataGlobals.DATABASENAME+".dbo.V OK GO";
+				  sql =  "exec sp_dbcmptlevel '"+MetaDataGlobals.DATABASENAME+"', 80, 'SET'; UPDATE statistics "+MetaDataGlobals.DATABASENAME+".dbo.V OK;";
 				  gIDbCommand.CommandText = sql;
 				  gIDbCommand.ExecuteNonQuery();
 				  sql =  "exec sp_detach_db @dbname = N'"+MetaDataGlobals.DATABASENAME+"',@skipchecks = 'false';";
