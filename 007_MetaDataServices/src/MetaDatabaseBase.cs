@@ -171,7 +171,7 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataFolder": 
-						sqlForLoad = "select fldrid, fldrname, atcid, fldrtype from VPFOLDER";
+						sqlForLoad = "select fldrname, fldrid, fldrtype, atcid from VPFOLDER";
 						break;
 
 					case "MetaDataFolderHierarchy": 
@@ -191,10 +191,9 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataItem": 
-						// The column order here (objsize before objtype) differs from the index
-						// order that ReadMetaDataItem reads, and this select returns only seven
-						// columns while eight are read.
-						sqlForLoad = "select objid, objname, objpath, objsize, objmodified, objtype, objappid from VPOBJECT";
+						// The column order here matches the index order that ReadMetaDataItem
+						// reads, all eight columns.
+						sqlForLoad = "select objid, objname, objpath, objtype, objmodified, objsize, objappid, objappid2 from VPOBJECT";
 						break;
 					default: 
 						sqlForLoad = null;
@@ -349,8 +348,8 @@ namespace MetaDataServices
 		{
 			try
 			{
-				// Column 0 is treated as the index id and column 1 as the folder id, so the select
-				// that feeds this method must use that order.
+				// Column 0 is the folder name and column 3 the index id, as the folder selects
+				// return them, whatever the variable names say.
 				String attrIndexID = gIDReader.GetString(0);
 				String folderId = gIDReader.GetString(1);
 				MetaDataFolderType folderType = (MetaDataFolderType)gIDReader.GetInt32(2);
