@@ -15,8 +15,8 @@ namespace MetaDataServices
 	{
 		/// <summary>
 		/// Builds an unexecuted insert command whose parameters are declared but given no values,
-		/// so the caller must fill each one per row in the order added. Positional "?" markers mean
-		/// parameter order, not parameter name, decides which column gets which value.
+		/// so the caller must fill each one per row in the order added. Named "@" markers mean
+		/// parameter name, matched to the "@" markers, decides which column gets which value.
 		/// </summary>
 		private IDbCommand GetBatchInsertCommandObject(MetaDataObject dataObject, IDbTransaction trans)
 		{
@@ -34,7 +34,7 @@ namespace MetaDataServices
 					// types falls through to the default case and gets no command.
 					case "MetaDataAttr":
 						MetaDataAttr metaDataAttr = (MetaDataAttr)dataObject;
-						sqlCommand = "INSERT INTO VPATTR (ATNAME, ATID, ATTYPE) VALUES (?,?,?)";
+						sqlCommand = "INSERT INTO VPATTR (ATNAME, ATID, ATTYPE) VALUES (@ATNAME,@ATID,@ATTYPE)";
 
 						// Only the MSDE branch builds a command; for any other database type the
 						// result stays null even though the object type was recognised.
@@ -64,7 +64,7 @@ namespace MetaDataServices
 
 
 					case "MetaDataAttrIndex": 
-						sqlCommand = "INSERT INTO VPATTRINDEX (ATCID, ATCCODE, ATCAGGCODE, ATCATTRCOUNT) VALUES (?,?,?,?)";
+						sqlCommand = "INSERT INTO VPATTRINDEX (ATCID, ATCCODE, ATCAGGCODE, ATCATTRCOUNT) VALUES (@ATCID,@ATCCODE,@ATCAGGCODE,@ATCATTRCOUNT)";
 
 						switch(gDbType)
 						{
@@ -95,7 +95,7 @@ namespace MetaDataServices
 
 					case "MetaDataFolder": 
 						MetaDataFolder folder = (MetaDataFolder)dataObject;
-						sqlCommand = "INSERT INTO VPFOLDER (FLDRID, FLDRNAME, FLDRTYPE, ATCID) VALUES (?,?,?,?)";
+						sqlCommand = "INSERT INTO VPFOLDER (FLDRID, FLDRNAME, FLDRTYPE, ATCID) VALUES (@FLDRID,@FLDRNAME,@FLDRTYPE,@ATCID)";
 
 						switch(gDbType)
 						{
@@ -125,7 +125,7 @@ namespace MetaDataServices
 
 					case "MetaDataFolderHierarchy": 
 						MetaDataFolderHierarchy hierarchy = (MetaDataFolderHierarchy)dataObject;
-						sqlCommand = "INSERT INTO VPFOLDERHIERARCHY (HID, PARENTFLDRID, CHILDFLDRID) VALUES (?,?,?)";
+						sqlCommand = "INSERT INTO VPFOLDERHIERARCHY (HID, PARENTFLDRID, CHILDFLDRID) VALUES (@HID,@PARENTFLDRID,@CHILDFLDRID)";
 
 						switch(gDbType)
 						{
@@ -150,7 +150,7 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataIndexElement":
-						sqlCommand = "INSERT INTO VPATTRINDEXELEMENT (ATCID, ATID, ATREL) VALUES (?,?,?)";
+						sqlCommand = "INSERT INTO VPATTRINDEXELEMENT (ATCID, ATID, ATREL) VALUES (@ATCID,@ATID,@ATREL)";
 
 						switch(gDbType)
 						{
@@ -175,7 +175,7 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataIndexItem": 
-						sqlCommand = "INSERT INTO VPATTRINDEXOBJECT (ATCID, OBJID) VALUES (?,?)";
+						sqlCommand = "INSERT INTO VPATTRINDEXOBJECT (ATCID, OBJID) VALUES (@ATCID,@OBJID)";
 
 						switch(gDbType)
 						{
@@ -198,9 +198,9 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataItem": 
-						// Eight columns and eight positional markers; the parameters below must
+						// Eight columns and eight named markers; the parameters below must
 						// stay in this exact order.
-						sqlCommand = "INSERT INTO VPOBJECT (OBJID, OBJNAME, OBJPATH, OBJTYPE, OBJSIZE, OBJMODIFIED, OBJAPPID, OBJAPPID2) VALUES (?,?,?,?,?,?,?,?)";
+						sqlCommand = "INSERT INTO VPOBJECT (OBJID, OBJNAME, OBJPATH, OBJTYPE, OBJSIZE, OBJMODIFIED, OBJAPPID, OBJAPPID2) VALUES (@OBJID,@OBJNAME,@OBJPATH,@OBJTYPE,@OBJSIZE,@OBJMODIFIED,@OBJAPPID,@OBJAPPID2)";
 
 						switch(gDbType)
 						{
@@ -238,7 +238,7 @@ namespace MetaDataServices
 
 					case "MetaDataFolderIndex":
 						MetaDataFolderIndex folderIndex = (MetaDataFolderIndex)dataObject;
-						sqlCommand = "INSERT INTO VPFOLDERATTRINDEX (FLDRID, ATCID) VALUES (?,?)";
+						sqlCommand = "INSERT INTO VPFOLDERATTRINDEX (FLDRID, ATCID) VALUES (@FLDRID,@ATCID)";
 
 						switch(gDbType)
 						{
