@@ -125,6 +125,8 @@ namespace MetaDataServices
 				psi.RedirectStandardOutput = true;
 
 				Process indexProcess = Process.Start(psi);
+				// Drain the redirected output so the indexer never blocks on a full pipe.
+				indexProcess.StandardOutput.ReadToEnd();
 				// Waits for the index to be built so scans never run against a partial index.
 				indexProcess.WaitForExit();
 			}
