@@ -453,7 +453,7 @@ namespace MetaDataServices
 					{
 						// check for a pause - if queue is empty but wasn't originally, the created
 						// event hasn't come yet, so put the deleted one back and give it a tick
-						if( threadChanges.Count == 0 && initialQLength >= 1 )
+						if( threadChanges.Count == 0 && initialQLength > 1 )
 						{
 							threadChanges.Enqueue(deleteFileItem);
 							break;
@@ -464,7 +464,7 @@ namespace MetaDataServices
 						// get the next item in the queue - if 1) its a create and 2) 
 						// ticks between changes is < 600000000, 
 						// we can assume this is NOT a deletion and a move
-						object topOfQ = threadChanges.Dequeue();
+						object topOfQ = threadChanges.Count > 0 ? threadChanges.Dequeue() : null;
 
 						if(topOfQ != null)
 						{							
@@ -477,8 +477,8 @@ namespace MetaDataServices
 
 							if( topQItem.ChangeType.Equals("Created") && Path.GetFileName(deleteFileItem.FileName).Equals(Path.GetFileName(topQItem.FileName))  && changeStamp < 600000000 )
 							{
-								// Same name, same path under a minute apart yields neither entry:
-								// the delete and the create are both dropped.
+								// Same name, same path under a minute apart yields only the create:
+								// the delete is dropped.
 								if( !topQItem.FullPath.Equals(deleteFileItem.FullPath))
 								{
 									// The Moved entry keeps the delete's object type, times and
@@ -491,6 +491,10 @@ namespace MetaDataServices
 									
 									// return the move in place of the deleted and created changes
 									changesToReturn.Enqueue(deleteFileItem);
+								}
+								else
+								{
+									changesToReturn.Enqueue(topQItem);
 								}
 							}
 							else
