@@ -106,6 +106,11 @@ namespace MetaDataServices
 				Type[] argtypes = new Type[args.Length];
 				for( int i = 0; i < args.Length; i++)
 				{					
+					if( args[i] == null)
+					{
+						// a null argument has no type, so let the default binder pick the overload
+						return obj.GetType().InvokeMember( methodname, BindingFlags.InvokeMethod | BindingFlags.Public | BindingFlags.Instance | BindingFlags.Static, null, obj, args);
+					}
 					argtypes[i] = args[i].GetType();
 				}
 
