@@ -16,6 +16,7 @@ namespace MetaDataServices
 		/// file.
 		/// </summary>
 		private int[][] iSearchTokens;
+		private object[] oTokenKeys;
 		private System.Collections.Hashtable hSearchTokens;
 		private System.Collections.ArrayList aFileList;
 		private string sFile;
@@ -71,6 +72,7 @@ namespace MetaDataServices
 				// The array has as many rows as the table has entries, so Seek's matched-count
 				// check can stop once every token has been found.
 				iSearchTokens = new int[this.hSearchTokens.Count][];
+				oTokenKeys = new object[this.hSearchTokens.Count];
 
 				string sTokenName;
 				int arr_loc = 0;
@@ -82,6 +84,7 @@ namespace MetaDataServices
 					try
 					{
 						sTokenName = Convert.ToString( te.Entry.Key);
+						oTokenKeys[arr_loc] = te.Entry.Key;
 						byte[] bInput2 = new System.Byte[sTokenName.Length];
 						bInput2 = System.Text.Encoding.ASCII.GetBytes(sTokenName);
 						iSearchTokens[arr_loc] = new int[bInput2.Length];
@@ -174,10 +177,10 @@ namespace MetaDataServices
 				// around the filesize...
 				MetaDataPref dPref = MetaDataPref.GetMetaDataPref();
 
-				iMaxChars = dPref.GetPrefInt("MaxChars");
+				iMaxChars = dPref.GetPrefInt("MaxChars") * 1024;
 				// MaxChars 4 and a 10,000 byte file give a limit of 4096 bytes; a 3,000 byte file
 				// gives a limit of 3000.
-				if (file.BaseStream.Length <= (iMaxChars * 1024))
+				if (file.BaseStream.Length <= iMaxChars)
 				{
 					iMaxChars = file.BaseStream.Length;
 				}
@@ -232,13 +235,12 @@ namespace MetaDataServices
 										String sKeywordValue="";
 										numMatches ++;
 									
-										// Rebuilds the key text from the upper-case codes, so it
-										// finds the table entry only when the key was given in
-										// upper case.
+										// Rebuilds the key text from the upper-case codes; the
+										// table entry is looked up by the original key.
 										for (int z=0;z<iSearchTokens[x].Length;z++)
 											sKeywordValue +=  (char) iSearchTokens[x][z];
 								
-										alValues.Add(this.hSearchTokens[sKeywordValue]);
+										alValues.Add(this.hSearchTokens[oTokenKeys[x]]);
 									
 										iSearchTokens[x] = null;
 									
