@@ -206,7 +206,7 @@ namespace MetaDataServices
 					// Determine which is bigger & shift that way.
 					int goodSuffixShift = goodSuffixArray[j];
 					// The last mismatched text character selects the bad-character entry.
-					int badCharShift = badCharArray[searchString[j + i]] - searchStringLength + 1 + j;
+					int badCharShift = (searchString[j + i] < 256 ? badCharArray[searchString[j + i]] : tokenLength) - searchStringLength + 1 + j;
 
 					if(goodSuffixShift > badCharShift)
 					{
@@ -269,7 +269,7 @@ namespace MetaDataServices
 
 					surplus = tokenLength - 1 - j;
 					turboShift = prevMatched - surplus;
-					badCharShift = badCharArray[searchString[i+j]] - tokenLength + 1 + j;
+					badCharShift = (searchString[i+j] < 256 ? badCharArray[searchString[i+j]] : tokenLength) - tokenLength + 1 + j;
 
 					//Determine the shift as best as possible.
 					if (turboShift > badCharShift) 
