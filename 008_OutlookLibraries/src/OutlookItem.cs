@@ -1548,6 +1548,7 @@ namespace OutlookLibraries
 							case "Body":
 								return safeMailItem.Body;
 							default:
+								propertyFound = false;
 								return null;
 						}
 					case "Redemption.SafeContactItemClass":
@@ -1593,6 +1594,7 @@ namespace OutlookLibraries
 							case "Email1DisplayName":
 								return safeContactItem.Email1DisplayName;
 							default:
+								propertyFound = false;
 								return null;
 						}
 					case "Redemption.SafeJournalItemClass":
