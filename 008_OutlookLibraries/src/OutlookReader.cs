@@ -282,7 +282,7 @@ namespace OutlookLibraries{
 		/// <param name="outlookItems">The array of outlook items to iterate through</param>
 		/// <param name="folderEntryId">The entry id of the folder in which the items in the array exist</param>
 		/// <param name="folderStoreId">The store id of the folder in which the items in the array exist</param>
-		public OutlookReader(OutlookConnection outlookConnection, OutlookItem[] outlookItems, string folderEntryId, string folderStoreId) : this(outlookConnection, folderEntryId, folderStoreId, null){}
+		public OutlookReader(OutlookConnection outlookConnection, OutlookItem[] outlookItems, string folderEntryId, string folderStoreId) : this(outlookConnection, outlookItems, folderEntryId, folderStoreId, null){}
 
 		/// <summary>
 		/// The constructor that takes an array of already open outlook items
@@ -434,7 +434,7 @@ namespace OutlookLibraries{
 				currentIndex--;
 
 				if (itemArray != null){
-					if (currentIndex > 0){
+					if (currentIndex >= 0){
 						OutlookItem currentItem = (OutlookItem) itemArray[currentIndex];
 						attachmentRows = null;
 						recipientRows = null;
@@ -538,7 +538,7 @@ namespace OutlookLibraries{
 			try{
 
 				if (itemArray != null){
-					if (index < itemArray.GetLength(0) && index > 0){
+					if (index < itemArray.GetLength(0) && index >= 0){
 						currentIndex = index;
 						OutlookItem currentItem = (OutlookItem) itemArray[currentIndex];
 						attachmentRows = null;
