@@ -297,8 +297,8 @@ namespace OutlookLibraries
 								parentFolder = (Microsoft.Office.Interop.Outlook.MAPIFolder) getterParent.Invoke(evtArgs.FolderItem,new object[] {});
 								// The item is dropped only when its parent differs by both name
 								// and entry id and the event did not come from the deleted items
-								// folder. The return leaves the whole method, so any events still
-								// in the local queue are not examined on this call.
+								// folder. The item is then skipped, and the remaining events in
+								// the local queue are still examined on this call.
 								if(!parentFolder.Name.Equals(evtArgs.FolderName)
 									&& !parentFolder.EntryID.Equals(evtArgs.FolderEntryId) && !evtArgs.FolderEntryId.Equals(deletedInfo.EntryId))
 								{
@@ -319,7 +319,7 @@ namespace OutlookLibraries
 										parentFolder = null;
 									}
 									catch {}
-									return;
+									continue;
 								}
 							}
 							
@@ -344,9 +344,9 @@ namespace OutlookLibraries
 							}
 						} 
 						catch { } //don't care if release fails
-						// Items whose type fails OutlookItem.IsValidType are released and end the
-						// method, so later events in the local queue are not examined.
-						return;
+						// Items whose type fails OutlookItem.IsValidType are released and skipped,
+						// and later events in the local queue are still examined.
+						continue;
 					}
 					//If changes have occurred to deleted items folder, map the item to delete changeinfo type
 					if(changeInfo.FolderEntryId.Equals(deletedInfo.EntryId) && changeInfo.FolderStoreId.Equals(deletedInfo.StoreId))
