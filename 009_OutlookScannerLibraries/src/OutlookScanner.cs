@@ -616,7 +616,7 @@ namespace OutlookScannerLibraries
 
 					// Contact folders are moved to the front so that contactList is filled before
 					// any mail is matched to contacts. Inbox comes next and Sent Items after it.
-					if(folderType.Equals("ContactItem"))
+					if("ContactItem".Equals(folderType))
 					{
 						orderedFolders.Remove(scanFolder);
 						
@@ -682,9 +682,9 @@ namespace OutlookScannerLibraries
 					string[] folderColumns = GetFolderColumnList(scannerFolder);
 					
 					OutlookReader reader = null;
-					// The date restriction is applied to every folder's reader, whatever
-					// RestrictByDate says.
-					if(restrictDate)
+					// The date restriction is applied only to folders marked with
+					// RestrictByDate.
+					if(restrictDate && scannerFolder.RestrictByDate)
 					{
 						reader = new OutlookReader(outlookConn, scannerFolder.EntryId, scannerFolder.StoreId, folderColumns, restrictionDate);
 					}
