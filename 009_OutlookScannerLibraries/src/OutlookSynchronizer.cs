@@ -254,6 +254,7 @@ namespace OutlookScannerLibraries{
 					folderInfo.FolderPath = folder.GetPath();
 					folderInfo.FolderName = folder.FolderName;
 					folderInfo.SubFolderCount = folder.SubFolderCount;
+					folderInfo.SynchronizationMode = folder.SynchronizationMode;
 					int itemCount = folder.GetCount();
 					folderInfo.LastSync = folder.LastSynced;
 					folderInfo.ItemCount =  folder.SynchronizationCount;
@@ -433,9 +434,9 @@ namespace OutlookScannerLibraries{
 							metaDataItem = listenerItem.OutlookMetaDataItem;
 							replyAttributes = new Hashtable();
 							Hashtable emailAttrList = new Hashtable();
-							// The two names point to the same table, so sender attributes are
-							// added to the category table that the recipients loop clones below.
-							emailAttrList = categorizationAttributes;
+							// The category table is cloned, so sender attributes stay out of the
+							// category table that the recipients loop clones below.
+							emailAttrList = (Hashtable)categorizationAttributes.Clone();
 							isValidContact = false;
 							
 							string senderName = metaDataItem.ItemName;
@@ -667,8 +668,8 @@ namespace OutlookScannerLibraries{
 											company = null;
 											companyAttr = null;
 											emailAttr = null;
-											companyStatus = null;
-											contactStatus = null;
+											companyStatus = "";
+											contactStatus = "";
 											if (row.Table.Columns.Contains("Name") && !row.IsNull("Name"))
 											{
 												senderName = (string)row["Name"];
@@ -929,6 +930,7 @@ namespace OutlookScannerLibraries{
 									// case where add was really a move
 									System.Diagnostics.Trace.WriteLineIf(traceOn,"Add Change being reprocessed as a move: issueing delete from old object");
 									dataMgr.Database.DeleteObject(listenerItem.OutlookMetaDataItem);
+									listenerItem.ItemCreated = true;
 									if (listenerItem.AttachmentItems != null)
 									{
 										foreach(MetaDataItem a in listenerItem.AttachmentItems)
@@ -1953,11 +1955,11 @@ namespace OutlookScannerLibraries{
 								company = null;
 								companyAttr = null;
 								emailAttr = null;
-								// Statuses start as null for each recipient. When no attribute
-								// lookup runs, contactStatus stays null, and the contact check
+								// Statuses start empty for each recipient. When no attribute
+								// lookup runs, contactStatus stays empty, and the contact check
 								// below calls Equals on it.
-								companyStatus = null;
-								contactStatus = null;
+								companyStatus = "";
+								contactStatus = "";
 								if (row.Table.Columns.Contains("Name") && !row.IsNull("Name"))
 								{
 									senderName = (string)row["Name"];
