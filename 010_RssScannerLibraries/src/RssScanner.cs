@@ -240,9 +240,16 @@ namespace RssScannerLibraries
 									else
 									{
 										// With no title, the item's formatted date becomes the
-										// title. This call is not wrapped in a try, so a bad
-										// pubDate here throws out of the whole scan.
-										itemDate = ParseRssDate(itemToLoad.Pubdate, timeZoneHash);
+										// title. A bad pubDate here falls back to the feed's
+										// update time.
+										try
+										{
+											itemDate = ParseRssDate(itemToLoad.Pubdate, timeZoneHash);
+										}
+										catch
+										{
+											itemDate = feedLastUpdateTime;
+										}
 										itemTitle = itemDate.ToString("f");
 									}
 									itemTitle = itemTitle.Replace("&amp;", "&");
