@@ -584,7 +584,7 @@ namespace SimpleMapiLibrary
 					messageToTempDir.WriteLine("--" + boundary);
 				}
 				messageToTempDir.WriteLine("Content-Type: text/plain;");
-				messageToTempDir.WriteLine("\tcharset=\"iso-8859-1\"");
+				messageToTempDir.WriteLine("\tcharset=\"utf-8\"");
 				messageToTempDir.WriteLine();
 				
 				//Just writes the body text to an eml file
