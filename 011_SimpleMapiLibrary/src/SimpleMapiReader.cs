@@ -96,8 +96,11 @@ namespace SimpleMapiLibrary
 			try{
 				MapiLibrary.MapiMessage message = new MapiLibrary.MapiMessage();
 
-				// This read does not open the connection first; sessionId must already be set,
-				// unlike MoveNext, which opens it when needed.
+				// Open the connection first if needed, as MoveNext does.
+				if(!mapiConn.IsOpen)
+				{
+					mapiConn.Open();
+				}
 				int readOutcome = MapiLibrary.MapiReadMail(this.mapiConn.sessionId, this.mapiConn.handle, messageId, messageFlags, ref message);
 				if(readOutcome != 0)
 				{
