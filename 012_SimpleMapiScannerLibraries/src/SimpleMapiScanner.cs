@@ -161,6 +161,7 @@ namespace SimpleMapiScannerLibraries
 				while(mapiReader.MoveNext())
 				{
 					MapiLibrary.MapiMessage mapiMessage = mapiReader.CurrentMessage;
+					if(mapiMessage.Sender == null) continue;
 
 					string senderName = mapiMessage.Sender.Name;
 					string senderNameKey = null;
@@ -172,7 +173,8 @@ namespace SimpleMapiScannerLibraries
 					string senderAddress = null;
 					senderAddress = mapiMessage.Sender.Address;
 					// Assumes a sender name is present whenever the address is missing; a message
-					// with neither throws here and ends the whole scan.
+					// with neither is skipped.
+					if(senderAddress == null && senderName == null) continue;
 					if(senderAddress == null && senderName.IndexOf("@")>=0)
 						senderAddress = senderName;
 
@@ -199,7 +201,10 @@ namespace SimpleMapiScannerLibraries
 							senderNameList[senderAddressKey] = senderName;
 							ArrayList nameList = (ArrayList)senderMessageIndexList[senderAddressKey];
 							senderMessageIndexList.Remove(senderAddressKey);
-							senderMessageIndexList.Add(senderNameKey,nameList);
+							if(senderMessageIndexList.Contains(senderNameKey))
+								((ArrayList)senderMessageIndexList[senderNameKey]).AddRange(nameList);
+							else
+								senderMessageIndexList.Add(senderNameKey,nameList);
 						}
 						else
 						{
