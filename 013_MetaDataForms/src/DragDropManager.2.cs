@@ -1247,11 +1247,21 @@ namespace MetaDataForms
                                                 foreach (MetaDataServices.MetaDataItem indexItem in oItems)
                                                 {
                                                     // Existing items are found by their application ids.
-                                                    // An attachment carries the mail's ids, so this
-                                                    // lookup can return the mail's row instead of
-                                                    // storing the attachment.
+                                                    // An attachment carries the mail's ids, so it is
+                                                    // matched by its name among the rows with them.
                                                     MetaDataServices.MetaDataItem pItem = this.db.GetObjectFromApplicationIds(indexItem.ItemFirstApplicationId,
                                                                                                                                 indexItem.ItemSecondApplicationId);
+
+                                                    if (indexItem.ItemType.Equals("Outlook Attachment"))
+                                                    {
+                                                        pItem = null;
+                                                        foreach (MetaDataServices.MetaDataItem storedItem in this.db.GetObjectsFromApplicationIds(indexItem.ItemFirstApplicationId,
+                                                                                                                                                    indexItem.ItemSecondApplicationId))
+                                                        {
+                                                            if (indexItem.ItemType.Equals(storedItem.ItemType) && indexItem.ItemName.Equals(storedItem.ItemName))
+                                                                pItem = storedItem;
+                                                        }
+                                                    }
 
                                                     if (pItem == null)
                                                     {
@@ -1919,10 +1929,21 @@ namespace MetaDataForms
                                                 foreach (MetaDataServices.MetaDataItem indexItem in oItems)
                                                 {
                                                     // Items are matched by their application ids.
-                                                    // Attachments share the mail's ids, so they can
-                                                    // resolve to the mail's stored row.
+                                                    // Attachments share the mail's ids, so they are
+                                                    // matched by their names among the rows with them.
                                                     MetaDataServices.MetaDataItem pItem = this.db.GetObjectFromApplicationIds(indexItem.ItemFirstApplicationId,
                                                                                                                                 indexItem.ItemSecondApplicationId);
+
+                                                    if (indexItem.ItemType.Equals("Outlook Attachment"))
+                                                    {
+                                                        pItem = null;
+                                                        foreach (MetaDataServices.MetaDataItem storedItem in this.db.GetObjectsFromApplicationIds(indexItem.ItemFirstApplicationId,
+                                                                                                                                                    indexItem.ItemSecondApplicationId))
+                                                        {
+                                                            if (indexItem.ItemType.Equals(storedItem.ItemType) && indexItem.ItemName.Equals(storedItem.ItemName))
+                                                                pItem = storedItem;
+                                                        }
+                                                    }
 
                                                     if (pItem == null)
                                                     {
