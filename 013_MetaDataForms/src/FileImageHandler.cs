@@ -948,6 +948,7 @@ namespace MetaDataForms
 						{
 							smallIconBitmap  = Bitmap.FromHicon(hIc);
 							iIndx = largeImageList.Images.Add(smallIconBitmap, Color.Transparent);
+							smallImageList.Images.Add(smallIconBitmap, Color.Transparent);
 							largeIconTable.Add(fileType, iIndx);
 							return iIndx;
 						}
@@ -1401,12 +1402,18 @@ namespace MetaDataForms
 					{
 						// The open-state icon is read from the full name. The new small index is
 						// recorded in openIconTable under the type as given.
+						if (openIconTable.ContainsKey(fileType) &&
+							smallImageList.Images.Count > (int)openIconTable[fileType])
+						{
+							return (int)openIconTable[fileType];
+						}
 						IntPtr hIc = Win32Library.Win32Functions.GetIconHandle(fileFullName, true, true);
 						if (hIc.ToInt32() > 0)
 						{
 							Bitmap smallIconBitmap  = Bitmap.FromHicon(hIc);
 							int iIndx = smallImageList.Images.Add(smallIconBitmap, Color.Transparent);
-							openIconTable.Add(fileType, iIndx);
+							largeImageList.Images.Add(smallIconBitmap);
+							openIconTable[fileType] = iIndx;
 							return iIndx;
 						}
 						else
