@@ -287,6 +287,7 @@ namespace MetaDataForms
                         {
                             // The type is compared by its full name, so a subclass of these item
                             // types falls through and is matched on its Text alone.
+                            strFirstColumn = null;
                             type = ((object)item).GetType().ToString();
                             // if not found in the display header text, then check the attribute value (for MetaDataForms.ListView only)
                             if (type.Equals("MetaDataForms.FileListViewItem"))
@@ -356,6 +357,7 @@ namespace MetaDataForms
                     {
                         item = (ListViewItem)lvAFBuffer[j];
                         headerText = item.Text.ToUpper();
+                        strFirstColumn = null;
                         type = ((object)item).GetType().ToString();
                         if (type == "MetaDataForms.FileListViewItem")
                         {
@@ -460,7 +462,7 @@ namespace MetaDataForms
                     }
                     sFilterText = filterText;
                 }
-                else if (lView.Items.Count > 0)
+                else if (lView.Items.Count > 0 || (lvAFBuffer != null && lvAFBuffer.Count > 0))
                 {
                     if (lvAFBuffer == null)
                     {
@@ -479,6 +481,7 @@ namespace MetaDataForms
                     {
                         item = lView.Items[j];
                         headerText = item.Text.ToUpper();
+                        strFirstColumn = null;
                         type = ((object)item).GetType().ToString();
                         // Should only be done for MetaDataForms.ListView's
                         if (type == "MetaDataForms.FileListViewItem")
@@ -531,7 +534,7 @@ namespace MetaDataForms
                     lView.ListViewItemSorter = itemSorter;
                 }
                 // This pairs with the BeginUpdate in whichever branch ran. No branch runs when the
-                // view is empty and no earlier text applies.
+                // view and the hidden-item buffer are both empty and no earlier text applies.
                 lView.EndUpdate();
 
             }
@@ -1934,18 +1937,18 @@ namespace MetaDataForms
 		{
 			try
 			{
-                if (lView.Items.Count > 0)
+                if (lView.Items.Count > 0 && lView.FocusedItem != null)
                 {
-                    // This assumes the focused item is a MetaDataListViewItem. Mail items list
-                    // their linked contacts, and other items just show their text.
-                    MetaDataListViewItem mdItem = (MetaDataListViewItem)lView.FocusedItem;
+                    // Mail items of type MetaDataListViewItem list their linked contacts, and
+                    // other items just show their text.
+                    MetaDataListViewItem mdItem = lView.FocusedItem as MetaDataListViewItem;
                     string[] contacts = new string[] { "" };
-                    if (mdItem.ItemType == "Outlook Mail")
+                    if (mdItem != null && mdItem.ItemType == "Outlook Mail")
                     {
                         contacts = db.GetContactByOutlookItemID(mdItem.FirstApplicationID);
                         string outString = "";
                         string divider = "";
-                        for (int j = 0; j < contacts.Length; j++)
+                        for (int j = 0; contacts != null && j < contacts.Length; j++)
                         {
                             outString = outString + divider + contacts[j];
                             divider = "\r\n";
