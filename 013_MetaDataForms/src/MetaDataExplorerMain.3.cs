@@ -870,11 +870,11 @@ namespace MetaDataForms
 				}
 				case "This Week":
 				{
-					// The end is tomorrow at midnight, and the start steps back from it by the
-					// DayOfWeek number, where Sunday counts as 0.
+					// The end is tomorrow at midnight, and the start steps back from today's
+					// midnight by the DayOfWeek number, where Sunday counts as 0.
 					endDate = today.Date.AddDays(1);
 					DayOfWeek dayStart = today.DayOfWeek;
-					startDate = endDate.AddDays(-(int)dayStart);
+					startDate = today.Date.AddDays(-(int)dayStart);
 					
 					break;
 				}
@@ -882,19 +882,18 @@ namespace MetaDataForms
 				{
 					//end of last week
 					DayOfWeek dayStart = today.DayOfWeek;
-					// This uses the current time, not midnight, minus the DayOfWeek number, and
+					// This uses today's midnight minus the DayOfWeek number, and
 					// the start is the 7 days before that.
-					endDate = endDate.AddDays(-(int)dayStart);
+					endDate = today.Date.AddDays(-(int)dayStart);
 					startDate = endDate.AddDays(-7);
 					break;
 				}
 				case "This Month":
 				{
 					endDate = today.Date.AddDays(1);
-					// This subtracts the day-of-month number from the current time, time of day
-					// included.
+					// This steps back from today's midnight to the first day of the month.
 					double monthStart = today.Day;
-					startDate = today.AddDays(-monthStart);
+					startDate = today.Date.AddDays(1 - monthStart);
 					break;
 				}
 				case "Custom":
