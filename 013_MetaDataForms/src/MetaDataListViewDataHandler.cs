@@ -282,10 +282,24 @@ namespace MetaDataForms
                     if (lvAFBuffer == null)
                         lvAFBuffer = new ArrayList();
                     this.lView.BeginUpdate();
+                    Hashtable restoreActCache = new Hashtable();
+                    Hashtable restoreOutlookCache = new Hashtable();
+                    Hashtable restoreOfficeCache = new Hashtable();
+                    CommonFileExtensions restoreExtensions = new CommonFileExtensions();
                     for (int i = 0; i < lvAFBuffer.Count; i++)
                     {
-                        this.lView.Items.Add((MetaDataListViewItem)this.lvAFBuffer[i]);
-                        count++;
+                        MetaDataListViewItem afItem = (MetaDataListViewItem)this.lvAFBuffer[i];
+                        if (IsListViewItemInType(afItem, sDDFilterType, restoreExtensions, restoreActCache, restoreOutlookCache, restoreOfficeCache))
+                        {
+                            this.lView.Items.Add(afItem);
+                            count++;
+                        }
+                        else
+                        {
+                            if (lvItemBuffer == null)
+                                lvItemBuffer = new ArrayList();
+                            lvItemBuffer.Add(afItem);
+                        }
                     }
 
                     // The buffer is emptied before the re-test so it only holds items hidden by
@@ -1288,9 +1302,10 @@ namespace MetaDataForms
                                         
 												if (unSubscribeAll || result == System.Windows.Forms.DialogResult.Yes || result == DialogResult.OK)
 												{
-													// After one yes the flag is set, so later news items
+													// After an OK answer the flag is set, so later news items
 													// in the same batch are unsubscribed without asking.
-													unSubscribeAll = true;
+													if (result == DialogResult.OK)
+														unSubscribeAll = true;
 													RssScannerLibraries.RssWatcher.UnSubscribeToRssFeed( mItem.Text, mdPref );
 												}
 												else if (result == DialogResult.No)
