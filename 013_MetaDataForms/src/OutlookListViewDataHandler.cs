@@ -439,8 +439,10 @@ namespace MetaDataForms
 						case MetaDataServices.MetaDataFolderType.TASK:
 							AddTaskItemColumns();
 							break;
-						// Appointment folders use the contact column layout.
+						// Appointment folders use the default column layout.
 						case MetaDataServices.MetaDataFolderType.APPOINTMENT:
+							AddDefaultColumns();
+							break;
 						case MetaDataServices.MetaDataFolderType.CONTACT:
 							AddContactItemColumns();
 							break;
