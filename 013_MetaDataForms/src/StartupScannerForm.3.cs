@@ -103,7 +103,10 @@ namespace MetaDataForms
 						if(directoryName.IndexOf(@"\") > 1)
 						{
 							nextNodeName = directoryName.Substring(0, directoryName.IndexOf(@"\"));
-							rootDirectoryPath += @"\" + nextNodeName;
+							if(!rootDirectoryPath.EndsWith(@"\"))
+								rootDirectoryPath += @"\" + nextNodeName;
+							else
+								rootDirectoryPath += nextNodeName;
 							directoryName = directoryName.Substring(
 								directoryName.IndexOf(@"\") + 1);
 							if(directoryName.StartsWith(@"\"))
@@ -871,7 +874,7 @@ namespace MetaDataForms
 							
 							//Calculate estimated time in milliseconds
 							int total = progressBarOverall.Maximum;
-							double estimatedMSForTenthPerc = perTenthMin / (total / 10000);
+							double estimatedMSForTenthPerc = perTenthMin / (total / 10000.0);
 
 							//Find indicator item loop percentage(in tenth of percents)
 							double estimatedMSForIndicator = estimatedMSForTenthPerc / 
