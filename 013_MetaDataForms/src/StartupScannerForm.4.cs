@@ -218,10 +218,10 @@ namespace MetaDataForms
 				labelOutlookIndicator.ImageIndex = 3;
 				labelOutlookIndicatorText.Text = "Finished";
 				label_Item.Text = "Finished scanning items.";
-				// The count is divided by 10000 before it is shown, so this status line reports
-				// FilesProcessed / 10000 rounded up, while the label below shows the full count.
+				// The scanner reports the count times 10000, so the status line and the label below
+				// both divide it back.
 				label_OverallStatus.Text = "Finished processing " + Convert.ToInt32(Math.Ceiling((double)(e.FilesProcessed / 10000))).ToString() + " Items";
-				labelMailitemcount.Text = e.FilesProcessed.ToString("#,###");
+				labelMailitemcount.Text = (e.FilesProcessed / 10000).ToString("#,###");
 				progressBarItems.Value = progressBarItems.Maximum;
 				progressBarOverall.Value =  progressBarOverall.Maximum;
 				
