@@ -465,7 +465,8 @@ namespace MetaDataForms
                                     {
                                         this.ClearSubNodes(eNode);
                                         fldrs = db.GetSubFolders(eNode.uniqueId);
-                                        return;
+                                        i = -1;
+                                        continue;
                                     }
                                     else {
                                         if (fldr.ChildFolderCount > 0)
@@ -697,7 +698,8 @@ namespace MetaDataForms
                                     {
                                         this.ClearSubNodes(eNode);
                                         fldrs = db.GetSubFolders(eNode.uniqueId);
-                                        return;
+                                        i = -1;
+                                        continue;
                                     }
                                     else
                                     {
@@ -731,7 +733,8 @@ namespace MetaDataForms
                                     {
                                         this.ClearSubNodes(eNode);
                                         fldrs = db.GetSubFolders(eNode.uniqueId);
-                                        return;
+                                        i = -1;
+                                        continue;
                                     }
                                     else {
                                         if (fldr.ChildFolderCount > 0)
@@ -3378,9 +3381,14 @@ namespace MetaDataForms
                 // Invoked without a null check, so a drop needs a handler attached.
                 this.UpdateCaller(this, new UpdateCallerArgs("MESSAGE", "DRAGDROP"));
 
-                // Null when the drop lands on empty space. The branches below then pass a null
-                // target on.
+                // Null when the drop lands on empty space. The drop is then ignored.
                 ExplorerNode targetNode = (ExplorerNode)tView.GetNodeAt(tView.PointToClient(new System.Drawing.Point(e.X, e.Y)));
+                if (targetNode == null)
+                {
+                    tView.SelectedNode = startNode;
+                    this.dragStart = false;
+                    return;
+                }
 
                 if (e.Data.GetDataPresent(typeof(ListViewSelectedClipboardCollection)))
                 {
@@ -3668,15 +3676,14 @@ namespace MetaDataForms
                     tView.BeginUpdate();
                     ExplorerNode eNode = (ExplorerNode)e.Node;
                     if (eNode != null) {
-                        // Invoked whenever the node has children, even when UpdateCaller is null.
-                        // That combination throws a NullReferenceException.
-                        if (this.UpdateCaller != null || eNode.Nodes.Count > 0)
+                        // Invoked whenever a handler is attached, with or without children.
+                        if (this.UpdateCaller != null)
                         {
                             TreeViewDataHandler.UpdateCallerArgs args = new TreeViewDataHandler.UpdateCallerArgs("UPDATEAFTERSELECT", eNode);
                             this.UpdateCaller(this, args);
                         }
 
-                        if (this.UpdateCaller != null || eNode.Nodes.Count > 0)
+                        if (this.UpdateCaller != null)
                         {                        
                             if (CanSendEmailNode(eNode))
                             {
