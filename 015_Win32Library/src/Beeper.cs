@@ -1,3 +1,4 @@
+using System;
 using System.Runtime.InteropServices;
 
 namespace Win32Library
@@ -6,8 +7,12 @@ namespace Win32Library
 	{
 		[DllImport("kernel32.dll")]
 		public static extern bool Beep(int freq, int dur);
-		[DllImport("kernel32.dll")] 
-		public static extern bool Play(string file);
+		[DllImport("winmm.dll", CharSet = CharSet.Auto)]
+		private static extern bool PlaySound(string pszSound, IntPtr hmod, uint fdwSound);
+		public static bool Play(string file)
+		{
+			return PlaySound(file, IntPtr.Zero, 0x00020000);
+		}
 
 	}
 }
