@@ -26,7 +26,7 @@ namespace Win32Library
     private static extern int MAPILogoff(IntPtr session, IntPtr handle, int flags, int reserved);
 
     [DllImport("MAPI32.dll", CharSet = CharSet.Ansi)]
-    private static extern int MAPIAddress(IntPtr session, IntPtr handle, string caption, int editfields, string labels, int recipientcount, IntPtr recipients, int flags, int reserved);
+    private static extern int MAPIAddress(IntPtr session, IntPtr handle, string caption, int editfields, string labels, int recipientcount, IntPtr recipients, int flags, int reserved, ref int newRecipientCount, ref IntPtr newRecipients);
 
     /// <summary>
     /// On success MAPI allocates the message block itself and hands it back through messagePtr;
@@ -490,7 +490,11 @@ namespace Win32Library
     {
       try
       {
-        int returnValue = MAPIAddress(session, handle, caption, editfields, labels, recipientcount, recipients, flags, 0);
+        int newRecipientCount = 0;
+        IntPtr newRecipients = IntPtr.Zero;
+        int returnValue = MAPIAddress(session, handle, caption, editfields, labels, recipientcount, recipients, flags, 0, ref newRecipientCount, ref newRecipients);
+        if (newRecipients != IntPtr.Zero)
+          MAPIFreeBuffer(newRecipients);
         return (returnValue);
       }
       catch (Exception exception)
@@ -520,6 +524,10 @@ namespace Win32Library
           // fields are read out of that native memory.
           message = MarshalPtrToMapiMessage(messagePtr);
           message.MessageId = messageId;
+          // Entry IDs point into the buffer freed below, so they are not kept.
+          ClearEntryID(message.Sender);
+          foreach (MapiRecipient recipient in message.Recipients)
+            ClearEntryID(recipient);
           // The return value becomes the result of MAPIFreeBuffer. A read that succeeded but whose
           // free failed therefore reports the free's error code.
           returnValue = MAPIFreeBuffer(messagePtr);
@@ -531,6 +539,14 @@ namespace Win32Library
         ExceptionHandler.HandleMethodException("Error reading mail", exception);
         throw;
       }
+    }
+
+    private static void ClearEntryID(MapiRecipient recipient)
+    {
+      if (recipient == null)
+        return;
+      recipient.EntryID = IntPtr.Zero;
+      recipient.EntryIDLength = 0;
     }
 
     public static int MapiDeleteMail(IntPtr session, IntPtr handle, string messageId, int flags)
