@@ -193,6 +193,21 @@ namespace SqlServerStandIn
 		{
 			string database;
 			bool attach;
+			// USE (as SqlConnection.ChangeDatabase sends it) moves this session to that database's file.
+			System.Text.RegularExpressions.Match use = System.Text.RegularExpressions.Regex.Match(statement, @"^\s*use\s+\[?(\w+)\]?\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+			if(use.Success)
+			{
+				database = use.Groups[1].Value;
+				if(!File.Exists(DatabaseFile(database)))
+				{
+					throw new SqlError(911, "Database '" + database + "' does not exist.");
+				}
+				db.Dispose();
+				db = Open(DatabaseFile(database), false);
+				reply.EnvChange(1, database, "");
+				reply.Done(more, 0, 0);
+				return;
+			}
 			if(SqlTranslator.IsCreateDatabase(statement, out database, out attach))
 			{
 				if(attach)
