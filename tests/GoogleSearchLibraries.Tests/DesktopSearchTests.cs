@@ -91,6 +91,11 @@ namespace GoogleSearchLibraries.Tests
 			GoogleResultSet none = search.CreateSearch("zebra");
 			Assert.Empty(none.MoveNextPage(ref idExpired));
 			Assert.Null(none.MoveNextPage(ref idExpired));
+
+			// An ampersand in the search text stays part of the query.
+			File.WriteAllText(Path.Combine(folder, "order.txt"), "Order from Smith & Sons.");
+			File.WriteAllText(Path.Combine(folder, "letter.txt"), "Letter to Mr Smith.");
+			Assert.Equal("order.txt", Assert.Single(search.CreateSearch("Smith & Sons").MoveNextPage(ref idExpired)).ResultTitle);
 		}
 
 		// The pane starts the server when IsGoogleRunning finds none.
