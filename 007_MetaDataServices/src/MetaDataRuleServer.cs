@@ -1074,8 +1074,15 @@ namespace MetaDataServices
 							DataRow dr = (DataRow)o;
 							string outAttrName = (string)dr["TargetAttr"]; 
 
-							// see if there are still more matches
-							string recurseOut = GetAttrNameByMergeAttrName(outAttrName);
+							// see if there are still more matches; a name met before ends a cycle
+							string recurseOut = outAttrName;
+							Hashtable seen = new Hashtable();
+							seen.Add(attrName.ToUpper(), null);
+							while (! seen.Contains(recurseOut.ToUpper()) && mergeRules[recurseOut.ToUpper()] != null)
+							{
+								seen.Add(recurseOut.ToUpper(), null);
+								recurseOut = (string)((DataRow)mergeRules[recurseOut.ToUpper()])["TargetAttr"];
+							}
 
 							if (recurseOut != null)
 							{
