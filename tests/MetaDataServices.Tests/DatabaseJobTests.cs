@@ -249,5 +249,28 @@ namespace MetaDataServices.Tests
 				});
 			}
 		}
+
+		// Job 7: an attribute made again, without buffering, with a type that ranks higher is
+		// stored with that type.
+		[Fact]
+		public void AttributeMadeAgainTakesTheHigherType()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
+					manager.CreateAttr("Apollo", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					string status = "";
+					manager.CreateAttr("apollo", MetaDataAttr.AttrTypes.Project, AttrIndexRelevance.Normal, ref status);
+					Assert.Equal("UPDATED", status);
+					MetaDataAttr stored = db.GetAttrByName("Apollo");
+					Assert.Equal(MetaDataAttr.AttrTypes.Project, stored.AttrType);
+					Assert.Equal("Apollo", stored.AttrName);
+					db.Close();
+				});
+			}
+		}
 	}
 }
