@@ -272,5 +272,34 @@ namespace MetaDataServices.Tests
 				});
 			}
 		}
+
+		// Job 6: duplicate indexes are merged without losing the items filed under either of them.
+		[Fact]
+		public void CleanUpOfDuplicateIndexesKeepsTheirItems()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer());
+					MetaDataAttr attr = manager.CreateAttr("Quarterly", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					Hashtable attrs = new Hashtable();
+					attrs[attr.AttrName] = attr;
+					MetaDataAttrIndex first = manager.CreateIndex(attrs);
+					MetaDataAttrIndex second = manager.CreateIndex(attrs);
+					manager.AttachItemToIndex(first, manager.CreateItem("/tmp/a.txt", "a.txt", 1, DateTime.Now, "FILE", ".txt"));
+					manager.AttachItemToIndex(second, manager.CreateItem("/tmp/b.txt", "b.txt", 1, DateTime.Now, "FILE", ".txt"));
+					manager.FlushAll();
+
+					Assert.Equal(1, db.CleanUpDuplicateIndexes());
+					List<string> names = ItemNames(db.GetIndexItems(first.AttrIndexId));
+					names.AddRange(ItemNames(db.GetIndexItems(second.AttrIndexId)));
+					names.Sort();
+					Assert.Equal(new string[] { "a.txt", "b.txt" }, names);
+					db.Close();
+				});
+			}
+		}
 	}
 }
