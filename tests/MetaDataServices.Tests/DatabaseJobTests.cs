@@ -95,6 +95,26 @@ namespace MetaDataServices.Tests
 			}
 		}
 
+		// Job 2: a preference list value whose key holds a quote is found again by that key.
+		[Fact]
+		public void PreferenceListKeyWithAQuoteIsFound()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDataPref prefs = MetaDataPref.GetMetaDataPref();
+					prefs.SetPref("RSS NEWS SITES", "on");
+					MetaDataPrefListValue site = new MetaDataPrefListValue();
+					site.PrefKey = "jalrolio's news";
+					site.PrefValue1 = "Jalrolio's News";
+					prefs.SetPrefListValue("RSS NEWS SITES", site);
+
+					Assert.Equal("Jalrolio's News", prefs.GetPrefListValue("RSS NEWS SITES", "jalrolio's news").PrefValue1);
+				});
+			}
+		}
+
 		// Job 3: the standard folder tree is built with the wizard's file groups, its sub-folders listed, and an item attached
 		// to a folder's index is found there until it is deleted.
 		[Fact]
