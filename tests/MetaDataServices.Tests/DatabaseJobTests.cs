@@ -321,5 +321,32 @@ namespace MetaDataServices.Tests
 				});
 			}
 		}
+
+		// Under a culture that writes dates with dots, items of a type older than a date are
+		// deleted and newer ones stay.
+		[Fact]
+		public void OldItemsOfATypeAreDeletedUnderADotDateCulture()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
+					MetaDataAttr attr = manager.CreateAttr("Headlines", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					Hashtable attrs = new Hashtable();
+					attrs[attr.AttrName] = attr;
+					MetaDataAttrIndex index = manager.CreateIndex(attrs);
+					manager.AttachItemToIndex(index, manager.CreateItem("/tmp/old.txt", "old.txt", 1, DateTime.Now.AddDays(-10), "News Update"));
+					manager.AttachItemToIndex(index, manager.CreateItem("/tmp/new.txt", "new.txt", 1, DateTime.Now, "News Update"));
+					Assert.Equal(2, db.GetAllIndexItems(index.AttrIndexId).Count);
+
+					db.DeleteItemsWithTypeOlderThanDate("News Update", DateTime.Now.AddDays(-5));
+					Assert.Equal(new string[] { "new.txt" }, ItemNames(db.GetAllIndexItems(index.AttrIndexId)));
+					db.Close();
+				});
+			}
+		}
 	}
 }
