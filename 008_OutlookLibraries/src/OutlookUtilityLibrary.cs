@@ -95,9 +95,14 @@ namespace OutlookLibraries
 
 				if (args == null) args = new object[] { };
 				types = new Type[args.Length];
-				// Overloads are matched on the runtime types of the arguments, so a null argument
-				// throws here, and a subclass value may miss a method declared with a base type.
-				for (i=0; i<args.Length; i++) types[i] = args[i].GetType();
+				// Overloads are matched on the runtime types of the arguments, so a subclass value
+				// may miss a method declared with a base type. A null argument has no type, so the
+				// default binder picks the overload.
+				for (i=0; i<args.Length; i++)
+				{
+					if (args[i] == null) return obj.GetType().InvokeMember( methodname, BindingFlags.InvokeMethod | BindingFlags.Public | BindingFlags.Instance | BindingFlags.Static, null, obj, args );
+					types[i] = args[i].GetType();
+				}
 
 				// GetMethod returns null when no exact signature matches, so Invoke then fails and
 				// the error is logged and rethrown.
