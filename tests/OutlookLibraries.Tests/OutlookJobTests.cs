@@ -110,6 +110,35 @@ namespace OutlookLibraries.Tests
 			DataRow noteRow = ReadOnly(connection, Folder(connection, "Notes"), new string[] { "Body" });
 			Assert.Equal("Call Ann", noteRow["Body"]);
 		}
+
+		// A reader over items already open walks those items in their order and reaches the
+		// first one again, backwards or by its index 0.
+		[Fact]
+		public void ReaderOverOpenItemsWalksThemFromTheFirst()
+		{
+			MailItemClass first = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
+			first.Subject = "First";
+			first.Save();
+			MailItemClass second = (MailItemClass)outlook.CreateItem(OlItemType.olMailItem);
+			second.Subject = "Second";
+			second.Save();
+			OutlookConnection connection = new OutlookConnection();
+			connection.Open();
+			OutlookFolderInfo drafts = Folder(connection, "Drafts");
+			OutlookItem[] items = { connection.GetOutlookItem(second.EntryID, drafts.StoreId), connection.GetOutlookItem(first.EntryID, drafts.StoreId) };
+
+			OutlookReader reader = new OutlookReader(connection, items, drafts.EntryId, drafts.StoreId);
+			Assert.True(reader.MoveNext());
+			Assert.Equal("Second", reader.CurrentRow["Subject"]);
+			Assert.True(reader.MoveNext());
+			Assert.Equal("First", reader.CurrentRow["Subject"]);
+			Assert.True(reader.MovePrevious());
+			Assert.Equal("Second", reader.CurrentRow["Subject"]);
+			Assert.True(reader.MoveLast());
+			Assert.True(reader.MoveTo(0));
+			Assert.Equal("Second", reader.CurrentRow["Subject"]);
+			reader.Close();
+		}
 	
 		/// <summary>The text of the item window shown last, which is then closed.</summary>
 		private static string LastWindow()
