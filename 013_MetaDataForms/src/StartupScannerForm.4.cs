@@ -40,9 +40,8 @@ namespace MetaDataForms
                         int totalSteps = progressBarOverall.Maximum;
                         // Quick mode budgets ten minutes (600000 ms) across the overall bar, one
                         // slice per 10000 units of Maximum. With Maximum 50000 that gives 5 slices
-                        // of 120000 ms each. The division is integer, so Maximum must be at least
-                        // 10000.
-                        double overallStepTime = interval / (totalSteps / 10000);
+                        // of 120000 ms each.
+                        double overallStepTime = interval / (totalSteps / 10000.0);
                         double itemStepTime = overallStepTime / progressBarItems.Maximum;
                         // Value / 10000 is integer division, so this already counts only completed
                         // 10000-unit slices, for example 23000 gives 2.
