@@ -276,7 +276,7 @@ namespace MetaDataForms
                     }
                     sFilterText = filterText;
                 }
-                else if (lView.Items.Count > 0)
+                else if (lView.Items.Count > 0 || (lvAFBuffer != null && lvAFBuffer.Count > 0))
                 {
                     //remove and restore all items
                     if (lvAFBuffer == null)
