@@ -334,6 +334,17 @@ namespace MetaDataForms.Tests
 							Field<Button>(filter, "buttonOK").PerformClick();
 						});
 						Assert.DoesNotContain("report.txt", ListNames(main));
+						// This week starts at its Sunday's midnight, this month at its first day's.
+						DateTime week = DateTime.Today.AddDays(-(int)DateTime.Today.DayOfWeek), month = DateTime.Today.AddDays(1 - DateTime.Today.Day);
+						manager.AttachItemToIndex(Field<string>(workspace, "indexId"), manager.CreateItem("/tmp/sunday.txt", "sunday.txt", 10, week.AddMinutes(1), "Text Document"));
+						manager.AttachItemToIndex(Field<string>(workspace, "indexId"), manager.CreateItem("/tmp/lastmonth.txt", "lastmonth.txt", 10, month.AddMinutes(-1), "Text Document"));
+						Click(main, "menuItemRefresh");
+						dates.Text = "This Week";
+						Call(main, "comboBoxDate_SelectedIndexChanged", dates, EventArgs.Empty);
+						Assert.Contains("sunday.txt", ListNames(main));
+						dates.Text = "This Month";
+						Call(main, "comboBoxDate_SelectedIndexChanged", dates, EventArgs.Empty);
+						Assert.DoesNotContain("lastmonth.txt", ListNames(main));
 
 						ToolBar toolBar = Field<ToolBar>(main, "tbTreeView");
 						Assert.Empty(Run(delegate() { Call(main, "tbTreeView_ButtonClick", toolBar, new ToolBarButtonClickEventArgs(Field<ToolBarButton>(main, "tbMetaDataSearch"))); }, "MetaDataSearchFolderForm", delegate(Form edit)
