@@ -259,7 +259,7 @@ namespace MetaDataForms.Tests
 		{
 			StartJobTests.StartProgram(delegate(MetaDataExplorerMain main)
 			{
-				ScanFolder(main);
+				string folder = ScanFolder(main);
 				Select(main, @"Jalrolio\Calendar\Today");
 				ComboBox types = (ComboBox)Field(main, "comboBoxTypes");
 				Assert.Equal(new object[] {"All Types", "All Office Documents", ".DOC File", ".TXT File"}, new ArrayList(types.Items).ToArray());
@@ -272,6 +272,17 @@ namespace MetaDataForms.Tests
 				Assert.Equal(new string[] {"dear.txt"}, Items(main));
 				Call(main, "buttonClear_Click", null, EventArgs.Empty);
 				Assert.Equal(new string[] {"budget.txt", "dear.txt", "notes.doc"}, Items(main));
+				// text that hides every row, then other text: the hidden rows are looked at again,
+				// in a metadata folder and in a disk folder
+				foreach (string path in new string[] {@"Jalrolio\Calendar\Today", folder})
+				{
+					Select(main, path);
+					((TextBox)Field(main, "textBoxFilter")).Text = "ZZZ";
+					Assert.Empty(Items(main));
+					((TextBox)Field(main, "textBoxFilter")).Text = "NOTES";
+					Assert.Equal(new string[] {"notes.doc"}, Items(main));
+					Call(main, "buttonClear_Click", null, EventArgs.Empty);
+				}
 			});
 		}
 
