@@ -142,6 +142,36 @@ namespace SimpleMapiLibrary.Tests
 			}
 		}
 
+		// A sender first seen by address alone and later named with a name another address has, and
+		// a message with no sender, still let the scan file every message of that sender.
+		[Fact]
+		public void ScannerFilesARenamedSenderAndSkipsAMessageWithNoSender()
+		{
+			string folder = MailFolder();
+			File.WriteAllText(Path.Combine(folder, "m1.eml"), Invoice.Replace("From: Bob <bob@example.org>", "From: Ann <ann@work.org>"));
+			File.WriteAllText(Path.Combine(folder, "m2.eml"), Minutes);
+			File.WriteAllText(Path.Combine(folder, "m3.eml"), Minutes.Replace("From: ann@example.org", "From: Ann <ann@example.org>").Replace("Minutes", "Agenda"));
+			File.WriteAllText(Path.Combine(folder, "m4.eml"), Minutes.Replace("From: ann@example.org\n", "").Replace("Minutes", "Note"));
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = new MetaDatabase(server, "MetaDataDB", "MSDE");
+					db.Open();
+					ArrayList failed = new ArrayList();
+					SimpleMapiScanner scanner = new SimpleMapiScanner(new SimpleMapiConnection(new IntPtr(1), 2), new MetaDataManager(db, MetaDataRuleServer.GetRuleServer()));
+					scanner.ThreadError += delegate(object sender, ThreadErrorArgs e) { failed.Add(e.ErrorException.ToString()); };
+					scanner.Scan();
+					Assert.Empty(failed);
+
+					string client = MapiLibrary.GetMapiDefaultClientName();
+					MetaDataFolder inbox = db.GetSubFolderByName(db.GetFolderByPath("ROOT", client).FolderId, client + " Inbox");
+					Assert.Equal(new string[] { "Agenda", "Invoice", "Minutes" }, Items(db, db.GetSubFolderByName(inbox.FolderId, "Ann")));
+					db.Close();
+				});
+			}
+		}
+
 		/// <summary>The descriptions (the subjects) of the items listed in a folder, sorted.</summary>
 		private static string[] Items(MetaDatabase db, MetaDataFolder folder)
 		{
