@@ -102,6 +102,27 @@ namespace RssScannerLibraries.Tests
 			}
 		}
 
+		// An item with no title and a date in no known form is filed under the feed's build time, and
+		// the items after it are filed too.
+		[Fact]
+		public void UntitledItemWithAnUnknownDateIsFiled()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDataManager manager = OpenTree(server);
+					string feed = Rss.Replace("<item><title>First", "<item><link>http://news.invalid/0</link><pubDate>yesterday at noon</pubDate></item><item><title>First");
+					RssFeedInfo info = new RssFeedInfo("Loopback News", WriteFeed(feed), null, null, false);
+					RssWatcher.SubscribeToRssFeed(info, MetaDataPref.GetMetaDataPref(), manager);
+					new RssScanner(manager, info, false).ScanFeeds();
+
+					Assert.Equal(4, SiteItems(manager.Database, "Loopback News").Count);
+					Assert.Equal(new DateTime(2003, 6, 11), manager.Database.GetObjectFromApplicationId("http://news.invalid/0").ItemDate.Date);
+				});
+			}
+		}
+
 		// Job 2: the watcher reads the subscribed sites from the preferences and files their new
 		// items, telling of each site and of the end.
 		[Fact]
