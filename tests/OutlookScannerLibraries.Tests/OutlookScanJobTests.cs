@@ -73,6 +73,12 @@ namespace OutlookScannerLibraries.Tests
 		/// <summary>The scanner as the Add Content wizard drives it, over the store's folders of the given names.</summary>
 		private static void Scan(MetaDataManager manager, params string[] names)
 		{
+			Scan(manager, DateTime.MinValue, names);
+		}
+
+		/// <summary>The same, in Quick mode from the date given (none for DateTime.MinValue).</summary>
+		private static void Scan(MetaDataManager manager, DateTime since, params string[] names)
+		{
 			OutlookConnection connection = new OutlookConnection();
 			connection.Open();
 			OutlookFolderInfo store = connection.GetFolderNameList()[0];
@@ -90,7 +96,8 @@ namespace OutlookScannerLibraries.Tests
 					folders.Add(folder);
 				}
 			}
-			OutlookScanner scanner = new OutlookScanner(connection, manager, (OutlookScanner.OutlookScannerFolder[])folders.ToArray(typeof(OutlookScanner.OutlookScannerFolder)));
+			OutlookScanner.OutlookScannerFolder[] list = (OutlookScanner.OutlookScannerFolder[])folders.ToArray(typeof(OutlookScanner.OutlookScannerFolder));
+			OutlookScanner scanner = since == DateTime.MinValue ? new OutlookScanner(connection, manager, list) : new OutlookScanner(connection, manager, list, since);
 			scanner.ThreadError += delegate(object sender, MetaDataExceptionManagement.ThreadErrorArgs e) { throw new System.Exception(e.ErrorMessage, e.ErrorException); };
 			scanner.Scan();
 			scanner.Dispose();
@@ -126,6 +133,29 @@ namespace OutlookScannerLibraries.Tests
 						+ "      March (CalendarMonth): [Ann Lee]\n"
 						+ "        14 (CalendarDay): [Ann Lee]\n";
 					Assert.Equal(filed + filed, text.ToString());
+				});
+			}
+		}
+
+		// A Quick mode scan limits mail by date, and still reads every contact, however long ago changed.
+		[Fact]
+		public void QuickScanReadsContactsChangedBeforeItsDate()
+		{
+			FillStore();
+			foreach (string item in Directory.GetFiles(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "*.item", SearchOption.AllDirectories))
+			{
+				File.WriteAllText(item, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(item), "LastModificationTime=.*", "LastModificationTime=2005-01-01T00:00:00"));
+			}
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = OpenTree(server).Database;
+					Scan(new MetaDataManager(db, MetaDataRuleServer.GetRuleServer()), new DateTime(2005, 3, 1), "Contacts", "Drafts");
+					StringBuilder text = new StringBuilder();
+					Dump(db, db.GetFolderByPath("ROOT", "Outlook Items"), "", text);
+					Assert.Contains("  Contacts (Contact): [Ann Lee] [Lee, Ann]\n", text.ToString());
+					Assert.Contains("  Drafts (MailFolder): [Ann Lee] [Lee, Ann]\n", text.ToString());
 				});
 			}
 		}
