@@ -40,9 +40,8 @@ namespace MetaDataForms
                         int totalSteps = progressBarOverall.Maximum;
                         // Quick mode budgets ten minutes (600000 ms) across the overall bar, one
                         // slice per 10000 units of Maximum. With Maximum 50000 that gives 5 slices
-                        // of 120000 ms each. The division is integer, so Maximum must be at least
-                        // 10000.
-                        double overallStepTime = interval / (totalSteps / 10000);
+                        // of 120000 ms each.
+                        double overallStepTime = interval / (totalSteps / 10000.0);
                         double itemStepTime = overallStepTime / progressBarItems.Maximum;
                         // Value / 10000 is integer division, so this already counts only completed
                         // 10000-unit slices, for example 23000 gives 2.
@@ -218,10 +217,10 @@ namespace MetaDataForms
 				labelOutlookIndicator.ImageIndex = 3;
 				labelOutlookIndicatorText.Text = "Finished";
 				label_Item.Text = "Finished scanning items.";
-				// The count is divided by 10000 before it is shown, so this status line reports
-				// FilesProcessed / 10000 rounded up, while the label below shows the full count.
+				// The scanner reports the count times 10000, so the status line and the label below
+				// both divide it back.
 				label_OverallStatus.Text = "Finished processing " + Convert.ToInt32(Math.Ceiling((double)(e.FilesProcessed / 10000))).ToString() + " Items";
-				labelMailitemcount.Text = e.FilesProcessed.ToString("#,###");
+				labelMailitemcount.Text = (e.FilesProcessed / 10000).ToString("#,###");
 				progressBarItems.Value = progressBarItems.Maximum;
 				progressBarOverall.Value =  progressBarOverall.Maximum;
 				

@@ -95,6 +95,26 @@ namespace MetaDataServices.Tests
 			}
 		}
 
+		// Job 2: a preference list value whose key holds a quote is found again by that key.
+		[Fact]
+		public void PreferenceListKeyWithAQuoteIsFound()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDataPref prefs = MetaDataPref.GetMetaDataPref();
+					prefs.SetPref("RSS NEWS SITES", "on");
+					MetaDataPrefListValue site = new MetaDataPrefListValue();
+					site.PrefKey = "jalrolio's news";
+					site.PrefValue1 = "Jalrolio's News";
+					prefs.SetPrefListValue("RSS NEWS SITES", site);
+
+					Assert.Equal("Jalrolio's News", prefs.GetPrefListValue("RSS NEWS SITES", "jalrolio's news").PrefValue1);
+				});
+			}
+		}
+
 		// Job 3: the standard folder tree is built with the wizard's file groups, its sub-folders listed, and an item attached
 		// to a folder's index is found there until it is deleted.
 		[Fact]
@@ -245,6 +265,85 @@ namespace MetaDataServices.Tests
 					Assert.NotNull(db.GetAttrByName("Quarterly"));
 					db.ClearTables();
 					Assert.Null(db.GetAttrByName("Quarterly"));
+					db.Close();
+				});
+			}
+		}
+
+		// Job 7: an attribute made again, without buffering, with a type that ranks higher is
+		// stored with that type.
+		[Fact]
+		public void AttributeMadeAgainTakesTheHigherType()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
+					manager.CreateAttr("Apollo", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					string status = "";
+					manager.CreateAttr("apollo", MetaDataAttr.AttrTypes.Project, AttrIndexRelevance.Normal, ref status);
+					Assert.Equal("UPDATED", status);
+					MetaDataAttr stored = db.GetAttrByName("Apollo");
+					Assert.Equal(MetaDataAttr.AttrTypes.Project, stored.AttrType);
+					Assert.Equal("Apollo", stored.AttrName);
+					db.Close();
+				});
+			}
+		}
+
+		// Job 6: duplicate indexes are merged without losing the items filed under either of them.
+		[Fact]
+		public void CleanUpOfDuplicateIndexesKeepsTheirItems()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer());
+					MetaDataAttr attr = manager.CreateAttr("Quarterly", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					Hashtable attrs = new Hashtable();
+					attrs[attr.AttrName] = attr;
+					MetaDataAttrIndex first = manager.CreateIndex(attrs);
+					MetaDataAttrIndex second = manager.CreateIndex(attrs);
+					manager.AttachItemToIndex(first, manager.CreateItem("/tmp/a.txt", "a.txt", 1, DateTime.Now, "FILE", ".txt"));
+					manager.AttachItemToIndex(second, manager.CreateItem("/tmp/b.txt", "b.txt", 1, DateTime.Now, "FILE", ".txt"));
+					manager.FlushAll();
+
+					Assert.Equal(1, db.CleanUpDuplicateIndexes());
+					List<string> names = ItemNames(db.GetIndexItems(first.AttrIndexId));
+					names.AddRange(ItemNames(db.GetIndexItems(second.AttrIndexId)));
+					names.Sort();
+					Assert.Equal(new string[] { "a.txt", "b.txt" }, names);
+					db.Close();
+				});
+			}
+		}
+
+		// Under a culture that writes dates with dots, items of a type older than a date are
+		// deleted and newer ones stay.
+		[Fact]
+		public void OldItemsOfATypeAreDeletedUnderADotDateCulture()
+		{
+			using (SqlServerStandIn sql = new SqlServerStandIn())
+			{
+				sql.Run(server =>
+				{
+					System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+					MetaDatabase db = Open(server);
+					MetaDataManager manager = new MetaDataManager(db, MetaDataRuleServer.GetRuleServer(), 0);
+					MetaDataAttr attr = manager.CreateAttr("Headlines", MetaDataAttr.AttrTypes.Grouping, AttrIndexRelevance.Normal);
+					Hashtable attrs = new Hashtable();
+					attrs[attr.AttrName] = attr;
+					MetaDataAttrIndex index = manager.CreateIndex(attrs);
+					manager.AttachItemToIndex(index, manager.CreateItem("/tmp/old.txt", "old.txt", 1, DateTime.Now.AddDays(-10), "News Update"));
+					manager.AttachItemToIndex(index, manager.CreateItem("/tmp/new.txt", "new.txt", 1, DateTime.Now, "News Update"));
+					Assert.Equal(2, db.GetAllIndexItems(index.AttrIndexId).Count);
+
+					db.DeleteItemsWithTypeOlderThanDate("News Update", DateTime.Now.AddDays(-5));
+					Assert.Equal(new string[] { "new.txt" }, ItemNames(db.GetAllIndexItems(index.AttrIndexId)));
 					db.Close();
 				});
 			}
