@@ -1570,8 +1570,8 @@ namespace OutlookScannerLibraries
 									IDictionaryEnumerator emailAttrListEnumerator= attrList.GetEnumerator();
 									while(emailAttrListEnumerator.MoveNext())
 									{
-										MetaDataAttr to1 = (MetaDataAttr)emailAttrListEnumerator.Value;
-										to1.AttrRelevance = AttrIndexRelevance.Secondary;
+										MetaDataAttr attr = (MetaDataAttr)emailAttrListEnumerator.Value;
+										attr.AttrRelevance = AttrIndexRelevance.Secondary;
 									}
 
 									senderName=null;
@@ -1899,8 +1899,8 @@ namespace OutlookScannerLibraries
 				IDictionaryEnumerator mailToEnum = attrList.GetEnumerator();
 				while(mailToEnum.MoveNext())
 				{
-					MetaDataAttr to1 = (MetaDataAttr)mailToEnum.Value;
-					to1.AttrRelevance = AttrIndexRelevance.Secondary;
+					MetaDataAttr attr = (MetaDataAttr)mailToEnum.Value;
+					attr.AttrRelevance = AttrIndexRelevance.Secondary;
 				}
 
 				// One ContactList folder is built for each sender key, holding all of that
@@ -1921,20 +1921,20 @@ namespace OutlookScannerLibraries
 					}
 					#endregion
 
-					MetaDataAttr to2 = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.Person, AttrIndexRelevance.High);
-					key = to2.AttrName.ToUpper();
+					MetaDataAttr senderAttr = dataMgr.CreateAttr(senderName, MetaDataAttr.AttrTypes.Person, AttrIndexRelevance.High);
+					key = senderAttr.AttrName.ToUpper();
 					if(!localAttrList.Contains(key))
 					{
-						localAttrList.Add(key, to2);
+						localAttrList.Add(key, senderAttr);
 					}
 
 					object localObject = dictionaryMappings[key];
 					if(localObject==null)
 					{
-						MetaDataAttrIndex to3 = dataMgr.CreateIndex(localAttrList,mailItems);
+						MetaDataAttrIndex senderIndex = dataMgr.CreateIndex(localAttrList,mailItems);
 						if(!dictionaryMappings.Contains(key))
 						{
-							dictionaryMappings.Add(key,to3);
+							dictionaryMappings.Add(key,senderIndex);
 						}
 						
 						// A sender who is also a contact gets the contact item attached to this
@@ -1955,15 +1955,15 @@ namespace OutlookScannerLibraries
 							}
 							dataMgr.CreateIndex(localAttrList, mailItems);
 						}						
-						MetaDataFolder to4 = dataMgr.CreateFolder(senderName, MetaDataFolderType.ContactList, to3);
-						dataMgr.AttachSubFolderToFolder(parentFolder, to4);
+						MetaDataFolder senderFolder = dataMgr.CreateFolder(senderName, MetaDataFolderType.ContactList, senderIndex);
+						dataMgr.AttachSubFolderToFolder(parentFolder, senderFolder);
 					}
 					else
 					{
-						MetaDataAttrIndex to3 = (MetaDataAttrIndex)localObject;
-						foreach(MetaDataItem to4 in mailItems)
+						MetaDataAttrIndex senderIndex = (MetaDataAttrIndex)localObject;
+						foreach(MetaDataItem mailItem in mailItems)
 						{
-							this.dataMgr.AttachItemToIndex(to3,to4);
+							this.dataMgr.AttachItemToIndex(senderIndex,mailItem);
 						}
 					}
 				}
