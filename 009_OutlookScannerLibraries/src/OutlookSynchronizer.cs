@@ -661,7 +661,7 @@ namespace OutlookScannerLibraries{
 									if (row.Table.Columns.Contains("Type") && !row.IsNull("Type"))
 									{
 										int rowType = (int)row["Type"];
-										if (rowType == 1 || rowType == 3 || rowType == 2)
+										if (rowType == (int)RecipientTypes.To || rowType == (int)RecipientTypes.BCC || rowType == (int)RecipientTypes.CC)
 										{
 											// valid recipient
 											isValidContact = true;
@@ -1947,7 +1947,7 @@ namespace OutlookScannerLibraries{
 							int rowType = (int)row["Type"];
 							// Only recipient rows with these type values are categorized. Rows
 							// without a type, or with any other value, are skipped.
-							if (rowType == 1 || rowType == 3 || rowType == 2)
+							if (rowType == (int)RecipientTypes.To || rowType == (int)RecipientTypes.BCC || rowType == (int)RecipientTypes.CC)
 							{
 								// valid recipient
 								isValidContact = true;
