@@ -715,10 +715,10 @@ namespace OutlookLibraries
             try
             {
                 //first we get the explorer
-                Outlook.Explorer currentFolder = outlookApp.ActiveExplorer();
+                Outlook.Explorer explorer = outlookApp.ActiveExplorer();
 
                 //then we get the folder that is the current default folder from the explorer
-                Outlook.MAPIFolder mapiFolder = currentFolder.CurrentFolder;
+                Outlook.MAPIFolder mapiFolder = explorer.CurrentFolder;
 
                 // The IDs are read before the null check below, so a null current folder throws
                 // here first.
@@ -730,12 +730,12 @@ namespace OutlookLibraries
                     OutlookUtilityLibrary.ReleaseComObject(mapiFolder);
                 }
 
-                if (currentFolder != null)
+                if (explorer != null)
                 {
-                    OutlookUtilityLibrary.ReleaseComObject(currentFolder);
+                    OutlookUtilityLibrary.ReleaseComObject(explorer);
                 }
 
-                currentFolder = null;
+                explorer = null;
                 mapiFolder = null;
 
                 return 1;
@@ -778,18 +778,18 @@ namespace OutlookLibraries
                     Microsoft.Win32.RegistryKey account = profileRoot.OpenSubKey(accountRoot);
 
                     //Go off and check all of the recepient names as well
-                    string[] recepients = account.GetSubKeyNames();
-                    if (recepients != null)
+                    string[] recipientKeyNames = account.GetSubKeyNames();
+                    if (recipientKeyNames != null)
                     {
-                        foreach (string recepient in recepients)
+                        foreach (string recipientKeyName in recipientKeyNames)
                         {
-                            Microsoft.Win32.RegistryKey recep = account.OpenSubKey(recepient);
+                            Microsoft.Win32.RegistryKey recipientKey = account.OpenSubKey(recipientKeyName);
                             try
                             {
                                 // A recipient whose value is missing or not binary makes the cast
                                 // or the decode throw; the empty catch below skips only that
                                 // value, so the email lookup still runs.
-                                byte[] bName = (byte[])recep.GetValue("Display Name");
+                                byte[] bName = (byte[])recipientKey.GetValue("Display Name");
                                 // The registry values are read as UTF-16 bytes; trailing NUL
                                 // characters are then stripped so that lookups against plain
                                 // strings match.
@@ -811,7 +811,7 @@ namespace OutlookLibraries
                             
                             try
                             {
-                                byte[] bAddress = (byte[])recep.GetValue("Email");
+                                byte[] bAddress = (byte[])recipientKey.GetValue("Email");
                                 string addressStr = System.Text.Encoding.Unicode.GetString(bAddress);
                                 addressStr = addressStr.Replace("\0", "");
 
