@@ -4,7 +4,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Collections;
 using Outlook = Microsoft.Office.Interop.Outlook;
-using OlkConnection = OutlookLibraries.OutlookConnection;
 
 namespace OutlookLibraries
 {
