@@ -595,16 +595,16 @@ namespace MetaDataServices
 											break;
 
 										case "internet":
-											MetaDataFolder interneetFolder = db.GetSubFolderByName(appFolder.FolderId, "Internet Files");
-											if (interneetFolder == null)
+											MetaDataFolder internetFolder = db.GetSubFolderByName(appFolder.FolderId, "Internet Files");
+											if (internetFolder == null)
 											{
-												interneetFolder = new MetaDataFolder(Guid.NewGuid().ToString(), "Internet Files", MetaDataFolderType.MDFolder_Application_Attributes, groupItem);
-												this.db.DeleteObject(interneetFolder);
-												this.db.InsertObject(interneetFolder);
+												internetFolder = new MetaDataFolder(Guid.NewGuid().ToString(), "Internet Files", MetaDataFolderType.MDFolder_Application_Attributes, groupItem);
+												this.db.DeleteObject(internetFolder);
+												this.db.InsertObject(internetFolder);
 
-												MetaDataFolderHierarchy interneetFolderHierarchy = new MetaDataFolderHierarchy(Guid.NewGuid().ToString(), appFolder.FolderId, interneetFolder.FolderId);
-												this.db.DeleteObject(interneetFolderHierarchy);
-												this.db.InsertObject(interneetFolderHierarchy);
+												MetaDataFolderHierarchy internetFolderHierarchy = new MetaDataFolderHierarchy(Guid.NewGuid().ToString(), appFolder.FolderId, internetFolder.FolderId);
+												this.db.DeleteObject(internetFolderHierarchy);
+												this.db.InsertObject(internetFolderHierarchy);
 											}
 											break;
 
@@ -737,13 +737,13 @@ namespace MetaDataServices
 
 				// Create Root Workspace folder
 
-				MetaDataAttr workspaceRootIndex = dataMgr.CreateAttr("Jalrolio Workspace", MetaDataAttr.AttrTypes.Directory, AttrIndexRelevance.Low);
+				MetaDataAttr workspaceRootAttr = dataMgr.CreateAttr("Jalrolio Workspace", MetaDataAttr.AttrTypes.Directory, AttrIndexRelevance.Low);
 
-				Hashtable dirIndex = new Hashtable();
+				Hashtable dirAttrs = new Hashtable();
 
-				dirIndex.Add(workspaceRootIndex.AttrName.ToUpper(), workspaceRootIndex);
+				dirAttrs.Add(workspaceRootAttr.AttrName.ToUpper(), workspaceRootAttr);
 
-				MetaDataAttrIndex dirAttrIndex = dataMgr.CreateIndex(dirIndex);
+				MetaDataAttrIndex dirAttrIndex = dataMgr.CreateIndex(dirAttrs);
 
 				MetaDataFolder workspaceFolder = dataMgr.CreateFolder("Workspace", MetaDataFolderType.MDSpecial_Workspace, dirAttrIndex.AttrIndexId);
 
@@ -1731,8 +1731,8 @@ namespace MetaDataServices
 
 			if (this.ThreadError != null)
 			{
-				ThreadErrorArgs thea = new ThreadErrorArgs(errorMessage, exception);
-				this.ThreadError(this, thea);
+				ThreadErrorArgs errorArgs = new ThreadErrorArgs(errorMessage, exception);
+				this.ThreadError(this, errorArgs);
 			}
 		}
 
