@@ -479,7 +479,7 @@ namespace MetaDataServices
 					{
 						sql = "SELECT O.FLDRID FROM VPFOLDERHIERARCHY OH, VPFOLDERHIERARCHY NH, VPFOLDER O, VPFOLDER N " +
 							"WHERE O.ATCID = '" + EscapeSqlLiteral(oldIndexId) + "' AND O.FLDRID = VPFOLDERHIERARCHY.PARENTFLDRID " + 
-							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + 10000 + " "+
+							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + (int)MetaDataFolderType.MDSpecial_Start + " "+
 							"AND OH.PARENTFLDRID = NH.PARENTFLDRID  " + 
 							"AND NH.CHILDFLDRID = N.FLDRID AND N.ATCID = '" + EscapeSqlLiteral(newIndexId) + "'";
 								
@@ -500,7 +500,7 @@ namespace MetaDataServices
 							sql = "UPDATE VPFOLDERHIERARCHY SET PARENTFLDRID = " + 
 								"(SELECT N.FLDRID FROM VPFOLDERHIERARCHY OH, VPFOLDERHIERARCHY NH, VPFOLDER O, VPFOLDER N " +
 								"WHERE O.ATCID = '" + EscapeSqlLiteral(oldIndexId) + "' AND O.FLDRID = VPFOLDERHIERARCHY.PARENTFLDRID " + 
-								"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + 10000 + " "+
+								"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + (int)MetaDataFolderType.MDSpecial_Start + " "+
 								"AND OH.PARENTFLDRID = NH.PARENTFLDRID  " + 
 								"AND NH.CHILDFLDRID = N.FLDRID AND N.ATCID = '" + EscapeSqlLiteral(newIndexId) + "') " +
 								"WHERE PARENTFLDRID IN ('" + EscapeSqlLiteral(value) + "') "+
@@ -516,14 +516,14 @@ namespace MetaDataServices
 						sql = "UPDATE VPFOLDERHIERARCHY SET PARENTFLDRID = " + 
 							"(SELECT N.FLDRID FROM VPFOLDERHIERARCHY OH, VPFOLDERHIERARCHY NH, VPFOLDER O, VPFOLDER N " +
 							"WHERE O.ATCID = '" + EscapeSqlLiteral(oldIndexId) + "' AND O.FLDRID = VPFOLDERHIERARCHY.PARENTFLDRID " + 
-							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + 10000 + " "+
+							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + (int)MetaDataFolderType.MDSpecial_Start + " "+
 							"AND OH.PARENTFLDRID = NH.PARENTFLDRID  " + 
 							"AND NH.CHILDFLDRID = N.FLDRID " +
 							"AND N.ATCID = '" + EscapeSqlLiteral(newIndexId) + "') " +
 							"WHERE PARENTFLDRID IN " +
 							"(SELECT O.FLDRID FROM VPFOLDERHIERARCHY OH, VPFOLDERHIERARCHY NH, VPFOLDER O, VPFOLDER N " +
 							"WHERE O.ATCID = '" + EscapeSqlLiteral(oldIndexId) + "' AND O.FLDRID = VPFOLDERHIERARCHY.PARENTFLDRID " + 
-							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + 10000 + " "+
+							"AND O.FLDRID = OH.CHILDFLDRID AND O.FLDRTYPE < " + (int)MetaDataFolderType.MDSpecial_Start + " "+
 							"AND OH.PARENTFLDRID = NH.PARENTFLDRID  " + 
 							"AND NH.CHILDFLDRID = N.FLDRID " +
 							"AND N.ATCID = '" + EscapeSqlLiteral(newIndexId) + "') " +

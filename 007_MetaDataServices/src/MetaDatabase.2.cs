@@ -508,13 +508,13 @@ namespace MetaDataServices {
 						// Firebird string comparison is case sensitive, so both sides are
 						// upper-cased to match "Favorites" in any case. Other databases compare as
 						// written.
-						sql = "UPDATE VPFOLDER SET FLDRNAME = 'Workspace' WHERE UPPER(FLDRNAME) = UPPER('Favorites') AND FLDRTYPE > " + 10000.ToString();
+						sql = "UPDATE VPFOLDER SET FLDRNAME = 'Workspace' WHERE UPPER(FLDRNAME) = UPPER('Favorites') AND FLDRTYPE > " + ((int)MetaDataFolderType.MDSpecial_Start).ToString();
 						this.RunNonQueryWithoutTimeout(sql);
 						sql = "UPDATE VPATTR SET ATNAME = 'Jalrolio Workspace' WHERE UPPER(ATNAME) = UPPER('Jalrolio Favorites')";
 						this.RunNonQueryWithoutTimeout(sql);
 						break;
 					default:
-						sql = "UPDATE VPFOLDER SET FLDRNAME = 'Workspace' WHERE FLDRNAME = 'Favorites' AND FLDRTYPE > " + 10000.ToString();
+						sql = "UPDATE VPFOLDER SET FLDRNAME = 'Workspace' WHERE FLDRNAME = 'Favorites' AND FLDRTYPE > " + ((int)MetaDataFolderType.MDSpecial_Start).ToString();
 						this.RunNonQueryWithoutTimeout(sql);
 						sql = "UPDATE VPATTR SET ATNAME = 'Jalrolio Workspace' WHERE ATNAME = 'Jalrolio Favorites'";
 						this.RunNonQueryWithoutTimeout(sql);

@@ -647,7 +647,7 @@ namespace MetaDataServices
 					string attrId = gIDReader.GetString(3);
 					int subFolderCount = gIDReader.GetInt32(4);
 
-					if((int)type >= 10000)
+					if(type >= MetaDataFolderType.MDSpecial_Start)
 					{
 						subFolderCount = 1;
 					}
@@ -721,7 +721,7 @@ namespace MetaDataServices
 					string attrId = gIDReader.GetString(3);
 					int subFolderCount = gIDReader.GetInt32(4);
 
-					if((int)type >= 10000)
+					if(type >= MetaDataFolderType.MDSpecial_Start)
 					{
 						subFolderCount = 1;
 					}
@@ -842,7 +842,7 @@ namespace MetaDataServices
 				if(orderMetaDataFirst)
 				{
 					orderByClause = 
-						"ORDER BY CASE WHEN F.FLDRTYPE >= " + 10000.ToString() + 
+						"ORDER BY CASE WHEN F.FLDRTYPE >= " + ((int)MetaDataFolderType.MDSpecial_Start).ToString() + 
 						" THEN 0 ELSE 1 END, CASE WHEN((" + ascii + " > 64 AND " + ascii + " < 91) OR (" + ascii + " > 96 AND " + ascii + " < 123)) THEN F.FLDRNAME ELSE 'zzzzzz' + F.FLDRNAME END ";
 				}
 

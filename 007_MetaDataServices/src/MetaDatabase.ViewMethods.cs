@@ -95,7 +95,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know there is always at least one child folder in it
 					}
@@ -270,7 +270,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know there is always at least one child folder in it
 					}
@@ -584,7 +584,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know 
 						//there is always at least one child folder in it
@@ -680,7 +680,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know there is always at least one child folder in it
 					}
@@ -791,7 +791,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know there is always at least one child folder in it
 					}
@@ -947,7 +947,7 @@ namespace MetaDataServices
 					folderType = (MetaDataFolderType)this.gIDReader.GetInt32(2);
 					atcId = this.gIDReader.GetString(3);
 					childFolderCount = this.gIDReader.GetInt32(4);
-					if ((int)folderType >= 10000)
+					if (folderType >= MetaDataFolderType.MDSpecial_Start)
 					{
 						childFolderCount = 1; //since this is an index, we know there is always at least one child folder in it
 					}
