@@ -387,7 +387,7 @@ namespace MetaDataControls
 					System.Drawing.Rectangle rect = new Rectangle();
 					// The icon sits 19 pixels left of the node text bounds, so the 16-pixel image
 					// leaves a 3-pixel gap before the label.
-					rect.X = e.Node.Bounds.X - (int)19;
+					rect.X = e.Node.Bounds.X - 19;
 					rect.Y = e.Node.Bounds.Y;
 					rect.Width = 16;
 					rect.Height = 16;
@@ -491,7 +491,7 @@ namespace MetaDataControls
 
 					Graphics g = this.CreateGraphics();
 					System.Drawing.Rectangle rect = new Rectangle();
-					rect.X = mdsNode.Bounds.X - (int)19;
+					rect.X = mdsNode.Bounds.X - 19;
 					rect.Y = mdsNode.Bounds.Y;
 					rect.Width = 16;
 					rect.Height = 16;
