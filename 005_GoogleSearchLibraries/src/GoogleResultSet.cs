@@ -391,7 +391,7 @@ namespace GoogleSearchLibraries
 									GoogleSearchResultType resultType = GoogleSearchResultType.None;
 									string title = null;
 									string cachedUrl	= null;
-									string sniplets		= null;
+									string snippets		= null;
 									string date			= null;
 									string url2			= null;
 									bool imageFileTypeFound = false;
@@ -506,7 +506,7 @@ namespace GoogleSearchLibraries
 											int newLineIndex2 = innerText.IndexOf("\r\n");
 											if(newLineIndex2>0)
 											{
-												sniplets = innerText.Substring(0, newLineIndex2).Trim();
+												snippets = innerText.Substring(0, newLineIndex2).Trim();
 												innerText = innerText.Substring(newLineIndex2+2);
 											}
 											// The date is the text after the last " - ". For
@@ -729,7 +729,7 @@ namespace GoogleSearchLibraries
 											int breakIndex = innerText2.IndexOf("\r\n");
 											if(breakIndex>0)
 											{
-												sniplets = innerText2.Substring(0,breakIndex).Trim();
+												snippets = innerText2.Substring(0,breakIndex).Trim();
 											}
 											// If there is no line break, breakIndex is -1 and
 											// Substring(1) drops only the first character.
@@ -804,7 +804,7 @@ namespace GoogleSearchLibraries
 										GoogleSearchResult searchResult = new 
 											GoogleSearchResult(
 											title, cachedUrl,
-											sniplets, date,
+											snippets, date,
 											resultType,url2);
 
 										resultsItems.Add(searchResult);
@@ -989,7 +989,7 @@ namespace GoogleSearchLibraries
 									string location = null;
 									string category = null;
 									string url2 = null;
-									string sniplets = null;
+									string snippets = null;
 									string cachedUrl = null;
 									string title = null;
 									string icon = null;
@@ -1025,7 +1025,7 @@ namespace GoogleSearchLibraries
 													{
 														try
 														{
-															sniplets = r.ReadString();
+															snippets = r.ReadString();
 															done = true;
 
 														}
@@ -1130,7 +1130,7 @@ namespace GoogleSearchLibraries
 										location = url2;
 									}
 									GoogleSearchResult result = new GoogleSearchResult(title,
-										location,sniplets,time,resultType,url2);
+										location,snippets,time,resultType,url2);
 									resultsItems.Add(result);
 
 

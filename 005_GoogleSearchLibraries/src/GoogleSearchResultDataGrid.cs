@@ -74,11 +74,11 @@ namespace GoogleSearchLibraries
                     // Assumes table style 0 exists and that its last column is the preview column.
                     // CreateAutoSizeTableStyle adds the preview column last, provided
                     // ResultDescription is the last of the mapped columns in the table.
-                    JalrolioDataGridPreviewColumn vdgpc = (JalrolioDataGridPreviewColumn)(this.TableStyles[0].GridColumnStyles[this.TableStyles[0].GridColumnStyles.Count - 1]);
+                    JalrolioDataGridPreviewColumn previewColumn = (JalrolioDataGridPreviewColumn)(this.TableStyles[0].GridColumnStyles[this.TableStyles[0].GridColumnStyles.Count - 1]);
 
                     for (int i = 0; i < dtData.Rows.Count; i++)
                     {
-                        int iRowHeight = vdgpc.GetColumnMinimumHeight(i);
+                        int iRowHeight = previewColumn.GetColumnMinimumHeight(i);
                         SetRowHeight(i, iRowHeight);
                     }
                 }
