@@ -652,14 +652,14 @@ namespace Win32Library
           int attachmentCount = Marshal.ReadInt32(pNativeData, (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "fileCount"));
           IntPtr pNativeIndexFiles = Marshal.ReadIntPtr(pNativeData, (int)Marshal.OffsetOf(typeof(MAPIMessageHelper), "files"));
           IntPtr indexFiles = pNativeIndexFiles;
-          int attachementSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
+          int attachmentSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
 
           if (pNativeIndexFiles != IntPtr.Zero)
           {
             for (int i = 0; i < attachmentCount; i++)
             {
               Marshal.DestroyStructure(indexFiles, typeof(MAPIAttachmentHelper));
-              indexFiles = indexFiles + attachementSize;
+              indexFiles = indexFiles + attachmentSize;
             }
             Marshal.FreeHGlobal(pNativeIndexFiles);
           }
@@ -689,23 +689,23 @@ namespace Win32Library
           // The fDeleteOld argument is false on every StructureToPtr call because this memory is
           // freshly allocated and holds no earlier strings to free.
           IntPtr pNativeData = Marshal.AllocHGlobal((Marshal.SizeOf(typeof(MAPIMessageHelper))));
-          MAPIMessageHelper maprh = new MAPIMessageHelper();
+          MAPIMessageHelper messageHelper = new MAPIMessageHelper();
 
-          maprh.reserved = message.Reserved;
-          maprh.subject = message.Subject;
-          maprh.noteText = message.Body;
-          maprh.messageType = message.MessageType;
-          maprh.dateReceived = message.DateReceived;
-          maprh.conversationID = message.ConversationId;
+          messageHelper.reserved = message.Reserved;
+          messageHelper.subject = message.Subject;
+          messageHelper.noteText = message.Body;
+          messageHelper.messageType = message.MessageType;
+          messageHelper.dateReceived = message.DateReceived;
+          messageHelper.conversationID = message.ConversationId;
           // Flags are rebuilt from the three bools alone. Any other bit a read message carried is
           // not kept.
-          maprh.flags = 0;
+          messageHelper.flags = 0;
           if (message.Unread)
-            maprh.flags = maprh.flags | (int)MAPIMessageFlags.MAPIUnread;
+            messageHelper.flags = messageHelper.flags | (int)MAPIMessageFlags.MAPIUnread;
           if (message.Sent)
-            maprh.flags = maprh.flags | (int)MAPIMessageFlags.MAPISent;
+            messageHelper.flags = messageHelper.flags | (int)MAPIMessageFlags.MAPISent;
           if (message.ReceiptRequested)
-            maprh.flags = maprh.flags | (int)MAPIMessageFlags.MAPIReceiptRequested;
+            messageHelper.flags = messageHelper.flags | (int)MAPIMessageFlags.MAPIReceiptRequested;
 
           IntPtr originatorIntPtr = IntPtr.Zero;
           int recipientSize = Marshal.SizeOf(typeof(MAPIRecipientHelper));
@@ -724,9 +724,9 @@ namespace Win32Library
 
             Marshal.StructureToPtr(maRecipientHelper, originatorIntPtr, false);
           }
-          maprh.originator = originatorIntPtr;
+          messageHelper.originator = originatorIntPtr;
 
-          maprh.recipCount = message.Recipients.Count;
+          messageHelper.recipCount = message.Recipients.Count;
 
           IntPtr recipIntPtr = IntPtr.Zero;
           if (message.Recipients.Count > 0)
@@ -751,11 +751,11 @@ namespace Win32Library
               recipPtrInt32 = recipPtrInt32 + recipientSize;
             }
           }
-          maprh.recips = recipIntPtr;
+          messageHelper.recips = recipIntPtr;
 
           int attachmentSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
 
-          maprh.fileCount = message.Attachments.Count;
+          messageHelper.fileCount = message.Attachments.Count;
 
           IntPtr fileIntPtr = IntPtr.Zero;
           if (message.Attachments.Count > 0)
@@ -778,8 +778,8 @@ namespace Win32Library
               fileInt32Ptr = fileInt32Ptr + attachmentSize;
             }
           }
-          maprh.files = fileIntPtr;
-          Marshal.StructureToPtr(maprh, pNativeData, false);
+          messageHelper.files = fileIntPtr;
+          Marshal.StructureToPtr(messageHelper, pNativeData, false);
           return pNativeData;
         }
         return IntPtr.Zero;
@@ -801,53 +801,53 @@ namespace Win32Library
       {
         if (pNativeData != IntPtr.Zero)
         {
-          MAPIMessageHelper maprh = new MAPIMessageHelper();
-          Marshal.PtrToStructure(pNativeData, maprh);
+          MAPIMessageHelper messageHelper = new MAPIMessageHelper();
+          Marshal.PtrToStructure(pNativeData, messageHelper);
 
-          if (maprh == null) { return null; }
+          if (messageHelper == null) { return null; }
 
           MapiMessage message = new MapiMessage();
-          message.Reserved = maprh.reserved;
-          message.Subject = maprh.subject;
-          message.Body = maprh.noteText;
-          message.MessageType = maprh.messageType;
-          message.DateReceived = maprh.dateReceived;
-          message.ConversationId = maprh.conversationID;
+          message.Reserved = messageHelper.reserved;
+          message.Subject = messageHelper.subject;
+          message.Body = messageHelper.noteText;
+          message.MessageType = messageHelper.messageType;
+          message.DateReceived = messageHelper.dateReceived;
+          message.ConversationId = messageHelper.conversationID;
 
-          if ((maprh.flags & (int)MAPIMessageFlags.MAPIUnread) == (int)MAPIMessageFlags.MAPIUnread)
+          if ((messageHelper.flags & (int)MAPIMessageFlags.MAPIUnread) == (int)MAPIMessageFlags.MAPIUnread)
             message.Unread = true;
-          if ((maprh.flags & (int)MAPIMessageFlags.MAPISent) == (int)MAPIMessageFlags.MAPISent)
+          if ((messageHelper.flags & (int)MAPIMessageFlags.MAPISent) == (int)MAPIMessageFlags.MAPISent)
             message.Sent = true;
-          if ((maprh.flags & (int)MAPIMessageFlags.MAPIReceiptRequested) == (int)MAPIMessageFlags.MAPIReceiptRequested)
+          if ((messageHelper.flags & (int)MAPIMessageFlags.MAPIReceiptRequested) == (int)MAPIMessageFlags.MAPIReceiptRequested)
             message.ReceiptRequested = true;
 
           IntPtr pNative = IntPtr.Zero;
-          if (maprh.originator != IntPtr.Zero)
+          if (messageHelper.originator != IntPtr.Zero)
           {
-            pNative = maprh.originator;
+            pNative = messageHelper.originator;
             message.Sender = MarshalPtrToMapiRecipient(pNative);
           }
 
           // Either a zero count or a null array pointer skips the recipients, leaving the list
           // empty.
-          if (maprh.recipCount > 0 && maprh.recips != IntPtr.Zero)
+          if (messageHelper.recipCount > 0 && messageHelper.recips != IntPtr.Zero)
           {
             int recipientSize = Marshal.SizeOf(typeof(MAPIRecipientHelper));
-            pNative = maprh.recips;
+            pNative = messageHelper.recips;
 
-            for (int i = 0; i < maprh.recipCount; i++)
+            for (int i = 0; i < messageHelper.recipCount; i++)
             {
               MapiRecipient recipient = MarshalPtrToMapiRecipient(pNative);
               message.Recipients.Add(recipient);
               pNative = pNative + recipientSize;
             }
           }
-          if (maprh.fileCount > 0 && maprh.files != IntPtr.Zero)
+          if (messageHelper.fileCount > 0 && messageHelper.files != IntPtr.Zero)
           {
             int attachmentSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
-            pNative = maprh.files;
+            pNative = messageHelper.files;
 
-            for (int i = 0; i < maprh.fileCount; i++)
+            for (int i = 0; i < messageHelper.fileCount; i++)
             {
               MapiAttachment attachment = MarshalPtrToMapiAttachment(pNative);
               message.Attachments.Add(attachment);
