@@ -422,10 +422,10 @@ namespace ActScannerLibraries
 		{
 			try
 			{
-				ACTDataAdapter groupAdapater = new ACTDataAdapter("ACT_Group", actDBPath);
+				ACTDataAdapter groupAdapter = new ACTDataAdapter("ACT_Group", actDBPath);
 				// Initiate the dataset and tables
 				DataSet dsGroup = new DataSet();
-				groupAdapater.Fill(dsGroup);
+				groupAdapter.Fill(dsGroup);
 				DataTable groupTable = dsGroup.Tables["ACT_Group"];
 				return dsGroup;
 			}
