@@ -40,14 +40,12 @@ namespace ActScannerLibraries
 			// A path that is only whitespace is rejected as well as null.
 			if (strActDBPath == null || strActDBPath.Trim().Length == 0)
 			{
-				ArgumentNullException e = new ArgumentNullException("Null database path passed to meta act scanner");
-				throw e;
+				throw new ArgumentNullException("Null database path passed to meta act scanner");
 			}
 
 			if (dataMgr == null)
 			{
-				ArgumentNullException e = new ArgumentNullException("dataMgr");
-				throw e;
+				throw new ArgumentNullException("dataMgr");
 			}
 			
 			try
@@ -506,8 +504,7 @@ namespace ActScannerLibraries
 				// A whitespace-only id is rejected the same way as null.
 				if (contactId == null || contactId.Trim().Length == 0)
 				{
-					ArgumentNullException e = new ArgumentNullException("Null contactId passed to get notes");
-					throw e;
+					throw new ArgumentNullException("Null contactId passed to get notes");
 				}
 
 				ACTDataReader acdr = new ACTDataReader("ACT_NoteHistory", "ContactID", contactId, actDBPath);
@@ -533,14 +530,12 @@ namespace ActScannerLibraries
 			// Validate inputs
 			if (contactId == null || contactId.Trim().Length == 0)
 			{
-				ArgumentNullException snae = new ArgumentNullException("Null contactId passed to get notes");
-				throw snae;
+				throw new ArgumentNullException("Null contactId passed to get notes");
 			}
 
 			if (contactFolder == null)
 			{
-				ArgumentNullException mnae = new ArgumentNullException("Null parent index passed to get notes for contact");
-				throw mnae;
+				throw new ArgumentNullException("Null parent index passed to get notes for contact");
 			}
 
 			try
@@ -673,8 +668,7 @@ namespace ActScannerLibraries
 			{
 				if (contactId == null || contactId.Trim().Length == 0)
 				{
-					ArgumentNullException e = new ArgumentNullException("Null contactId passed to get activity");
-					throw e;
+					throw new ArgumentNullException("Null contactId passed to get activity");
 				}
 
 				ACTDataReader acdr = new ACTDataReader("ACT_Activity", "ContactID", contactId, actDBPath);
@@ -699,14 +693,12 @@ namespace ActScannerLibraries
 			// Validate inputs
 			if (contactId == null || contactId.Trim().Length == 0)
 			{
-				ArgumentNullException snae = new ArgumentNullException("Null contactId passed to get activity");
-				throw snae;
+				throw new ArgumentNullException("Null contactId passed to get activity");
 			}
 		
 			if (contactFolder == null)
 			{
-				ArgumentNullException mnae = new ArgumentNullException("Null parent folder passed to get activity for contact");
-				throw mnae;
+				throw new ArgumentNullException("Null parent folder passed to get activity for contact");
 			}
 
 			try
