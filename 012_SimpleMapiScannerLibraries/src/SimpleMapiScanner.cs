@@ -141,10 +141,8 @@ namespace SimpleMapiScannerLibraries
 				dataMgr.AttachSubFolderToFolder(mapiFolder, inboxFolder);
 
 				//Setup scan types for mapi
-				int messageType = 0;
-					messageType = 16640;
-				int readType = 0;
-					readType = 192;
+				int messageType = (int)(ReaderFlags.ReturnMessagesInOrder | ReaderFlags.ReturnLongMessageIds);
+				int readType = (int)(ReadMessageFlags.OnlyReadHeaderInformation | ReadMessageFlags.LeaveMessageUnread);
 				SimpleMapiReader mapiReader = new SimpleMapiReader(mapiConn,messageType,readType);
 
 				DateTimeFormatInfo dateFormat = new DateTimeFormatInfo();
