@@ -50,8 +50,8 @@ namespace MetaDataForms
 						// Image indices 2, 3 and 34 to 52 mark metadata nodes, so the node must be
 						// an ExplorerNode here or the cast throws, and the kind comes from its
 						// nodeType rather than its icon.
-						ExplorerNode node52 = (ExplorerNode)node;
-						switch (node52.nodeType)
+						ExplorerNode explorerNode = (ExplorerNode)node;
+						switch (explorerNode.nodeType)
 						{
 							case MetaDataServices.MetaDataFolderType.MDEmailAddress:
 							case MetaDataServices.MetaDataFolderType.MDEmail:
@@ -115,7 +115,7 @@ namespace MetaDataForms
 								// an enum member can move it between the attribute and folder
 								// kinds.
 								string s = Enum.GetName(
-									typeof(MetaDataServices.MetaDataFolderType), node52.nodeType
+									typeof(MetaDataServices.MetaDataFolderType), explorerNode.nodeType
 								);
 								// The match is case-sensitive, so only names that begin with
 								// exactly "MDAttr" count as attribute fields.

@@ -852,15 +852,15 @@ namespace MetaDataForms
                                         if (droppedFile != null)
                                         {
                                             //get the attribute names
-                                            string extention = Path.GetDirectoryName(droppedFile);
-                                            extention = extention.Substring(extention.LastIndexOf(@"\") + 1);
+                                            string directoryName = Path.GetDirectoryName(droppedFile);
+                                            directoryName = directoryName.Substring(directoryName.LastIndexOf(@"\") + 1);
 
                                             ArrayList tempAttrs = db.GetAttrsByIndexId(targetNode.indexId);
                                             // The directory attribute is added to the target's
                                             // attributes, and the index for that combined set is
                                             // fetched or created. The true flag allows it to be
                                             // created.
-                                            MetaDataAttr tempattrfromtype = db.GetAttrByNameOrCreate(extention, MetaDataAttr.AttrTypes.Folder);
+                                            MetaDataAttr tempattrfromtype = db.GetAttrByNameOrCreate(directoryName, MetaDataAttr.AttrTypes.Folder);
                                             tempAttrs.Add(tempattrfromtype);
 
                                             //get the index item with the appended attribute list

@@ -812,11 +812,11 @@ namespace MetaDataForms
 						smc.Close();
 						smc = null;
 					}
-					catch(Exception exxx)
+					catch(Exception ex)
 					{
 						//Send Mail directly through mail server
 						// mapi is not standard on all platforms. (Terminal Server)
-						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", exxx);
+						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", ex);
 						// SMTP is the last fallback, to the server that Main set from the settings.
 						System.Web.Mail.MailMessage msg = new System.Web.Mail.MailMessage();
 						msg.From = ConfigurationSettings.AppSettings["MailFrom"];
@@ -922,11 +922,11 @@ namespace MetaDataForms
 						smc.Close();
 						smc = null;
 					}
-					catch(Exception exxx)
+					catch(Exception ex)
 					{
 						//Send Mail directly through mail server
 						// mapi is not standard on all platforms. (Terminal Server)
-						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", exxx);
+						ExceptionHandler.HandleMethodException("Error opening simple mapi mail message", ex);
 						System.Web.Mail.MailMessage msg = new System.Web.Mail.MailMessage();
 						msg.From = ConfigurationSettings.AppSettings["MailFrom"];
 						msg.Fields["http://schemas.microsoft.com/cdo/configuration/smtpserverport"] = ConfigurationSettings.AppSettings["SmtpServerPort"];

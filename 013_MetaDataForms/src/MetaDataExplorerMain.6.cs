@@ -318,11 +318,11 @@ namespace MetaDataForms
                     // attachment, not CC, BCC or the HTML body.
                     try
                     {
-                        SimpleMapiLibrary.SimpleMapiConnection outlookConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
-                        outlookConnection.Open();
-                        outlookConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
-                        outlookConnection.Close();
-                        outlookConnection = null;
+                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
+                        mapiConnection.Open();
+                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
+                        mapiConnection.Close();
+                        mapiConnection = null;
                     }
                     catch (Exception eX)
                     {
@@ -650,11 +650,11 @@ namespace MetaDataForms
                 {
                     try
                     {
-                        SimpleMapiLibrary.SimpleMapiConnection outlookConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
-                        outlookConnection.Open();
-                        outlookConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
-                        outlookConnection.Close();
-                        outlookConnection = null;
+                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
+                        mapiConnection.Open();
+                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
+                        mapiConnection.Close();
+                        mapiConnection = null;
                     }
                     catch (Exception eX)
                     {

@@ -286,8 +286,8 @@ namespace MetaDataForms
 			try
 			{
 				
-				CreateGroup test = new CreateGroup(db, createType);
-				test.ShowDialog();
+				CreateGroup createGroupDialog = new CreateGroup(db, createType);
+				createGroupDialog.ShowDialog();
 
 				// The dialog may have added a folder, so the root nodes are rebuilt.
 				// SetStartupNode then runs first, and the switch below moves on from there to the

@@ -324,7 +324,7 @@ namespace MetaDataForms
                 // default recipients
                 string strTo = "support@organizer.example";
                 string strCC = null;
-                string strCcc = null;
+                string strBcc = null;
 
                 // default subject
                 string strSubject = "Jalrolio Organizer Support Request";
@@ -353,22 +353,22 @@ namespace MetaDataForms
                 // failure there falls back to SMTP through System.Web.Mail.
                 if (outlookInstalled)
                 {
-                    OutlookConnection db = new OutlookConnection();
-                    db.Open();
-                    db.SendMail(strTo, strSubject, strBody, strSignature, strAttachFiles, strCC, strCcc);
-                    db.Close();
-                    db = null;
+                    OutlookConnection outlookConnection = new OutlookConnection();
+                    outlookConnection.Open();
+                    outlookConnection.SendMail(strTo, strSubject, strBody, strSignature, strAttachFiles, strCC, strBcc);
+                    outlookConnection.Close();
+                    outlookConnection = null;
                 }
                 else
                 {
                     // check if simple mapi is installed
                     try
                     {
-                        SimpleMapiConnection mapiemail = new SimpleMapiConnection(Handle, 2);
-                        mapiemail.Open();
-                        mapiemail.SendMail(strTo, strSubject, strBody, strAttachFiles, strCC, strCcc, 8);
-                        mapiemail.Close();
-                        mapiemail = null;
+                        SimpleMapiConnection mapiConnection = new SimpleMapiConnection(Handle, 2);
+                        mapiConnection.Open();
+                        mapiConnection.SendMail(strTo, strSubject, strBody, strAttachFiles, strCC, strBcc, 8);
+                        mapiConnection.Close();
+                        mapiConnection = null;
                     }
                     catch (Exception ex)
                     {

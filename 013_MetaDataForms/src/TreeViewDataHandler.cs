@@ -1098,17 +1098,17 @@ namespace MetaDataForms
                         case MetaDataServices.MetaDataFolderType.MDSpecial_Calendar:                            
                             isyeardatezero = true;
                             hideCalendarFolders = false;
-                            System.Collections.ArrayList sysycattrs = db.GetSubFolders(node.uniqueId);
-                            if (sysycattrs.Count > 0) 
+                            System.Collections.ArrayList calendarFolders = db.GetSubFolders(node.uniqueId);
+                            if (calendarFolders.Count > 0) 
                             {
                                 // Keeps the first folder for each name, so duplicate names from
                                 // the query give one node.
-                                System.Collections.Hashtable cyattrs = new System.Collections.Hashtable(sysycattrs.Count);
-                                foreach (MetaDataServices.MetaDataFolder o in sysycattrs) 
+                                System.Collections.Hashtable calendarFoldersByName = new System.Collections.Hashtable(calendarFolders.Count);
+                                foreach (MetaDataServices.MetaDataFolder o in calendarFolders) 
                                 {
-                                    if (!cyattrs.Contains(o.FolderName)) 
+                                    if (!calendarFoldersByName.Contains(o.FolderName)) 
                                     {
-                                        cyattrs.Add(o.FolderName, o);
+                                        calendarFoldersByName.Add(o.FolderName, o);
                                     }
                                 }
                                 // This array fixes the display order of the relative-date folders,
@@ -1116,21 +1116,21 @@ namespace MetaDataForms
                                 string[] names = { "Today", "Yesterday", "This Week", "Last Week", "This Month", "Last Month" };
                                 foreach (string name in names) 
                                 {
-                                    if (cyattrs.Contains(name))
+                                    if (calendarFoldersByName.Contains(name))
                                     {
-                                        MetaDataServices.MetaDataFolder onlyCalendarNamesFolder = (MetaDataServices.MetaDataFolder)cyattrs[name];
+                                        MetaDataServices.MetaDataFolder onlyCalendarNamesFolder = (MetaDataServices.MetaDataFolder)calendarFoldersByName[name];
 
                                         if (onlyCalendarNamesFolder.FolderName.Equals(".") || onlyCalendarNamesFolder.FolderName.Equals(".."))
                                         {
                                             continue;
                                         }
-                                        ExplorerNode onlyCalendarNamesFoldereNode = (ExplorerNode)NewNodeWithoutImages(onlyCalendarNamesFolder);
-                                        onlyCalendarNamesFoldereNode.nodeType = (MetaDataServices.MetaDataFolderType)onlyCalendarNamesFolder.FolderType;
+                                        ExplorerNode onlyCalendarNamesFolderNode = (ExplorerNode)NewNodeWithoutImages(onlyCalendarNamesFolder);
+                                        onlyCalendarNamesFolderNode.nodeType = (MetaDataServices.MetaDataFolderType)onlyCalendarNamesFolder.FolderType;
                                         // Relative-date folders are leaves whose items are listed
                                         // directly, so they are marked complete.
-                                        onlyCalendarNamesFoldereNode.allFilesAdded = true;
+                                        onlyCalendarNamesFolderNode.allFilesAdded = true;
 
-                                        node.Nodes.Add(onlyCalendarNamesFoldereNode);
+                                        node.Nodes.Add(onlyCalendarNamesFolderNode);
                                     }
                                 }                                
                             } 
