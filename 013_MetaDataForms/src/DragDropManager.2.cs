@@ -34,9 +34,9 @@ namespace MetaDataForms
                 MetaDataServices.MetaDataIndexItem indexItemItem;
 
                 string tStr = null;
-                // Starts as -1 cast to the enum, meaning no folder type has been chosen yet. The
+                // Starts as None, meaning no folder type has been chosen yet. The
                 // subfolder steps below set tStr and tType together before each lookup or create.
-                MetaDataServices.MetaDataFolderType tType = (MetaDataServices.MetaDataFolderType)(-1);
+                MetaDataServices.MetaDataFolderType tType = MetaDataServices.MetaDataFolderType.None;
 
                 switch (targetNode.nodeType)
                 {

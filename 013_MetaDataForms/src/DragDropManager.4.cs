@@ -564,7 +564,7 @@ namespace MetaDataForms
 
 					default:
 						
-						if ((int)node.nodeType >= 10000)
+						if (node.nodeType >= MetaDataFolderType.MDSpecial_Start)
 							acceptedDragTypes = ObjectDragTypes.None;
 						
 						break;

@@ -1218,8 +1218,8 @@ namespace MetaDataForms
                                     }
                                     MetaDataServices.MetaDataAttr.AttrTypes aType = MetaDataServices.MetaDataAttr.AttrTypes.NONE;
                                     
-                                    // -1 is used as "no folder type chosen yet".
-                                    MetaDataFolderType fType = (MetaDataFolderType)(-1);
+                                    // None is used as "no folder type chosen yet".
+                                    MetaDataFolderType fType = MetaDataFolderType.None;
                                     if (!item.Equals("CALENDAR")) 
                                         aType = (MetaDataServices.MetaDataAttr.AttrTypes)Enum.Parse(typeof(MetaDataServices.MetaDataAttr.AttrTypes), item, true);
                                     string sName = null;
@@ -1235,7 +1235,7 @@ namespace MetaDataForms
                                     // path segment, so a branch such as Companies\Acme\Companies
                                     // is not nested again.
                                     if (fName.IndexOf(@"\" + sName + @"\") < 0) {
-                                        if (fType == (MetaDataFolderType)(-1))
+                                        if (fType == MetaDataFolderType.None)
                                         {
                                             try
                                             {
