@@ -249,19 +249,19 @@ namespace MetaDataForms
 						filter += " AND ";
 
 					if(comboBoxGoogleTypes.Text.IndexOf("File") >= 0)
-						filter += "(ResultType = " + 1 + " OR ResultType = " 
-							+ 4 + " OR ResultType = " + 6 
-							+ " OR ResultType = " + 5 + " OR ResultType = " 
-							+ 2 + " OR ResultType = " + 3 + ")";
+						filter += "(ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.File + " OR ResultType = " 
+							+ (int)GoogleSearchLibraries.GoogleSearchResultType.ExcelFile + " OR ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.PDFFile 
+							+ " OR ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.PowerPointFile + " OR ResultType = " 
+							+ (int)GoogleSearchLibraries.GoogleSearchResultType.TextFile + " OR ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.WordFile + ")";
 					else if(comboBoxGoogleTypes.Text.IndexOf("Attachment") >= 0)
-						filter += "(ResultType = " + 8 + ")";
+						filter += "(ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.EmailReadWithAttachment + ")";
 					else if(comboBoxGoogleTypes.Text.IndexOf("Email") >= 0)
-						filter += "(ResultType = " + 7 + " OR ResultType = " 
-							+ 8 + ")";
+						filter += "(ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.EmailRead + " OR ResultType = " 
+							+ (int)GoogleSearchLibraries.GoogleSearchResultType.EmailReadWithAttachment + ")";
 					else if(comboBoxGoogleTypes.Text.IndexOf("Webpage") >= 0)
-						filter += "(ResultType = " + 10 + ")";
+						filter += "(ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.Web + ")";
 					else if(comboBoxGoogleTypes.Text.IndexOf("Chat") >= 0)
-						filter += "(ResultType = " + 9 + ")";
+						filter += "(ResultType = " + (int)GoogleSearchLibraries.GoogleSearchResultType.Chat + ")";
 				}
 
 				DataTable moveData = (DataTable)dataGridGoogle.DataSource;
