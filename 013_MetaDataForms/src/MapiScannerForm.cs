@@ -35,7 +35,7 @@ namespace MetaDataForms
 		{
 			try
 			{
-				SimpleMapiScanner scanner = new SimpleMapiScanner(new SimpleMapiConnection(this.Handle, 2), dataMgr);
+				SimpleMapiScanner scanner = new SimpleMapiScanner(new SimpleMapiConnection(this.Handle, (int)LogonFlags.OpenNewSession), dataMgr);
 				scanner.MapiItemScanStart += new SimpleMapiScanner.MapiItemScanStartHandler(scanner_MapiItemScanStart);
 				scanner.MapiFinishedScan += new SimpleMapiScanner.MapiFinishedScanHandler(scanner_MapiFinishedScan);
 				scanner.ThreadError += new ThreadErrorHandler(scanner_ThreadError);

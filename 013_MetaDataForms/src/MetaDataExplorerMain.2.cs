@@ -806,9 +806,9 @@ namespace MetaDataForms
 				{
 					try 
 					{
-						SimpleMapiConnection smc = new SimpleMapiConnection(this.Handle, 2);
+						SimpleMapiConnection smc = new SimpleMapiConnection(this.Handle, (int)LogonFlags.OpenNewSession);
 						smc.Open();
-						smc.SendMail(toAddress, subject, messageToSend, attachment, cc, bcc, 8);
+						smc.SendMail(toAddress, subject, messageToSend, attachment, cc, bcc, (int)SendMailFlags.ShowDialog);
 						smc.Close();
 						smc = null;
 					}
@@ -916,9 +916,9 @@ namespace MetaDataForms
 					string messageToSend = "Jalrolio Technical Support Request\r\n\r\nDescription:\r\n\r\nCan you reproduce the problem(Yes/No)?\r\n\r\nDoes the application crash(Yes/No)?";
 					try 
 					{
-						SimpleMapiConnection smc = new SimpleMapiConnection(this.Handle, 2);
+						SimpleMapiConnection smc = new SimpleMapiConnection(this.Handle, (int)LogonFlags.OpenNewSession);
 						smc.Open();
-						smc.SendMail(toAddress, subject, messageToSend, attachmentItem, cc, bcc, 8);
+						smc.SendMail(toAddress, subject, messageToSend, attachmentItem, cc, bcc, (int)SendMailFlags.ShowDialog);
 						smc.Close();
 						smc = null;
 					}

@@ -318,9 +318,9 @@ namespace MetaDataForms
                     // attachment, not CC, BCC or the HTML body.
                     try
                     {
-                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
+                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, (int)SimpleMapiLibrary.LogonFlags.OpenNewSession);
                         mapiConnection.Open();
-                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
+                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, (int)SimpleMapiLibrary.SendMailFlags.ShowDialog);
                         mapiConnection.Close();
                         mapiConnection = null;
                     }
@@ -650,9 +650,9 @@ namespace MetaDataForms
                 {
                     try
                     {
-                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, 2);
+                        SimpleMapiLibrary.SimpleMapiConnection mapiConnection = new SimpleMapiLibrary.SimpleMapiConnection(this.Handle, (int)SimpleMapiLibrary.LogonFlags.OpenNewSession);
                         mapiConnection.Open();
-                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, 8);
+                        mapiConnection.SendMail(to, subject, body, attachmentFilename, cc, bcc, (int)SimpleMapiLibrary.SendMailFlags.ShowDialog);
                         mapiConnection.Close();
                         mapiConnection = null;
                     }

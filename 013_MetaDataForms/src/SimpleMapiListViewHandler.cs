@@ -50,10 +50,7 @@ namespace MetaDataForms
                 listBoxArray = new ArrayList();
 
                 //connect to default mapi session
-                int flags = 0;
-                // Only the value 2 reaches the connection; the 0 assigned just above is
-                // overwritten.
-                flags = 2;
+                int flags = (int)LogonFlags.OpenNewSession;
                 // The list view's window handle is passed as the parent for any MAPI dialogs, so
                 // the list view must already have a handle at this point.
                 mapiConn = new SimpleMapiConnection(listView.Handle, flags);
@@ -110,7 +107,7 @@ namespace MetaDataForms
 
             try
             {
-                SimpleMapiConnection mapiConn = new SimpleMapiConnection(handle, 0);
+                SimpleMapiConnection mapiConn = new SimpleMapiConnection(handle, (int)LogonFlags.None);
 
                 if (!mapiConn.IsOpen)
                 {

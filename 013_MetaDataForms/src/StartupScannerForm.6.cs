@@ -364,9 +364,9 @@ namespace MetaDataForms
                     // check if simple mapi is installed
                     try
                     {
-                        SimpleMapiConnection mapiConnection = new SimpleMapiConnection(Handle, 2);
+                        SimpleMapiConnection mapiConnection = new SimpleMapiConnection(Handle, (int)LogonFlags.OpenNewSession);
                         mapiConnection.Open();
-                        mapiConnection.SendMail(strTo, strSubject, strBody, strAttachFiles, strCC, strBcc, 8);
+                        mapiConnection.SendMail(strTo, strSubject, strBody, strAttachFiles, strCC, strBcc, (int)SendMailFlags.ShowDialog);
                         mapiConnection.Close();
                         mapiConnection = null;
                     }
