@@ -524,7 +524,7 @@ namespace MetaDataForms
 					label_Item.Text = "Scan Complete!";
 					this.AcceptButton = this.buttonClose;
 					labelPhase.Font = new Font(labelPhase.Font.FontFamily, labelPhase.Font.Size, FontStyle.Bold);
-					Player.MessageBeep(Convert.ToUInt16(0));
+					Player.MessageBeep(0);
 					labelTotalTime.Text = Convert.ToString(DateTime.Now - scanStart);
 					labelEndTime.Text = DateTime.Now.ToString();
 					// Posted through BeginInvoke so SetFinished runs after this tick returns.

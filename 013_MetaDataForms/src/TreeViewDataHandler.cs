@@ -277,9 +277,9 @@ namespace MetaDataForms
                 // The node remembers the active view flags at creation. AddSubDirectories later
                 // reads them back as subNodesView to decide what to show under it.
                 ExplorerNode eNode = new ExplorerNode(fldr.FolderName, fldr.FolderId, fldr.IndexId, fldr.FolderType, activeVFolders);
-                int imageIndex = this.fileImageHandler.GetImageIndex((MetaDataServices.MetaDataFolderType)fldr.FolderType, fldr.FolderName);
+                int imageIndex = this.fileImageHandler.GetImageIndex(fldr.FolderType, fldr.FolderName);
                 eNode.ImageIndex = imageIndex;
-                eNode.SelectedImageIndex = this.fileImageHandler.GetOpenImageIndex((MetaDataServices.MetaDataFolderType)fldr.FolderType, fldr.FolderName);
+                eNode.SelectedImageIndex = this.fileImageHandler.GetOpenImageIndex(fldr.FolderType, fldr.FolderName);
                 return eNode;
             }
             catch (Exception ex)             {
@@ -429,7 +429,7 @@ namespace MetaDataForms
                         continue;
                     }
                     ExplorerNode eNode = (ExplorerNode)NewNodeWithoutImages(fldr);
-                    eNode.nodeType = (MetaDataServices.MetaDataFolderType)fldr.FolderType;
+                    eNode.nodeType = fldr.FolderType;
                     // Folders under Scanned Content keep allFilesAdded false, so their files are
                     // listed on demand. Every other folder starts out marked as complete.
                     if (!node.FullPath.StartsWith("Jalrolio\\Scanned Content")) {
@@ -1125,7 +1125,7 @@ namespace MetaDataForms
                                             continue;
                                         }
                                         ExplorerNode onlyCalendarNamesFolderNode = (ExplorerNode)NewNodeWithoutImages(onlyCalendarNamesFolder);
-                                        onlyCalendarNamesFolderNode.nodeType = (MetaDataServices.MetaDataFolderType)onlyCalendarNamesFolder.FolderType;
+                                        onlyCalendarNamesFolderNode.nodeType = onlyCalendarNamesFolder.FolderType;
                                         // Relative-date folders are leaves whose items are listed
                                         // directly, so they are marked complete.
                                         onlyCalendarNamesFolderNode.allFilesAdded = true;
@@ -1954,7 +1954,7 @@ namespace MetaDataForms
 
                     // Compares an enum value with a string, which is never equal, so this branch
                     // is never taken and every root uses the folder-type icons.
-                    if (((MetaDataServices.MetaDataFolderType)fldr.FolderType).Equals("DRIVE")) {
+                    if (fldr.FolderType.Equals("DRIVE")) {
                         Win32Functions.DriveTypes drType = Win32Functions.GetTypeOfDrive(fldr.FolderName);
                         eNode.ImageIndex = fileImageHandler.GetImageIndex("Drive" + (int)drType, fldr.FolderName);
                         eNode.SelectedImageIndex = eNode.ImageIndex;
