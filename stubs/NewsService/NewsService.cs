@@ -1,4 +1,4 @@
-// Stand-in for the public SOAP news web service that 014's proxy GetCustomNewsClass calls, which is
+// Stand-in for the public SOAP news web service that WebServiceLibraries' proxy GetCustomNewsClass calls, which is
 // not to be had here. Started as NewsService.exe <folder> <port>, it answers SOAP 1.1 requests
 // (document/literal, namespace http://xmlme.com/WebServices, action
 // http://xmlme.com/WebServices/GetCustomNews) on http://127.0.0.1:<port>/ under any path, such as
