@@ -11,7 +11,7 @@ Public Class ActJobTests
 
     Private Shared ReadOnly DatabasePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ActDatabase.xml")
 
-    ' Job 1: the contacts, and each contact's activities and notes, come back as rows of the typed
+    ' The contacts, and each contact's activities and notes, come back as rows of the typed
     ' tables, dates as dates; disposing of the readers ends the reading.
     <Fact>
     Public Sub ReadsContactsActivitiesAndNotes()
@@ -59,7 +59,7 @@ Public Class ActJobTests
         Assert.Throws(Of ArgumentException)(Function() New ACTDataReader("ACT_Contact", DatabasePath & ".missing"))
     End Sub
 
-    ' Job 3: a contact, an activity and a note open in ACT!, whose window shows the contact with
+    ' A contact, an activity and a note open in ACT!, whose window shows the contact with
     ' its activities and notes.
     <Fact>
     Public Sub OpensContactActivityAndNoteInAct()

@@ -44,7 +44,7 @@ namespace ActScannerLibraries.Tests
 			return names;
 		}
 
-		// Job 2: the scan, as the startup scanner drives it, files a folder per company and per
+		// The scan, as the startup scanner drives it, files a folder per company and per
 		// named contact under "ACT! Data", with their activities and notes, and dates each of
 		// these; it tells of its progress as it goes.
 		[Fact]

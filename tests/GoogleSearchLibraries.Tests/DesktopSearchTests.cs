@@ -57,7 +57,7 @@ namespace GoogleSearchLibraries.Tests
 			Assert.StartsWith("Searching", Process.Start(start).StandardOutput.ReadLine());
 		}
 
-		// Job 13, desktop search pane: the search as GoogleListViewHandler runs it, page by page.
+		// Desktop search pane: the search as GoogleListViewHandler runs it, page by page.
 		[Fact]
 		public void SearchReturnsTheMatchingFilesPageByPage()
 		{
@@ -111,7 +111,7 @@ namespace GoogleSearchLibraries.Tests
 			Assert.True(GoogleSearch.IsGoogleRunning());
 		}
 
-		// Job 13, open a result and drag it: a file result's id is its path, and Open hands it to
+		// Open a result and drag it: a file result's id is its path, and Open hands it to
 		// the shell, which runs an executable file.
 		[Fact]
 		public void OpenAndGetIdOfAFileResult()

@@ -40,7 +40,7 @@ namespace GoogleSearchLibraries.Tests
 			return row;
 		}
 
-		// Job 13: the search pane's grid, set up as GoogleListViewHandler does, shows a page of
+		// The search pane's grid, set up as GoogleListViewHandler does, shows a page of
 		// results with the icon, text and preview columns; a result can be dragged more than once.
 		[Fact]
 		public void GridShowsResultsAndStartsADragEachTime()

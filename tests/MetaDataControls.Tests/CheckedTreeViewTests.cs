@@ -7,7 +7,7 @@ namespace MetaDataControls.Tests
 {
 	public class CheckedTreeViewTests
 	{
-		// Job 9, Add Content wizard: its disk and Outlook trees check a folder with its subfolders,
+		// Add Content wizard: its disk and Outlook trees check a folder with its subfolders,
 		// uncheck them again, and keep a folder scanned before (blue) from being unchecked.
 		[Fact]
 		public void CheckAndUncheckANodeAndItsChildren()

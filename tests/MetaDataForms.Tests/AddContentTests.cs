@@ -20,7 +20,7 @@ using Xunit;
 namespace MetaDataForms.Tests
 {
 	/// <summary>
-	/// Job 9, Tools → Add Content: the wizard taken through by its own buttons and timer, over a
+	/// Tools → Add Content: the wizard taken through by its own buttons and timer, over a
 	/// disk folder and an Outlook store that the test fills. One class, so that no two tests share
 	/// the store setting at once.
 	/// </summary>

@@ -10,8 +10,8 @@ using static MetaDataForms.Tests.TreeAndListTests;
 namespace MetaDataForms.Tests
 {
 	/// <summary>
-	/// Job 6 on list items (cut, the list's keys and context menu, the right-drag menu, files from
-	/// outside, the Organize pane) and job 3's Unassigned, Refresh and ACT! activities.
+	/// Organizing list items (cut, the list's keys and context menu, the right-drag menu, files from
+	/// outside, the Organize pane) and the folder lists' Unassigned, Refresh and ACT! activities.
 	/// </summary>
 	public class ListOrganizeTests
 	{

@@ -18,7 +18,7 @@ using Xunit;
 namespace MetaDataForms.Tests
 {
 	/// <summary>
-	/// Jobs 15 to 18: Options, the Help menu, the timers and the hidden commands, run from the
+	/// Options, the Help menu, the timers and the hidden commands, run from the
 	/// main window of a started program on the SQL Server stand-in.
 	/// </summary>
 	public class OptionsHelpCommandsTests
@@ -157,7 +157,7 @@ namespace MetaDataForms.Tests
 			return names;
 		}
 
-		// Job 15: Options shows the saved preferences, saves the changes, the toolbar labels
+		// Options shows the saved preferences, saves the changes, the toolbar labels
 		// follow at once and the right-click menu turns them back on, the online help address is
 		// the one opened, Clear All Data refills the tree, and the next start uses the start
 		// folder and news interval chosen; the licence prompt setting lets no start pass the
@@ -219,7 +219,7 @@ namespace MetaDataForms.Tests
 			File.Delete(HelpProgram + ".opened");
 		}
 
-		// Job 16: the Help menu. The help file is missing here, Online Documentation's shell open
+		// The Help menu. The help file is missing here, Online Documentation's shell open
 		// fails under Mono, About and Register show the refused licence, and Getting Started opens
 		// the news feed wizard on the selected folder, which subscribes to a feed into it.
 		[Fact]
@@ -271,7 +271,7 @@ namespace MetaDataForms.Tests
 			File.Delete(FeedFile);
 		}
 
-		// Job 17: the refresh timer shows what was filed into the shown folder once its index is
+		// The refresh timer shows what was filed into the shown folder once its index is
 		// marked for refresh; the listener check runs with no service manager and logs no error.
 		[Fact]
 		public void TimersRefreshTheListAndCheckTheListeners()
@@ -299,7 +299,7 @@ namespace MetaDataForms.Tests
 			}
 		}
 
-		// Job 18: the hidden maintenance commands, each through its handler: Manage Services, the
+		// The hidden maintenance commands, each through its handler: Manage Services, the
 		// index commands, Clear Rules, the date filter, editing a search folder and Clear Data.
 		[Fact]
 		public void HiddenCommandsRunThroughTheirHandlers()
@@ -361,7 +361,7 @@ namespace MetaDataForms.Tests
 			}
 		}
 
-		// Job 18, Go to Contact and Show Contacts: a mail from a contact, scanned by the hidden
+		// Go to Contact and Show Contacts: a mail from a contact, scanned by the hidden
 		// Outlook scanner, leads from the list to the contact's folder under Contacts: at once where
 		// it has one contact, through SelectContact where the user asks to choose, which offers
 		// the mail's own people only. A mail whose sender has no folder there gets a warning.
@@ -459,7 +459,7 @@ namespace MetaDataForms.Tests
 			Assert.Equal(@"Jalrolio\Calendar\Today", tree.SelectedNode.FullPath);
 		}
 
-		// Job 18, Web Service: the setup keeps the address of the news service (the stand-in on
+		// Web Service: the setup keeps the address of the news service (the stand-in on
 		// this machine), and the hidden Web Service button asks it for the selected folder's name
 		// and shows the news found in WebServiceResultsForm.
 		[Fact]

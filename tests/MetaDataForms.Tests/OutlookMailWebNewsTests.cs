@@ -14,7 +14,7 @@ using Xunit;
 namespace MetaDataForms.Tests
 {
 	/// <summary>
-	/// Jobs 10-14 from the main window: new Outlook items, e-mail, web, desktop search and news,
+	/// From the main window: new Outlook items, e-mail, web, desktop search and news,
 	/// through the stand-ins. Each start gets a Mono registry of its own (MONO_REGISTRY_PATH, read
 	/// by the program's application domain when it first opens the registry): the Outlook
 	/// stand-in is installed into it by running its program, as the README says, or left out.
@@ -148,7 +148,7 @@ namespace MetaDataForms.Tests
 			return Answering(job, delegate(Form form) { return false; });
 		}
 
-		// Job 10: File > New > Outlook Item > Mail, Appointment, Contact, Task, Note each make an
+		// File > New > Outlook Item > Mail, Appointment, Contact, Task, Note each make an
 		// item in Outlook and show it.
 		[Fact]
 		public void NewOutlookItemsAreCreatedAndShownInOutlook()
@@ -167,7 +167,7 @@ namespace MetaDataForms.Tests
 			Assert.Equal(new string[] {"Form: IPM.Note", "Form: IPM.Appointment", "Form: IPM.Contact", "Form: IPM.Task", "Form: IPM.StickyNote"}, windows);
 		}
 	
-		// Job 11, through Outlook: Help > Technical Support makes a mail to support with the log
+		// Through Outlook: Help > Technical Support makes a mail to support with the log
 		// file attached and shows it.
 		[Fact]
 		public void TechnicalSupportMailsTheLogFileThroughOutlook()
@@ -187,7 +187,7 @@ namespace MetaDataForms.Tests
 			Assert.Contains(ExceptionHandler.LogFile, mail);
 		}
 
-		// Job 11 without Outlook: the mail goes through Simple MAPI (the MAPI32 stand-in's mail
+		// Without Outlook: the mail goes through Simple MAPI (the MAPI32 stand-in's mail
 		// folder); where Simple MAPI can't log on (its mail folder can't be made), through the SMTP
 		// server that the settings name, for Technical Support and Tell a Friend.
 		[Fact]
@@ -235,7 +235,7 @@ namespace MetaDataForms.Tests
 			Environment.SetEnvironmentVariable("MAPI_MAIL_FOLDER", null);
 		}
 
-		// Job 11: Tools > Send Email on a company, made with File > New > Folder and known by two
+		// Tools > Send Email on a company, made with File > New > Folder and known by two
 		// addresses from the mail that was filed with it (as the Outlook scan files a sender's
 		// company and address): both are offered in Select Email, ticked; the one left ticked goes
 		// into a new Outlook mail.
@@ -284,7 +284,7 @@ namespace MetaDataForms.Tests
 			Assert.DoesNotContain("info@acme.example", File.ReadAllText(drafts[0]));
 		}
 
-		// Job 11: Send Email to a contact and to a project, made with File > New > Folder and known
+		// Send Email to a contact and to a project, made with File > New > Folder and known
 		// by the address of the mail filed with them: Tools > Send Email on the contact mails its
 		// one address; the tree's context Send Email on the project offers the addresses of its
 		// sub-folders in Select Email; the list's context Send Email, right-clicked below the
@@ -431,7 +431,7 @@ namespace MetaDataForms.Tests
 			return lines;
 		}
 
-		// Job 12: the Web Search button opens the web search site of the preferences; Search the Web
+		// The Web Search button opens the web search site of the preferences; Search the Web
 		// on a folder hands the search URL for the folder and its parent to the shell, on a list
 		// item the URL for the item; Add News
 		// opens the news lookup site of the preferences; Online
@@ -494,7 +494,7 @@ namespace MetaDataForms.Tests
 			Assert.Equal(new string[] {"MessageBoxForm: Jalrolio Error: Error opening online help (this is probably not an internet connection problem): Cannot find the specified file"}, windows);
 		}
 	
-		// Job 13: the toolbar's desktop search starts the stand-in, which isn't running, once the
+		// The toolbar's desktop search starts the stand-in, which isn't running, once the
 		// user says OK; searches the files and the Outlook mail page by page; filters by type and
 		// by text; a double-click opens the result clicked (an executable here, which the shell
 		// runs); the result clicked, dropped on Workspace, a grouping or a project, is filed in its
@@ -652,7 +652,7 @@ namespace MetaDataForms.Tests
 				Thread.Sleep(100);
 		}
 
-		// Job 14: Receive News checks the subscribed sites on a thread of its own and files a
+		// Receive News checks the subscribed sites on a thread of its own and files a
 		// loopback feed's items (read through a file URL) under its folder in News Sites; feeds
 		// dropped on News Sites are subscribed to.
 		[Fact]
@@ -721,7 +721,7 @@ namespace MetaDataForms.Tests
 				Assert.Contains(site, sites);
 		}
 
-		// Job 14: a feed link dropped on News Sites subscribes to it; the next start checks the
+		// A feed link dropped on News Sites subscribes to it; the next start checks the
 		// subscribed sites 5 s after it opens (Options' "check news on startup") and then every
 		// interval chosen in Options (one minute here, shortened by the test once it is seen).
 		[Fact]

@@ -10,7 +10,7 @@ using Xunit;
 namespace MetaDataForms.Tests
 {
 	/// <summary>
-	/// Jobs 2 to 8 run from the main window: the folder tree and the item list.
+	/// Run from the main window: the folder tree and the item list.
 	/// </summary>
 	public class TreeAndListTests
 	{

@@ -52,7 +52,7 @@ namespace MetaDataServices.Tests
 			return names;
 		}
 
-		// Job 1: the first open finds no database on the server, and the code's own create path
+		// The first open finds no database on the server, and the code's own create path
 		// builds the tables, indexes and view; a second open finds the current version.
 		[Fact]
 		public void FirstOpenCreatesTheDatabase()
@@ -70,7 +70,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 2: preferences and preference lists written through MetaDataPref are read back on
+		// Preferences and preference lists written through MetaDataPref are read back on
 		// a new connection.
 		[Fact]
 		public void PreferencesSurviveANewConnection()
@@ -95,7 +95,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 2: a preference list value whose key holds a quote is found again by that key.
+		// A preference list value whose key holds a quote is found again by that key.
 		[Fact]
 		public void PreferenceListKeyWithAQuoteIsFound()
 		{
@@ -115,7 +115,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 3: the standard folder tree is built with the wizard's file groups, its sub-folders listed, and an item attached
+		// The standard folder tree is built with the wizard's file groups, its sub-folders listed, and an item attached
 		// to a folder's index is found there until it is deleted.
 		[Fact]
 		public void FolderTreeHoldsItemsUntilTheyAreDeleted()
@@ -153,7 +153,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 4: a scan of a folder files its files into the database, listed under the folders
+		// A scan of a folder files its files into the database, listed under the folders
 		// made for the folder and its sub-folder.
 		[Fact]
 		public void ScannedFilesAreListedUnderTheirFolders()
@@ -198,7 +198,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 5: a merge rule is added, read back, applied to the indexes and cleared.
+		// A merge rule is added, read back, applied to the indexes and cleared.
 		[Fact]
 		public void MergeRuleIsStoredAppliedAndCleared()
 		{
@@ -234,7 +234,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 6: maintenance: duplicate indexes are merged, the indexes dropped and made again,
+		// Maintenance: duplicate indexes are merged, the indexes dropped and made again,
 		// and the tables cleared.
 		[Fact]
 		public void MaintenanceCleansIndexesAndClearsTables()
@@ -270,7 +270,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 7: an attribute made again, without buffering, with a type that ranks higher is
+		// An attribute made again, without buffering, with a type that ranks higher is
 		// stored with that type.
 		[Fact]
 		public void AttributeMadeAgainTakesTheHigherType()
@@ -293,7 +293,7 @@ namespace MetaDataServices.Tests
 			}
 		}
 
-		// Job 6: duplicate indexes are merged without losing the items filed under either of them.
+		// Duplicate indexes are merged without losing the items filed under either of them.
 		[Fact]
 		public void CleanUpOfDuplicateIndexesKeepsTheirItems()
 		{

@@ -160,7 +160,7 @@ namespace OutlookScannerLibraries.Tests
 			}
 		}
 
-		// Job 4, as a mail dropped from the desktop search pane is filed: the mail is looked up by
+		// As a mail dropped from the desktop search pane is filed: the mail is looked up by
 		// its entry ID and filed from its parent folder's information.
 		[Fact]
 		public void DroppedMailIsFiled()

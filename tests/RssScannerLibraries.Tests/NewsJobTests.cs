@@ -64,7 +64,7 @@ namespace RssScannerLibraries.Tests
 			return names;
 		}
 
-		// Job 1 (and the zone abbreviations of job 4): a subscribed feed of three items is filed
+		// A subscribed feed of three items, one dated with a zone abbreviation, is filed
 		// under its folder and the date index once, however often it is scanned.
 		[Fact]
 		public void SubscribedFeedIsFiledOnce()
@@ -123,7 +123,7 @@ namespace RssScannerLibraries.Tests
 			}
 		}
 
-		// Job 2: the watcher reads the subscribed sites from the preferences and files their new
+		// The watcher reads the subscribed sites from the preferences and files their new
 		// items, telling of each site and of the end.
 		[Fact]
 		public void WatcherChecksTheSubscribedSites()
@@ -148,7 +148,7 @@ namespace RssScannerLibraries.Tests
 			}
 		}
 
-		// Job 3: an RDF feed fails the RSS read and is read again as RDF, and so marked.
+		// An RDF feed fails the RSS read and is read again as RDF, and so marked.
 		[Fact]
 		public void RdfFeedIsReadThroughTheRetry()
 		{
@@ -170,7 +170,7 @@ namespace RssScannerLibraries.Tests
 			}
 		}
 
-		// Job 4: plain dates; a date in no known form is refused.
+		// Plain dates; a date in no known form is refused.
 		[Fact]
 		public void PlainDatesParseAndUnknownFormsAreRefused()
 		{
@@ -187,7 +187,7 @@ namespace RssScannerLibraries.Tests
 			Assert.Equal("Unable to find root <rdf:RDF> node", RssReader.GetFeed(page, true).ErrorMessage);
 		}
 
-		// Job 5: a feed that isn't XML, or isn't there, files nothing; the missing one is logged.
+		// A feed that isn't XML, or isn't there, files nothing; the missing one is logged.
 		[Fact]
 		public void UnreadableFeedsFileNothing()
 		{

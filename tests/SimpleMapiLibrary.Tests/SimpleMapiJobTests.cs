@@ -38,7 +38,7 @@ namespace SimpleMapiLibrary.Tests
 			return folder;
 		}
 
-		// Job 1: a message with two recipients, a copy and an attachment, sent as the program's Send
+		// A message with two recipients, a copy and an attachment, sent as the program's Send
 		// Email sends it, arrives in the mail folder.
 		[Fact]
 		public void SentMailArrivesInTheMailFolder()
@@ -62,7 +62,7 @@ namespace SimpleMapiLibrary.Tests
 			Assert.False(connection.IsOpen);
 		}
 
-		// Job 2: the reader lists the folder's messages in order; DisplayMapiMessage writes one out as
+		// The reader lists the folder's messages in order; DisplayMapiMessage writes one out as
 		// .eml, attachment included, and hands the file on to the shell (which Mono can't run, so the
 		// hand-over is logged), later from its copy even when the message is gone.
 		[Fact]
@@ -100,7 +100,7 @@ namespace SimpleMapiLibrary.Tests
 			Assert.Equal("Error reading next mail message: Invalid message", gone.Message);
 		}
 
-		// Job 3: the scanner files the folder's messages under the mail client's folder, by sender
+		// The scanner files the folder's messages under the mail client's folder, by sender
 		// (an address-only message joins its sender's named folder) and by date; a second scan
 		// files nothing twice.
 		[Fact]

@@ -37,7 +37,7 @@ namespace WebServiceLibraries.Tests
 			Directory.Delete(folder, true);
 		}
 
-		// Job 18, Web Service: the Web Services folder's topic sent to the news service that the
+		// Web Service: the Web Services folder's topic sent to the news service that the
 		// manager's URL names (the stand-in on this machine), its answer read into a DataSet.
 		[Fact]
 		public void ConsumeAsksTheServiceAtTheGivenUrlForTheTopic()
