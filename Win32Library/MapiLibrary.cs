@@ -896,15 +896,15 @@ namespace Win32Library
       {
         int recipientSize = Marshal.SizeOf(typeof(MAPIRecipientHelper));
         IntPtr pNativeData = Marshal.AllocHGlobal(recipientSize);
-        MAPIRecipientHelper maprh = new MAPIRecipientHelper();
-        maprh.reserved = recipient.Reserved;
-        maprh.recipClass = recipient.RecipientType;
-        maprh.name = recipient.Name;
-        maprh.address = recipient.Address;
-        maprh.eIDSize = recipient.EntryIDLength;
-        maprh.entryID = recipient.EntryID;
+        MAPIRecipientHelper recipientHelper = new MAPIRecipientHelper();
+        recipientHelper.reserved = recipient.Reserved;
+        recipientHelper.recipClass = recipient.RecipientType;
+        recipientHelper.name = recipient.Name;
+        recipientHelper.address = recipient.Address;
+        recipientHelper.eIDSize = recipient.EntryIDLength;
+        recipientHelper.entryID = recipient.EntryID;
 
-        Marshal.StructureToPtr(maprh, pNativeData, false);
+        Marshal.StructureToPtr(recipientHelper, pNativeData, false);
         return pNativeData;
       }
       catch (Exception exception)
@@ -924,18 +924,18 @@ namespace Win32Library
       {
         if (pNativeData != IntPtr.Zero)
         {
-          MAPIRecipientHelper maprh = new MAPIRecipientHelper();
-          Marshal.PtrToStructure(pNativeData, maprh);
+          MAPIRecipientHelper recipientHelper = new MAPIRecipientHelper();
+          Marshal.PtrToStructure(pNativeData, recipientHelper);
 
-          if (maprh != null)
+          if (recipientHelper != null)
           {
             MapiRecipient messageRecipient = new MapiRecipient();
-            messageRecipient.Reserved = maprh.reserved;
-            messageRecipient.RecipientType = maprh.recipClass;
-            messageRecipient.Address = maprh.address;
-            messageRecipient.Name = maprh.name;
-            messageRecipient.EntryIDLength = maprh.eIDSize;
-            messageRecipient.EntryID = maprh.entryID;
+            messageRecipient.Reserved = recipientHelper.reserved;
+            messageRecipient.RecipientType = recipientHelper.recipClass;
+            messageRecipient.Address = recipientHelper.address;
+            messageRecipient.Name = recipientHelper.name;
+            messageRecipient.EntryIDLength = recipientHelper.eIDSize;
+            messageRecipient.EntryID = recipientHelper.entryID;
             return messageRecipient;
           }
           return null;
@@ -981,15 +981,15 @@ namespace Win32Library
         {
           int fileAttachmentSize = Marshal.SizeOf(typeof(MAPIAttachmentHelper));
           IntPtr pNativeData = Marshal.AllocHGlobal(fileAttachmentSize);
-          MAPIAttachmentHelper maprh = new MAPIAttachmentHelper();
-          maprh.reserved = attachment.Reserved;
-          maprh.flags = attachment.AttachmentFlags;
-          maprh.position = attachment.Position;
-          maprh.path = attachment.Path;
-          maprh.name = attachment.Name;
-          maprh.type = attachment.Type;
+          MAPIAttachmentHelper attachmentHelper = new MAPIAttachmentHelper();
+          attachmentHelper.reserved = attachment.Reserved;
+          attachmentHelper.flags = attachment.AttachmentFlags;
+          attachmentHelper.position = attachment.Position;
+          attachmentHelper.path = attachment.Path;
+          attachmentHelper.name = attachment.Name;
+          attachmentHelper.type = attachment.Type;
 
-          Marshal.StructureToPtr(maprh, pNativeData, false);
+          Marshal.StructureToPtr(attachmentHelper, pNativeData, false);
           return pNativeData;
         }
         else
@@ -1013,18 +1013,18 @@ namespace Win32Library
       {
         if (pNativeData != IntPtr.Zero)
         {
-          MAPIAttachmentHelper maprh = new MAPIAttachmentHelper();
-          Marshal.PtrToStructure(pNativeData, maprh);
+          MAPIAttachmentHelper attachmentHelper = new MAPIAttachmentHelper();
+          Marshal.PtrToStructure(pNativeData, attachmentHelper);
 
-          if (maprh != null)
+          if (attachmentHelper != null)
           {
             MapiAttachment attachment = new MapiAttachment();
-            attachment.Reserved = maprh.reserved;
-            attachment.AttachmentFlags = maprh.flags;
-            attachment.Position = maprh.position;
-            attachment.Path = maprh.path;
-            attachment.Name = maprh.name;
-            attachment.Type = maprh.type;
+            attachment.Reserved = attachmentHelper.reserved;
+            attachment.AttachmentFlags = attachmentHelper.flags;
+            attachment.Position = attachmentHelper.position;
+            attachment.Path = attachmentHelper.path;
+            attachment.Name = attachmentHelper.name;
+            attachment.Type = attachmentHelper.type;
             return attachment;
           }
           return null;
