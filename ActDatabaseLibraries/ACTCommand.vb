@@ -89,6 +89,7 @@ Public Class ACTColumnCollection
             Catch ex As Exception
 
                 Call ExceptionHandler.HandleMethodException("Error adding retrieving item from list", ex)
+                Throw ex
 
             End Try
 
