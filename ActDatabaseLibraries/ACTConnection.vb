@@ -98,7 +98,7 @@ Public Class ACTConnection
     Public Sub New(ByVal sDatabasePath As String)
         Try
 
-            If (IsNothing(sDatabasePath)) Or (sDatabasePath.Trim.Length = 0) Then
+            If (IsNothing(sDatabasePath)) OrElse (sDatabasePath.Trim.Length = 0) Then
                 Throw New ArgumentNullException("Null database path given")
             End If
 
@@ -123,6 +123,7 @@ Public Class ACTConnection
                 Catch ex As Exception
 
                     ExceptionHandler.HandleMethodException("Could not create ACT database object", ex)
+                    Throw ex
 
                 End Try
             Else
@@ -178,10 +179,10 @@ Public Class ACTConnection
     ''' </summary>
     Public Sub ChangeDatabase(ByVal databasePath As String) Implements IDbConnection.ChangeDatabase
         Try
-            If IsNothing(databasePath) Or (databasePath.Trim.Length = 0) Then
+            If IsNothing(databasePath) OrElse (databasePath.Trim.Length = 0) Then
                 Throw New ArgumentNullException("Null database path given")
             Else
-                If Me.dbState = ConnectionState.Open Then
+                If Not (Me.actDb Is Nothing) AndAlso Me.actDb.IsOpen Then
                     Me.Close()
                 End If
 
@@ -191,10 +192,15 @@ Public Class ACTConnection
                     ' The new path is stored before the object is created, so the Open at the
                     ' end opens this path.
                     Me.ConnectionString = databasePath
+                    If Not (Me.actDb Is Nothing) Then
+                        If Marshal.IsComObject(Me.actDb) Then Marshal.ReleaseComObject(Me.actDb)
+                        Me.actDb = Nothing
+                    End If
                     Try
                         Me.actDb = New DATABASE
                     Catch ex As Exception
                         ExceptionHandler.HandleMethodException("Could not create ACT database object", ex)
+                        Throw ex
                     End Try
                 Else
                     Throw New ArgumentException("Invalid database path given")
@@ -716,7 +722,7 @@ Public Class ACTConnection
     ''' </summary>
     Friend Function GetACTObjectFromName(ByVal tableName As String) As Object
 
-        If IsNothing(tableName) Or (tableName.Trim.Length = 0) Then
+        If IsNothing(tableName) OrElse (tableName.Trim.Length = 0) Then
             Throw New ArgumentNullException("Null tablename is not allowed")
         End If
 
@@ -990,11 +996,11 @@ Public Class ACTConnection
 
                     If Not (IsNothing(keywordList(ctr))) AndAlso (keywordList(ctr).Trim.Length > 0) Then
 
-                        If ctr > 0 Then
+                        If Len(queryString) > 0 Then
                             queryString &= [operator] & " "
                         End If
 
-                        queryString = queryString & """ + name + """ & " CONTAINS " & """ + searchString + """
+                        queryString = queryString & """" & objName & """" & " CONTAINS " & """" & keywordList(ctr) & """"
                     End If
                 Next
 
@@ -1057,7 +1063,7 @@ Public Class ACTConnection
                         ' check that the given actfieldid is valid for the given query object
                         If actObj.Fields.IsValidFieldId(actFieldIds(ctr)) Then
 
-                            If ctr > 0 Then
+                            If Len(queryString) > 0 Then
                                 queryString &= [operator] & " "
                             End If
 
