@@ -74,6 +74,7 @@ Public Class ACTDataReader
             currentTable = GetTable(actDbObject)
             If IsNothing(currentTable) = True Then Throw New ApplicationException("Error gettting datatable for object " & tableName)
         Catch ex As Exception
+            If Not (db Is Nothing) Then db.Dispose()
             MetaDataExceptionManagement.ExceptionHandler.HandleMethodException("Error creating act database object from connection string", ex)
             Throw ex
         End Try
@@ -98,7 +99,7 @@ Public Class ACTDataReader
 
     Public Sub New(ByVal tableName As String, ByVal actQueryString As String, ByVal connectionString As String)
         MyClass.New(tableName, connectionString)
-        If IsStringNull(actQueryString) = True Then Throw New System.ArgumentNullException("Null query string value is not allowed")
+        If IsStringNull(actQueryString) = True Then db.Dispose() : Throw New System.ArgumentNullException("Null query string value is not allowed")
 
         Try
             msQueryString = actQueryString
@@ -132,8 +133,8 @@ Public Class ACTDataReader
 
     Public Sub New(ByVal tableName As String, ByVal constraintColumnName As String, ByVal constraintKeyword As String, ByVal connectionString As String)
         MyClass.New(tableName, connectionString)
-        If IsStringNull(constraintColumnName) = True Then Throw New System.ArgumentNullException("Null column name value is not allowed")
-        If IsStringNull(constraintKeyword) = True Then Throw New System.ArgumentNullException("Null keyword value is not allowed")
+        If IsStringNull(constraintColumnName) = True Then db.Dispose() : Throw New System.ArgumentNullException("Null column name value is not allowed")
+        If IsStringNull(constraintKeyword) = True Then db.Dispose() : Throw New System.ArgumentNullException("Null keyword value is not allowed")
         Try
             msColumnNames(0) = constraintColumnName
             msKeywords(0) = constraintKeyword
@@ -168,8 +169,8 @@ Public Class ACTDataReader
 
     Public Sub New(ByVal tableName As String, ByVal constraintColumnNames() As String, ByVal constraintKeywords() As String, ByVal connectionString As String)
         MyClass.New(tableName, connectionString)
-        If IsNothing(constraintColumnNames) = True OrElse constraintColumnNames.Length = 0 Then Throw New System.ArgumentNullException("Null column name value is not allowed")
-        If IsNothing(constraintKeywords) = True OrElse constraintKeywords.Length = 0 Then Throw New System.ArgumentNullException("Null keyword value is not allowed")
+        If IsNothing(constraintColumnNames) = True OrElse constraintColumnNames.Length = 0 Then db.Dispose() : Throw New System.ArgumentNullException("Null column name value is not allowed")
+        If IsNothing(constraintKeywords) = True OrElse constraintKeywords.Length = 0 Then db.Dispose() : Throw New System.ArgumentNullException("Null keyword value is not allowed")
         Try
             msColumnNames = constraintColumnNames
             msKeywords = constraintKeywords
@@ -333,7 +334,7 @@ Public Class ACTDataReader
             ' The fallback runs only for an ApplicationException whose message starts with this
             ' text. Any other ApplicationException, or any other exception type, is logged and
             ' rethrown, so the constructor fails.
-            If ex.Message.StartsWith("Error retrieving new table ") = True Then
+            If ex.Message.StartsWith("Table Name ") = True Then
                 Dim currentField As netactole.Fields = actDbObj.Fields
                 Dim currentActObj As New ACTObject(actDbObj)
                 Dim actFieldID As Integer
