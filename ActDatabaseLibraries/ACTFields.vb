@@ -503,10 +503,9 @@ Public Class ACTFields
 
   Public Function GetACTIdsAsIntegerArray(ByRef intArray() As Integer) As Boolean
     Try
-      ' ReDim takes an upper bound, not a length, so the array gets Count + 1 elements and the
-      ' last one stays 0. For a list-table object with IDs 1, 25 and 26 the result is {1, 25,
-      ' 26, 0}.
-      ReDim intArray(ACTFieldsList.Count)
+      ' ReDim takes an upper bound, not a length, so Count - 1 gives one element per ID. For a
+      ' list-table object with IDs 1, 25 and 26 the result is {1, 25, 26}.
+      ReDim intArray(ACTFieldsList.Count - 1)
       Dim i As Integer
       For i = 0 To ACTFieldsList.Count - 1
         intArray(i) = GetACTFieldId(i)
