@@ -200,7 +200,7 @@ Friend Class ACTObject
                             ' error rather than a new untyped column.
                             masterSchema = ACTDataAdapter.GetSchemaTable(dataTbl.TableName)
                             If masterSchema.Columns.Contains(strColumnName) Then
-                                dataTbl.Columns.Add(masterSchema.Columns(strColumnName))
+                                dataTbl.Columns.Add(strColumnName, masterSchema.Columns(strColumnName).DataType)
                                 aDataRow(strColumnName) = actData(iField)
                             Else
                                 Throw New ApplicationException("Error adding column to schema, column " + strColumnName + " not found in master schema")
@@ -222,7 +222,7 @@ Friend Class ACTObject
                                 Or (missingSchema = MissingSchemaAction.AddWithKey) Then
                                 masterSchema = ACTDataAdapter.GetSchemaTable(dataTbl.TableName)
                                 If masterSchema.Columns.Contains(strColumnName) Then
-                                    dataTbl.Columns.Add(masterSchema.Columns(strColumnName))
+                                    dataTbl.Columns.Add(strColumnName, masterSchema.Columns(strColumnName).DataType)
                                     aDataRow(strColumnName) = actData(iField)
                                 Else
                                     Throw New ApplicationException("Error adding column to schema, column " + strColumnName + " not found in master schema")
@@ -375,6 +375,7 @@ Friend Class ACTObject
                 For ncol = aDataRow.ItemArray.GetLowerBound(0) To aDataRow.ItemArray.GetUpperBound(0)
                     dataCol = aDataRow.Table.Columns(ncol)
                     dsColName = dataCol.ColumnName
+                    cancelUpdate = True
                     If (IsNothing(tableMap) Or tableMap.ColumnMappings.Count = 0) _
                         And missingMap = MissingMappingAction.Passthrough Then
                         '/no need to evaluate mapping info
@@ -418,12 +419,12 @@ Friend Class ACTObject
                             '/    Only want to change the type field if its a new record,
                             '/    other wise respect the fact that the field is null
                             If isNew Then
-                                If Me.Fields.GetDataColumnName(ncol) = "Public/Private" Then
-                                    moACTobj.Data(Me.Fields.GetACTFieldId(ncol)) = "1"
+                                If sourceColName = "Public/Private" Then
+                                    moACTobj.Data(iField) = "1"
                                     aDataRow.Item(dsColName) = "1"
                                 End If
                             Else
-                                moACTobj.Data(Me.Fields.GetACTFieldId(ncol)) = ""
+                                moACTobj.Data(iField) = ""
                             End If
                         Else
                             If IsDBNull(aDataRow.Item(dsColName)) Then
@@ -431,7 +432,7 @@ Friend Class ACTObject
                             Else
                                 strVal = aDataRow.Item(dsColName)
                             End If
-                            moACTobj.Data(Me.Fields.GetACTFieldId(ncol), strVal)
+                            moACTobj.Data(iField, strVal)
                         End If
 
                         '/    Check for errors
@@ -439,13 +440,13 @@ Friend Class ACTObject
                             aDataRow.SetColumnError(dsColName, "Error loading column into ACT database: " & ACTConnection.GetErrorText(moACTobj.LastError))
                             Exit For
                         End If
-                    ElseIf isNew Then
+                    ElseIf isNew And cancelUpdate Then
                         ' On a new record a skipped key column gets a fresh id from
                         ' GetUniqueId, stored in both the row and ACT, so a later load of the
                         ' same row finds it through GoTo.
                         strVal = actDb.GetUniqueId
                         aDataRow.Item(dsColName) = strVal
-                        moACTobj.Data(Me.Fields.GetACTFieldId(ncol)) = strVal
+                        moACTobj.Data(Me.Fields.GetACTIdFromDataColumnName(sourceColName)) = strVal
                     End If
                 Next
 
@@ -459,7 +460,7 @@ Friend Class ACTObject
                 '/ All fields filled in for the row, update back to ACT
                 moACTobj.Update()
                 If (moACTobj.[Error]) Then
-                    aDataRow.SetColumnError(dsColName, "Error updating row to ACT database: " & ACTConnection.GetErrorText(moACTobj.LastError))
+                    aDataRow.RowError = "Error updating row to ACT database: " & ACTConnection.GetErrorText(moACTobj.LastError)
                 End If
 
             End If 'canceled update
