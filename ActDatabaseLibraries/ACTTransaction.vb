@@ -71,6 +71,7 @@ Public Class ACTTransaction
         If IsNothing(isolation) Then
             isolation = IsolationLevel.Unspecified
         End If
+        Dim lbLocked As Boolean = False
         Try
             connect = connection
             isoLevel = isolation
@@ -86,6 +87,7 @@ Public Class ACTTransaction
                 If Not connect.actDb.Lock Then
                     Throw (New ApplicationException("Error locking database for transaction: " & ACTConnection.GetErrorText(connect.actDb.LastError)))
                 End If
+                lbLocked = True
                 ' Confirms the lock is actually held before the batch starts in locked mode.
                 If Not connect.actDb.IsLocked Then
                     Throw (New ApplicationException("Error beginning locked transaction: " & ACTConnection.GetErrorText(connect.actDb.LastError)))
@@ -96,6 +98,9 @@ Public Class ACTTransaction
             End If
         Catch exc As Exception
             HandleMethodException("Error beginning transaction", exc)
+            If lbLocked Then
+                connect.actDb.Unlock()
+            End If
             Throw (exc)
         End Try
     End Sub
