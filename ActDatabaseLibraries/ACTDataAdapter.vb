@@ -1075,7 +1075,7 @@ Public Class ACTDataAdapter
 		Catch ex As ApplicationException
 			' Only an ApplicationException whose message starts with this prefix makes the table
 			' get built from the object's own fields. Any other failure is logged and rethrown.
-			If ex.Message.StartsWith("Error retrieving new table ") Then
+			If ex.Message.StartsWith("Table Name ") Then
 				'create a data table from the queried object
 
 				'get name of ACT table object
