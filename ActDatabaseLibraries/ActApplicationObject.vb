@@ -57,14 +57,14 @@ Public Class ActApplicationObject
 
             Dim actViews As CAIViews
             Dim actContactView As CAIContactView
-            Dim actContactID As String = applicationID
-            Dim actActivityID As String = secondAppID
+            Dim actActivityID As String = applicationID
+            Dim actContactID As String = secondAppID
 
             ' Activities are reached through the same contact view, with secondAppID passed to
             ' Goto.
             actViews = CType(actApplication.Views(), CAIViews)
             actContactView = CType(actViews.GetView(CShort(1)), CAIContactView)
-            actContactView.Goto(actActivityID)
+            actContactView.Goto(actContactID)
             actContactView.Show(True)
 
         Catch ex As Exception
@@ -82,13 +82,13 @@ Public Class ActApplicationObject
 
             Dim actViews As CAIViews
             Dim actContactView As CAIContactView
-            Dim actContactID As String = applicationID
-            Dim actNoteID As String = secondAppID
+            Dim actNoteID As String = applicationID
+            Dim actContactID As String = secondAppID
 
             ' Notes also go through the contact view, with secondAppID as the Goto target.
             actViews = CType(actApplication.Views(), CAIViews)
             actContactView = CType(actViews.GetView(CShort(1)), CAIContactView)
-            actContactView.Goto(actNoteID)
+            actContactView.Goto(actContactID)
             actContactView.Show(True)
 
         Catch ex As Exception
