@@ -543,7 +543,7 @@ namespace ActScannerLibraries
 				// Initialize Variables
 				ACTDataReader acdr = new ACTDataReader("ACT_NoteHistory", "ContactID", contactId, actDBPath);
 				DateTime itemDate;
-				string noteId;
+				string noteContact;
 				string noteTypeId;
 				string noteType;
 				string noteText;
@@ -586,7 +586,7 @@ namespace ActScannerLibraries
 					// Process current item
 					dr = acdr.CurrentRow;
 
-					noteId = dr["Contact"].ToString();
+					noteContact = dr["Contact"].ToString();
 					noteTypeId = dr["Type"].ToString();
 					noteText = dr["Regarding"].ToString();
 					noteGroup = dr["Group"].ToString();
@@ -610,8 +610,7 @@ namespace ActScannerLibraries
 					string itemUniqueId = dr["Unique ID"].ToString();
 					// The "Type" column must hold an integer. Convert.ToInt32 throws on anything
 					// else, and the whole note scan for the contact fails.
-					int x = Convert.ToInt32(noteTypeId);
-					noteType = ACTFields.GetTextFromType((ACTFields.NoteHistoryTypes) x);
+					noteType = ACTFields.GetTextFromType((ACTFields.NoteHistoryTypes) Convert.ToInt32(noteTypeId));
 					if (noteType.Equals("Attachment"))
 					{
 						// The path of an attachment that still exists is indexed as a "FILE" item
