@@ -33,7 +33,6 @@ Public Class ACTConnection
     Private connectParam As String
     Private dbPath As String
     Private connectTime As Integer
-    Private dbState As ConnectionState
 
 
 #End Region
