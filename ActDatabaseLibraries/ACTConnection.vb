@@ -191,10 +191,7 @@ Public Class ACTConnection
                     ' The new path is stored before the object is created, so the Open at the
                     ' end opens this path.
                     Me.ConnectionString = databasePath
-                    If Not (Me.actDb Is Nothing) Then
-                        If Marshal.IsComObject(Me.actDb) Then Marshal.ReleaseComObject(Me.actDb)
-                        Me.actDb = Nothing
-                    End If
+                    Me.Dispose()
                     Try
                         Me.actDb = New DATABASE
                     Catch ex As Exception
