@@ -767,8 +767,9 @@ namespace MetaDataServices
 					}
 
 					// Filter keys must be upper case and include the dot, such as ".TXT", because
-					// they are matched against Extension.ToUpper().
-					if (fileFilters.Contains(fiFile.Extension.ToUpper()))
+					// they are matched against Extension.ToUpper(). No filter table accepts every
+					// extension.
+					if (fileFilters == null || fileFilters.Contains(fiFile.Extension.ToUpper()))
 					{
 
 						//Return File Scanning Event

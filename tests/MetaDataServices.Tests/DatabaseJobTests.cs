@@ -188,6 +188,13 @@ namespace MetaDataServices.Tests
 						Assert.Equal(new string[] { "budget.txt", "notes.txt" }, names);
 						MetaDataFolder letters = Named(db.GetSubFolders(folder.FolderId), "letters");
 						Assert.Equal(new string[] { "reply.txt" }, ItemNames(db.GetIndexItems(letters.IndexId)));
+
+						// a scanner given no extension table takes files of every type
+						MetaFileScanner all = new MetaFileScanner(manager, dir);
+						all.ThreadError += delegate(object sender, ThreadErrorArgs e) { error = e.ErrorException; };
+						all.Scan();
+						Assert.Null(error);
+						Assert.Equal(4, all.ScannedFiles);
 						db.Close();
 					}
 					finally
