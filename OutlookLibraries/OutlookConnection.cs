@@ -1296,11 +1296,9 @@ namespace OutlookLibraries
                     if (OutlookItem.UsesAttachments(folder.DefaultItemType))
                     {
                         attachmentTable = GetAttachmentTable(dataSet, attachmentTableName);
-                        // When attachmentTableName is null, Contains returns false, so the
-                        // schema's default-named table is added even if one of that name is
-                        // already there; DataTableCollection.Add then throws a duplicate-name
-                        // error.
-                        if (!dataSet.Tables.Contains(attachmentTableName))
+                        // A table that the data set already holds, by the name asked for or by
+                        // the schema's default name, is not added again.
+                        if (!dataSet.Tables.Contains(attachmentTable.TableName))
                         {
                             dataSet.Tables.Add(attachmentTable);
                         }
@@ -1310,7 +1308,7 @@ namespace OutlookLibraries
                     if (OutlookItem.UsesRecipients(folder.DefaultItemType))
                     {
                         recipientTable = GetRecipientTable(dataSet, recipientTableName);
-                        if (!dataSet.Tables.Contains(recipientTableName))
+                        if (!dataSet.Tables.Contains(recipientTable.TableName))
                         {
                             dataSet.Tables.Add(recipientTable);
                         }
@@ -1334,7 +1332,7 @@ namespace OutlookLibraries
                     if (columnList.Contains("Attachments"))
                     {
                         attachmentTable = GetAttachmentTable(dataSet, attachmentTableName);
-                        if (!dataSet.Tables.Contains(attachmentTableName))
+                        if (!dataSet.Tables.Contains(attachmentTable.TableName))
                         {
                             dataSet.Tables.Add(attachmentTable);
                         }
@@ -1344,7 +1342,7 @@ namespace OutlookLibraries
                     if (columnList.Contains("Recipients"))
                     {
                         recipientTable = GetRecipientTable(dataSet, recipientTableName);
-                        if (!dataSet.Tables.Contains(recipientTableName))
+                        if (!dataSet.Tables.Contains(recipientTable.TableName))
                         {
                             dataSet.Tables.Add(recipientTable);
                         }
@@ -1365,8 +1363,11 @@ namespace OutlookLibraries
                     }
                 }
 
-                //Add the main table
-                dataSet.Tables.Add(defaultTable);
+                //Add the main table unless the data set already holds it
+                if (!dataSet.Tables.Contains(defaultTable.TableName))
+                {
+                    dataSet.Tables.Add(defaultTable);
+                }
             }
             catch (Exception e)
             {

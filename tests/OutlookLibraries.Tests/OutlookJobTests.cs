@@ -96,6 +96,12 @@ namespace OutlookLibraries.Tests
 			Assert.Equal("Ann Lee", recipients[0]["Name"]);
 			Assert.Equal("ann@example.org", recipients[0]["Address"]);
 			Assert.Equal("carl@example.org", recipients[1]["Address"]);
+			// a data set filled twice from a folder keeps one table of each kind
+			DataSet filled = new DataSet();
+			OutlookAdapter adapter = new OutlookAdapter(connection, drafts.EntryId, drafts.StoreId);
+			adapter.Fill(filled, "Drafts", null, null);
+			adapter.Fill(filled, "Drafts", null, null);
+			Assert.Equal(3, filled.Tables.Count);
 
 			DataRow appointmentRow = ReadOnly(connection, Folder(connection, "Calendar"), null);
 			Assert.Equal("Dentist", appointmentRow["Subject"]);
