@@ -434,17 +434,8 @@ namespace OutlookLibraries
 		{
 			try
 			{
-				int count = 0;
-				try
-				{
-					// If the COM call fails, the count is 0 instead of an error. This makes a
-					// dropped connection look like an empty folder.
-					count = queryItems.Count;
-				}
-				catch
-				{
-					count = 0;
-				}
+				// A failed COM call is an error, not an empty folder.
+				int count = queryItems.Count;
 				return count;
 			}
 			catch(Exception err)
