@@ -319,10 +319,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetNext();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -350,10 +354,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetNext();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -381,10 +389,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetPrevious();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -412,10 +424,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetPrevious();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
