@@ -1348,10 +1348,9 @@ namespace OutlookLibraries
 					// lastSync is moved forward before the query runs, so items changed while the
 					// loop is running fall after the new mark and are caught by the next tick.
 					lastSync = System.DateTime.Now;
-					// This filter uses a strict ">" while the other date queries use ">=", so an
-					// item changed in the same minute as the last sync is skipped here. The format
-					// string keeps no seconds.
-					Items folderItems = folder.Items.Restrict("[LastModificationTime] > '" + syncTimeString + "'");
+					// The format string keeps no seconds, so ">=" also takes an item changed in
+					// the same minute as the last sync, as the other date queries do.
+					Items folderItems = folder.Items.Restrict("[LastModificationTime] >= '" + syncTimeString + "'");
 					if(folderItems != null)
 					{
 						// The count is read once into totalCount, so the loop bound stays fixed
