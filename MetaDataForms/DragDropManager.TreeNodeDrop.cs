@@ -266,10 +266,10 @@ namespace MetaDataForms
 											break;
 									}
 
-									// The existing subfolder is looked up by the raw node text,
-									// not by the composed foldername. An address folder is only
-									// created when no subfolder with that text exists.
-									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, sourceNode.Text);
+									// The existing subfolder is looked up by the composed
+									// foldername it was made under, so an address folder is only
+									// created when no subfolder with that name exists.
+									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, foldername);
 									if (nfolder == null)
 									{
 										Guid uid = System.Guid.NewGuid();
@@ -519,7 +519,7 @@ namespace MetaDataForms
 											break;
 									}
 
-									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, sourceNode.Text);
+									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, foldername);
 									if (nfolder == null)
 									{
 										Guid uid = System.Guid.NewGuid();
@@ -816,7 +816,7 @@ namespace MetaDataForms
 											break;
 									}
 
-									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, sourceNode.Text);
+									MetaDataServices.MetaDataFolder nfolder = this.db.GetSubFolderByName(targetNode.uniqueId, foldername);
 									if (nfolder == null)
 									{
 										Guid uid = System.Guid.NewGuid();

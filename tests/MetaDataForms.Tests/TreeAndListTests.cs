@@ -731,6 +731,24 @@ namespace MetaDataForms.Tests
 				Assert.Equal(@"Jalrolio\Groupings\Family", Selected(main));
 				Assert.Contains("Business Contacts", Folders(main, @"Jalrolio\Groupings\Family"));
 				Assert.DoesNotContain("Business Contacts", Folders(main, @"Jalrolio\Groupings"));
+				// a state folder dropped twice on the Workspace is filed there once, named with its country
+				MetaDatabase db = (MetaDatabase)Field(main, "db");
+				MetaDataManager manager = new MetaDataManager(db, (MetaDataRuleServer)Field(main, "ruleServer"), 0);
+				Hashtable place = new Hashtable();
+				place["Ohio"] = manager.CreateAttr("Ohio", MetaDataAttr.AttrTypes.Address, AttrIndexRelevance.Normal);
+				place["USA"] = manager.CreateAttr("USA", MetaDataAttr.AttrTypes.COUNTRY, AttrIndexRelevance.Normal);
+				foreach (MetaDataFolder root in db.GetRootFolders())
+					if (root.FolderName == "Jalrolio")
+						manager.AttachSubFolderToFolder(root, manager.CreateFolder("Ohio", MetaDataFolderType.STATE, manager.CreateIndex(place)));
+				Click(main, "menuItemRefreshAll");
+				data = new DataObject();
+				data.SetData(typeof(ExplorerNode), Node(main, @"Jalrolio\Ohio"));
+				data.SetData(typeof(ObjectDragTypes), ((DragDropManager)Field(Field(main, "treeViewHandler"), "dropManager")).GetTreeNodeDragType(Node(main, @"Jalrolio\Ohio")));
+				data.SetData(typeof(Hashtable), new Hashtable());
+				Drop(main, Node(main, @"Jalrolio\Workspace"), data);
+				Drop(main, Node(main, @"Jalrolio\Workspace"), data);
+				Click(main, "menuItemRefreshAll");
+				Assert.Equal(1, Folders(main, @"Jalrolio\Workspace").FindAll(delegate(string name) { return name == "Ohio USA"; }).Count);
 				// Add to Workspace from the tree
 				Select(main, @"Jalrolio\Projects\Banking");
 				tree.Focus();
