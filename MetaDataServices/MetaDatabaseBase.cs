@@ -167,7 +167,7 @@ namespace MetaDataServices
 						break;
 
 					case "MetaDataAttrIndex": 
-						sqlForLoad = "select atcid, atccode, atcattrcount from VPATTRINDEX";
+						sqlForLoad = "select atcid, atccode, atcaggcode, atcattrcount from VPATTRINDEX";
 						break;
 
 					case "MetaDataFolder": 
@@ -314,8 +314,8 @@ namespace MetaDataServices
 		}
 
 		/// <summary>
-		/// Reads four columns, but the load select for this type returns only three, with no
-		/// aggregate code.
+		/// Reads the four columns of the load select for this type: id, code, aggregate code
+		/// and attribute count.
 		/// </summary>
 		private MetaDataAttrIndex ReadMetaDataAttrIndex()
 		{

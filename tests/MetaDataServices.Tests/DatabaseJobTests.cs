@@ -318,6 +318,8 @@ namespace MetaDataServices.Tests
 					manager.AttachItemToIndex(first, manager.CreateItem("/tmp/a.txt", "a.txt", 1, DateTime.Now, "FILE", ".txt"));
 					manager.AttachItemToIndex(second, manager.CreateItem("/tmp/b.txt", "b.txt", 1, DateTime.Now, "FILE", ".txt"));
 					manager.FlushAll();
+					// the indexes load with their attribute counts
+					Assert.Equal(1, ((MetaDataAttrIndex)db.LoadHashtable("MetaDataAttrIndex")[first.AttrIndexId.ToUpper()]).AttrIndexAttrCount);
 
 					Assert.Equal(1, db.CleanUpDuplicateIndexes());
 					List<string> names = ItemNames(db.GetIndexItems(first.AttrIndexId));
