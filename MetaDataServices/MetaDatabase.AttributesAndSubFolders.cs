@@ -608,6 +608,12 @@ namespace MetaDataServices
 
 			try
 			{
+				//makes sure the db connection is open
+				if (!this.IsDbOpen())
+				{
+					this.Open();
+				}
+
 				string safeFolderName = (folderName == null) ? null : folderName.Replace("'", "''");
 
 				switch(this.gDbType)

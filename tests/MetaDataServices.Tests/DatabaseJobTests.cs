@@ -142,6 +142,8 @@ namespace MetaDataServices.Tests
 					Assert.Equal(26, db.GetSubFolders(keywords.FolderId).Count);
 
 					MetaDataFolder workspace = Named(top, "Workspace");
+					// a folder of the start folder is found by its name on a connection not yet open
+					Assert.Equal(workspace.FolderId, new MetaDatabase(server, "MetaDataDB", "MSDE").GetRootMetaDataFolderByName("Workspace").FolderId);
 					MetaDataItem item = manager.CreateItem("/tmp/plan.txt", "plan.txt", 12, DateTime.Now, "FILE", ".txt");
 					manager.AttachItemToIndex(workspace.IndexId, item);
 					Assert.Contains("plan.txt", ItemNames(db.GetIndexItems(workspace.IndexId)));
