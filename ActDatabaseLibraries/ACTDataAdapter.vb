@@ -634,7 +634,8 @@ Public Class ACTDataAdapter
 
 		Try
 
-			' Throws for any name without a fixed schema in GetSchemaTable.
+			' Throws for any name without a fixed schema in GetSchemaTable. Its columns stay in
+			' that table, so dataTbl gets new columns of the same names and types.
 			tempTbl = GetSchemaTable(sourceTableName)
 
 			For Each dc In tempTbl.Columns
@@ -646,18 +647,18 @@ Public Class ACTDataAdapter
 						sDatasetColumnName = tableMap.ColumnMappings(dc.ColumnName).DataSetColumn
 						If Not dataTbl.Columns.Contains(sDatasetColumnName) Then
 							dc.ColumnName = sDatasetColumnName
-							dataTbl.Columns.Add(dc)
+							dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 						End If
 					ElseIf MissingMappingAction = System.Data.MissingMappingAction.Passthrough Then
 						If Not dataTbl.Columns.Contains(dc.ColumnName) Then
-							dataTbl.Columns.Add(dc)
+							dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 						End If
 					ElseIf MissingMappingAction = System.Data.MissingMappingAction.Error Then
 						Throw New ApplicationException("Error could not find dataset column mapping for source column " & dc.ColumnName)
 					End If
 				Else
 					If Not dataTbl.Columns.Contains(dc.ColumnName) Then
-						dataTbl.Columns.Add(dc)
+						dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 					End If
 				End If
 			Next

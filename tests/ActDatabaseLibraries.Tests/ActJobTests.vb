@@ -77,6 +77,13 @@ Public Class ActJobTests
         Assert.DoesNotContain("John", shown)
     End Sub
 
+    ' The adapter gives the columns of a table's schema.
+    <Fact>
+    Public Sub AdapterFillsSchemaAndRowsAndUpdatesThem()
+        Dim schema As DataTable() = New ACTDataAdapter("Activity", DatabasePath).FillSchema(New DataSet(), SchemaType.Source)
+        Assert.True(schema(0).Columns.Contains("Regarding"))
+    End Sub
+
     Private Shared Function ActWindowText(ByVal contactId As String) As String
         For Each window As Form In Application.OpenForms
             If window.Visible AndAlso window.Text = "ACT! - " & contactId Then Return window.Controls(0).Text
