@@ -462,13 +462,14 @@ Public Class ACTDataAdapter
 
 		Try
 			allowUpdate = True
-			' Without any mappings, Passthrough updates the dataset table of that name. Under
-			' Ignore an unmapped table updates nothing and returns 0.
+			' Without any mappings, Passthrough updates the dataset table that Fill made for that
+			' ACT object ("ACT_" and its name); a mapped table is found under its dataset name.
+			' Under Ignore an unmapped table updates nothing and returns 0.
 			If (IsNothing(TableMappings) Or TableMappings.Count = 0) And _
 			 MissingMappingAction = MissingMappingAction.Passthrough Then
-				sourceTable = ds.Tables(tableName)
+				sourceTable = ds.Tables(GetDataTableName(db.GetACTObjectFromName(tableName)))
 			ElseIf TableMappings.Contains(tableName) Then
-				sourceTable = ds.Tables(tableName)
+				sourceTable = ds.Tables(TableMappings(tableName).DataSetTable)
 			Else
 				If MissingMappingAction = MissingMappingAction.Error Then
 					Throw New ApplicationException("Table " & tableName & " is not defined in table mappings")
@@ -479,7 +480,7 @@ Public Class ACTDataAdapter
 
 			If allowUpdate Then
 				'update data in ACT object
-				Return Update(ds, sourceTable)
+				Return UpdateACTTable(sourceTable, db.GetACTObjectFromName(tableName))
 			Else
 				Return 0
 			End If

@@ -77,11 +77,17 @@ Public Class ActJobTests
         Assert.DoesNotContain("John", shown)
     End Sub
 
-    ' The adapter gives the columns of a table's schema.
+    ' The adapter gives the columns of a table's schema and the rows of an object, and an update
+    ' of the filled data set finds the table that the fill made.
     <Fact>
     Public Sub AdapterFillsSchemaAndRowsAndUpdatesThem()
         Dim schema As DataTable() = New ACTDataAdapter("Activity", DatabasePath).FillSchema(New DataSet(), SchemaType.Source)
         Assert.True(schema(0).Columns.Contains("Regarding"))
+
+        Dim contacts As New ACTDataAdapter("Contact", DatabasePath)
+        Dim filled As New DataSet()
+        Assert.Equal(3, contacts.Fill(filled))
+        Assert.Equal(0, contacts.Update(filled))
     End Sub
 
     Private Shared Function ActWindowText(ByVal contactId As String) As String
