@@ -135,8 +135,9 @@ namespace MetaDataControls
 						    if ( node.ChangingState == false )
 							    SetNodeCheckedState( node );
 
-                            // Both indeterminate states are painted over the native box and the
-                            // native toggle is cancelled, so Checked stays true for Indeterminate.
+                            // Both indeterminate states are painted over the native box. A click's
+                            // native toggle is cancelled, so Checked stays true for Indeterminate;
+                            // the change that the CheckState setter makes goes through.
                             if ( node.CheckState == TreeNodeCheckState.Indeterminate || node.CheckState == TreeNodeCheckState.IndeterminateUnchecked )
 						    {
 							    //draw mix checked node
@@ -162,7 +163,7 @@ namespace MetaDataControls
 							    } // if
 							    
 							    //cancel event
-							    e.Cancel		= true;
+							    e.Cancel		= !node.ChangingState;
 							
 							    //do rest of stuff
 							    base.OnBeforeCheck( e );

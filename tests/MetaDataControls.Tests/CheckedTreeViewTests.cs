@@ -44,6 +44,13 @@ namespace MetaDataControls.Tests
 				scanned.Checked = true;
 				scanned.Checked = false;
 				Assert.True(scanned.Checked);
+
+				// a node that code sets to the mixed state is ticked and listed as checked
+				MetaDataCheckedTreeNode mixed = new MetaDataCheckedTreeNode("Mixed");
+				tree.Nodes.Add(mixed);
+				mixed.CheckState = TreeNodeCheckState.Indeterminate;
+				Assert.True(mixed.Checked);
+				Assert.Contains(mixed, tree.CheckedNodes);
 				tree.Nodes.Clear();
 				Assert.Equal(0, tree.Nodes.Count);
 			}
