@@ -498,35 +498,35 @@ namespace OutlookLibraries
                 item = GetOutlookObject(entryId, storeId);
                 if (item != null)
                 {
-                    // These casts only check the runtime type; a mismatch throws
-                    // InvalidCastException, which the catch turns into a false return. An unknown
-                    // objectType skips the check and still displays the item.
+                    // These casts to the item interfaces only check the runtime type; a mismatch
+                    // throws InvalidCastException, which the catch turns into a false return. An
+                    // unknown objectType skips the check and still displays the item.
                     switch (objectType)
                     {
                         case "Outlook Appt":
                         case "Outlook Calendar":
-                            item = (Outlook.AppointmentItemClass)item;
+                            item = (Outlook.AppointmentItem)item;
                             break;
                         case "Outlook Journal":
                         case "Outlook Journals":
-                            item = (Outlook.JournalItemClass)item;
+                            item = (Outlook.JournalItem)item;
                             break;
                         case "Outlook Mail":
                         case "Outlook MailItems":
-                            item = (Outlook.MailItemClass)item;
+                            item = (Outlook.MailItem)item;
                             break;
                         case "Outlook Task":
                         case "Outlook Tasks":
-                            item = (Outlook.TaskItemClass)item;
+                            item = (Outlook.TaskItem)item;
                             break;
                         case "Outlook Contact":
                         case "Outlook Contacts":
                         case "Outlook Mail Sender":
-                            item = (Outlook.ContactItemClass)item;
+                            item = (Outlook.ContactItem)item;
                             break;
                         case "Outlook Note":
                         case "Outlook Notes":
-                            item = (Outlook.NoteItemClass)item;
+                            item = (Outlook.NoteItem)item;
                             break;
                     }
 
