@@ -242,15 +242,11 @@ namespace MetaDataServices
                                     switch (gDbType)
                                     {
                                         case JalrolioDbType.Firebird:
+                                            // Only the first day that has an index sets the
+                                            // range; later days add nothing.
                                             if (strSpecialSQL == null)
                                             {
                                                 strSpecialSQL = "SELECT O.OBJID, O.OBJNAME, O.OBJPATH, O.OBJTYPE, O.OBJMODIFIED, O.OBJSIZE, O.OBJAPPID, O.OBJAPPID2 FROM VPOBJECT O WHERE O.OBJMODIFIED BETWEEN '" + now.ToString("yyyy-MM-dd") + "' AND '" + now.AddDays(7.0).ToString("yyyy-MM-dd") + "' ORDER BY O.OBJMODIFIED DESC, O.OBJNAME";
-                                            }
-                                            else
-                                            {
-                                                // Appends the index id to the finished Firebird
-                                                // statement for every later day that has an index.
-                                                strSpecialSQL = strSpecialSQL + ", '" + index.AttrIndexId + "'";
                                             }
                                             continue;
                                         case JalrolioDbType.MSDE:
