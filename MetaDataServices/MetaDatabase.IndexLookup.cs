@@ -523,7 +523,9 @@ namespace MetaDataServices
                 }
                 else if (this.gDbType == JalrolioDbType.Firebird)
                 {
-                    hash = "MD5SUM(" + attrString + ") ";
+                    string withoutQuotes = attrString.Replace("','", "");
+                    withoutQuotes = withoutQuotes.Replace("'", "");
+                    hash = "MD5SUM('" + withoutQuotes + "') ";
                     checksum = hash;
                 }
                 else 
