@@ -664,7 +664,8 @@ namespace MetaDataForms
 				ActListViewItem lvItem = null;
 
 				// "Name" and "Description" also match, so contacts fill the default columns too.
-				// There is no "Modified" case, so the date column stays empty.
+				// The company is not kept with a contact item, so its cell stays blank. There is
+				// no "Modified" case, so the date column stays empty.
 				foreach(ColumnHeader header in this.lView.Columns)
 				{
 					switch(header.Text)
@@ -681,6 +682,9 @@ namespace MetaDataForms
 							{
 								lvItem.SubItems.Add(metaDataItem.ItemName);
 							}
+							break;
+						case "Company":
+							lvItem.SubItems.Add("");
 							break;
 						case "Description":
 						case "Email Address":
