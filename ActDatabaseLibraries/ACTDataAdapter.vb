@@ -462,13 +462,14 @@ Public Class ACTDataAdapter
 
 		Try
 			allowUpdate = True
-			' Without any mappings, Passthrough updates the dataset table of that name. Under
-			' Ignore an unmapped table updates nothing and returns 0.
+			' Without any mappings, Passthrough updates the dataset table that Fill made for that
+			' ACT object ("ACT_" and its name); a mapped table is found under its dataset name.
+			' Under Ignore an unmapped table updates nothing and returns 0.
 			If (IsNothing(TableMappings) Or TableMappings.Count = 0) And _
 			 MissingMappingAction = MissingMappingAction.Passthrough Then
-				sourceTable = ds.Tables(tableName)
+				sourceTable = ds.Tables(GetDataTableName(db.GetACTObjectFromName(tableName)))
 			ElseIf TableMappings.Contains(tableName) Then
-				sourceTable = ds.Tables(tableName)
+				sourceTable = ds.Tables(TableMappings(tableName).DataSetTable)
 			Else
 				If MissingMappingAction = MissingMappingAction.Error Then
 					Throw New ApplicationException("Table " & tableName & " is not defined in table mappings")
@@ -479,7 +480,7 @@ Public Class ACTDataAdapter
 
 			If allowUpdate Then
 				'update data in ACT object
-				Return Update(ds, sourceTable)
+				Return UpdateACTTable(sourceTable, db.GetACTObjectFromName(tableName))
 			Else
 				Return 0
 			End If
@@ -634,7 +635,8 @@ Public Class ACTDataAdapter
 
 		Try
 
-			' Throws for any name without a fixed schema in GetSchemaTable.
+			' Throws for any name without a fixed schema in GetSchemaTable. Its columns stay in
+			' that table, so dataTbl gets new columns of the same names and types.
 			tempTbl = GetSchemaTable(sourceTableName)
 
 			For Each dc In tempTbl.Columns
@@ -646,18 +648,18 @@ Public Class ACTDataAdapter
 						sDatasetColumnName = tableMap.ColumnMappings(dc.ColumnName).DataSetColumn
 						If Not dataTbl.Columns.Contains(sDatasetColumnName) Then
 							dc.ColumnName = sDatasetColumnName
-							dataTbl.Columns.Add(dc)
+							dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 						End If
 					ElseIf MissingMappingAction = System.Data.MissingMappingAction.Passthrough Then
 						If Not dataTbl.Columns.Contains(dc.ColumnName) Then
-							dataTbl.Columns.Add(dc)
+							dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 						End If
 					ElseIf MissingMappingAction = System.Data.MissingMappingAction.Error Then
 						Throw New ApplicationException("Error could not find dataset column mapping for source column " & dc.ColumnName)
 					End If
 				Else
 					If Not dataTbl.Columns.Contains(dc.ColumnName) Then
-						dataTbl.Columns.Add(dc)
+						dataTbl.Columns.Add(dc.ColumnName, dc.DataType)
 					End If
 				End If
 			Next

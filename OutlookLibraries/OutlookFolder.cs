@@ -319,10 +319,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetNext();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -350,10 +354,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetNext();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -381,10 +389,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetPrevious();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -412,10 +424,14 @@ namespace OutlookLibraries
 				{
 					return null;
 				}
-				// check if we have a valid item otherwise just return
-				if(!this.IsValidType(item))
+				// skip items of another type; the end of the list gives null
+				while(!this.IsValidType(item))
 				{
-					return null;
+					item = queryItems.GetPrevious();
+					if(item == null)
+					{
+						return null;
+					}
 				}
 				OutlookItem realItem = new OutlookItem(item, item.GetType(), folder.StoreID);
 				if(realItem == null)
@@ -434,17 +450,8 @@ namespace OutlookLibraries
 		{
 			try
 			{
-				int count = 0;
-				try
-				{
-					// If the COM call fails, the count is 0 instead of an error. This makes a
-					// dropped connection look like an empty folder.
-					count = queryItems.Count;
-				}
-				catch
-				{
-					count = 0;
-				}
+				// A failed COM call is an error, not an empty folder.
+				int count = queryItems.Count;
 				return count;
 			}
 			catch(Exception err)
@@ -1341,10 +1348,9 @@ namespace OutlookLibraries
 					// lastSync is moved forward before the query runs, so items changed while the
 					// loop is running fall after the new mark and are caught by the next tick.
 					lastSync = System.DateTime.Now;
-					// This filter uses a strict ">" while the other date queries use ">=", so an
-					// item changed in the same minute as the last sync is skipped here. The format
-					// string keeps no seconds.
-					Items folderItems = folder.Items.Restrict("[LastModificationTime] > '" + syncTimeString + "'");
+					// The format string keeps no seconds, so ">=" also takes an item changed in
+					// the same minute as the last sync, as the other date queries do.
+					Items folderItems = folder.Items.Restrict("[LastModificationTime] >= '" + syncTimeString + "'");
 					if(folderItems != null)
 					{
 						// The count is read once into totalCount, so the loop bound stays fixed

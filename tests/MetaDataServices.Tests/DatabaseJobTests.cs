@@ -142,6 +142,8 @@ namespace MetaDataServices.Tests
 					Assert.Equal(26, db.GetSubFolders(keywords.FolderId).Count);
 
 					MetaDataFolder workspace = Named(top, "Workspace");
+					// a folder of the start folder is found by its name on a connection not yet open
+					Assert.Equal(workspace.FolderId, new MetaDatabase(server, "MetaDataDB", "MSDE").GetRootMetaDataFolderByName("Workspace").FolderId);
 					MetaDataItem item = manager.CreateItem("/tmp/plan.txt", "plan.txt", 12, DateTime.Now, "FILE", ".txt");
 					manager.AttachItemToIndex(workspace.IndexId, item);
 					Assert.Contains("plan.txt", ItemNames(db.GetIndexItems(workspace.IndexId)));
@@ -188,6 +190,13 @@ namespace MetaDataServices.Tests
 						Assert.Equal(new string[] { "budget.txt", "notes.txt" }, names);
 						MetaDataFolder letters = Named(db.GetSubFolders(folder.FolderId), "letters");
 						Assert.Equal(new string[] { "reply.txt" }, ItemNames(db.GetIndexItems(letters.IndexId)));
+
+						// a scanner given no extension table takes files of every type
+						MetaFileScanner all = new MetaFileScanner(manager, dir);
+						all.ThreadError += delegate(object sender, ThreadErrorArgs e) { error = e.ErrorException; };
+						all.Scan();
+						Assert.Null(error);
+						Assert.Equal(4, all.ScannedFiles);
 						db.Close();
 					}
 					finally
@@ -311,6 +320,8 @@ namespace MetaDataServices.Tests
 					manager.AttachItemToIndex(first, manager.CreateItem("/tmp/a.txt", "a.txt", 1, DateTime.Now, "FILE", ".txt"));
 					manager.AttachItemToIndex(second, manager.CreateItem("/tmp/b.txt", "b.txt", 1, DateTime.Now, "FILE", ".txt"));
 					manager.FlushAll();
+					// the indexes load with their attribute counts
+					Assert.Equal(1, ((MetaDataAttrIndex)db.LoadHashtable("MetaDataAttrIndex")[first.AttrIndexId.ToUpper()]).AttrIndexAttrCount);
 
 					Assert.Equal(1, db.CleanUpDuplicateIndexes());
 					List<string> names = ItemNames(db.GetIndexItems(first.AttrIndexId));
