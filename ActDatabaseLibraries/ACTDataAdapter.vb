@@ -139,6 +139,8 @@ Public Class ACTDataAdapter
 		End Try
 	End Sub
 	Public Sub New(ByVal command As ACTCommand, ByVal database As ACTConnection)
+		' The command names the table, and the chained constructor sets the defaults and mappings.
+		Me.New(command.PrimaryTable, database)
 		Try
 			moCommand = command
 			db = database
@@ -940,7 +942,7 @@ Public Class ACTDataAdapter
 		Dim ds As System.Data.DataSet
 		Dim dt, dtGroupMembers As System.Data.DataTable
 		Dim iTotalRows, iRowsFilled As Integer
-		Dim sTableName, sGroupMembers As String
+		Dim sTableName, sGroupMembers, sGroupMembersTable As String
 		Dim tblMap As System.Data.Common.DataTableMapping
 		Dim sSourceTableName As String
 		Dim schemaTable As DataTable
@@ -961,10 +963,25 @@ Public Class ACTDataAdapter
 
 			' Table lookup order: an explicit mapping first. Otherwise, under Passthrough, the
 			' dataset table named "ACT_" plus the object name is used. If that table is absent,
-			' MissingSchemaAction decides whether it is built from GetTable, skipped or an error.
+			' MissingSchemaAction decides whether it is built from GetTable (under the mapped
+			' names), skipped or an error.
 			If Not IsNothing(TableMappings) And TableMappings.Contains(sTableName) Then
 				tblMap = TableMappings(sTableName)
-				dt = inputDS.Tables(tblMap.DataSetTable)
+				If inputDS.Tables.Contains(tblMap.DataSetTable) Then
+					dt = inputDS.Tables(tblMap.DataSetTable)
+				ElseIf MissingSchemaAction = System.Data.MissingSchemaAction.Add Or MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey Then
+					'build the table under its mapped table and column names
+					dt = GetTable(actDbObject)
+					dt.TableName = tblMap.DataSetTable
+					For Each colMap As DataColumnMapping In tblMap.ColumnMappings
+						If dt.Columns.Contains(colMap.SourceColumn) Then dt.Columns(colMap.SourceColumn).ColumnName = colMap.DataSetColumn
+					Next
+					inputDS.Tables.Add(dt)
+				ElseIf MissingSchemaAction = MissingSchemaAction.Ignore Then
+					allowFill = False
+				ElseIf MissingSchemaAction = MissingSchemaAction.Error Then
+					Throw New ApplicationException("The table " & tblMap.DataSetTable & " is missing from the schema.")
+				End If
 			ElseIf MissingMappingAction = System.Data.MissingMappingAction.Passthrough Then
 				If inputDS.Tables.Contains(GetDataTableName(actDbObject)) Then
 					dt = inputDS.Tables(GetDataTableName(actDbObject))
@@ -986,14 +1003,25 @@ Public Class ACTDataAdapter
 			End If
 
 			' Groups need a second table, ACT_GroupMembers, and a nested relation on ACT_Group_Id
-			' so members sit under their group. The relation is added only if dt does not already
-			' have it, so repeat fills do not add it twice.
+			' so members sit under their group. The relation is added only if both tables are there
+			' to fill and dt does not already have it, so repeat fills do not add it twice.
 			If actDbObject.Name = "Group" Then
 				sGroupMembers = "ACT_GroupMembers"
 				If Not IsNothing(TableMappings) And TableMappings.Contains(sGroupMembers) Then
 
-					tblMap = TableMappings(sGroupMembers)
-					dtGroupMembers = inputDS.Tables(tblMap.DataSetTable)
+					'the members' mapping names their table; the group rows keep the group's mapping
+					sGroupMembersTable = TableMappings(sGroupMembers).DataSetTable
+					If inputDS.Tables.Contains(sGroupMembersTable) Then
+						dtGroupMembers = inputDS.Tables(sGroupMembersTable)
+					ElseIf MissingSchemaAction = System.Data.MissingSchemaAction.Add Or MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey Then
+						dtGroupMembers = New ACT_Schema.ACT_GroupMembersDataTable
+						dtGroupMembers.TableName = sGroupMembersTable
+						inputDS.Tables.Add(dtGroupMembers)
+					ElseIf MissingSchemaAction = MissingSchemaAction.Ignore Then
+						allowFill = False
+					ElseIf MissingSchemaAction = MissingSchemaAction.Error Then
+						Throw New ApplicationException("The table " & sGroupMembersTable & " is missing from the schema.")
+					End If
 				ElseIf MissingMappingAction = System.Data.MissingMappingAction.Passthrough Then
 					If inputDS.Tables.Contains(sGroupMembers) Then
 						dtGroupMembers = inputDS.Tables(sGroupMembers)
@@ -1013,7 +1041,7 @@ Public Class ACTDataAdapter
 						allowFill = False
 					End If
 				End If
-				If Not dt.ChildRelations.Contains("ACT_Group_ACT_GroupMembers") Then
+				If allowFill AndAlso Not dt.ChildRelations.Contains("ACT_Group_ACT_GroupMembers") Then
 					'add data parent and data child to parent in master-child relation in the table schema
 					dr = New DataRelation("ACT_Group_ACT_GroupMembers", dt.Columns("ACT_Group_Id"), dtGroupMembers.Columns("ACT_Group_Id"))
 					dr.Nested = True

@@ -1,3 +1,4 @@
+Imports System.Data.Common
 Imports System.IO
 Imports System.Windows.Forms
 Imports ActDatabaseLibraries
@@ -88,6 +89,28 @@ Public Class ActJobTests
         Dim filled As New DataSet()
         Assert.Equal(3, contacts.Fill(filled))
         Assert.Equal(0, contacts.Update(filled))
+
+        ' An adapter made from a command reads the command's table.
+        Dim command As New ACTCommand()
+        command.PrimaryTable = "Contact"
+        Assert.Equal(3, New ACTDataAdapter(command, New ACTConnection(DatabasePath)).Fill(New DataSet()))
+
+        ' A mapped table that the data set lacks is made under its mapped names, or skipped
+        ' under Ignore, as groups are when their tables are missing.
+        Dim mapped As New ACTDataAdapter("Contact", DatabasePath)
+        mapped.TableMappings.Add(New DataTableMapping("Contact", "People", New DataColumnMapping() {New DataColumnMapping("First Name", "FirstName")}))
+        Dim people As New DataSet()
+        Assert.Equal(3, mapped.Fill(people))
+        Assert.Equal("John", people.Tables("People").Rows(0)("FirstName"))
+        mapped.MissingSchemaAction = MissingSchemaAction.Ignore
+        Assert.Equal(0, mapped.Fill(New DataSet()))
+        Dim groups As New ACTDataAdapter("Group", DatabasePath)
+        groups.TableMappings.Add("ACT_GroupMembers", "Members")
+        Dim grouped As New DataSet()
+        groups.Fill(grouped)
+        Assert.Equal("Members", grouped.Tables("ACT_Group").ChildRelations(0).ChildTable.TableName)
+        groups.MissingSchemaAction = MissingSchemaAction.Ignore
+        Assert.Equal(0, groups.Fill(New DataSet()))
     End Sub
 
     Private Shared Function ActWindowText(ByVal contactId As String) As String
