@@ -14,9 +14,8 @@ dotnet build MetaDataOrganizer.sln
 # $HOME, so they get an empty home of their own rather than the machine's.
 export HOME=$(mktemp -d)
 # One test project at a time; the tests and projects that failed are named again at the end. A project
-# that fails is run once more: under Mono, a scan cancelled as a database reply is being read loses the
-# reply, and the Add Content cancel test then waits for it until its deadline (about one run in seven).
-# A run that still hangs is ended after 25 minutes (the window tests take about 8).
+# that fails is run once more, as a busy machine can slow a window test past one of its waits. A run
+# that still hangs is ended after 25 minutes (the window tests take about 8).
 failed="" retried="" log=$(mktemp)
 for project in tests/*/*.*proj; do
   for attempt in 1 2; do

@@ -121,11 +121,12 @@ namespace GoogleSearchLibraries
                 }
 
                 // Mono's read-only grid breaks its current cell for good when rows come into its
-                // bound list while that is empty (no current row): it is unbound while the load
-                // ends and bound again after it, on the first row.
+                // bound list while that is empty (no current row): it is bound to an empty copy
+                // while the load ends, never to nothing, as the page label read from the search
+                // thread needs a table, and bound again after it, on the first row.
                 if (empty)
                 {
-                    this.DataSource = null;
+                    this.DataSource = dTable.Clone();
                 }
                 dTable.EndLoadData();
                 if (empty)

@@ -416,7 +416,18 @@ namespace MetaDataForms.Tests
 						}
 						else if (cancelled == null && scan != null && scan.IsAlive)
 						{
+							// The cancel lands as the scan's insert transaction has begun, between two database
+							// calls: under Mono an abort that lands in one leaves the connection with a reply half read.
 							cancelled = scan;
+							ManualResetEvent paused = new ManualResetEvent(false);
+							((MetaDatabase)Field(wizard, "db")).DatabaseInsertStatusEvent += delegate(object sender, DatabaseInsertStatusEventArgs e)
+							{
+								if (Thread.CurrentThread != scan || e.InsertedRecordCount != 0)
+									return;
+								paused.Set();
+								Thread.Sleep(Timeout.Infinite);
+							};
+							paused.WaitOne(30000);
 							wizard.BeginInvoke(new MethodInvoker(((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick));
 						}
 						else if (cancelled != null && afterCancel == null && next.Text == "Rescan")

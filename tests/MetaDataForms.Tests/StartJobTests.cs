@@ -39,7 +39,9 @@ namespace MetaDataForms.Tests
 					catch (ArgumentException) { continue; }
 					foreach (Form form in forms)
 					{
-						if (form == null || !form.IsHandleCreated || !form.Visible)
+						// Under Mono a form counts as shown, with a handle, while its Load runs inside the
+						// handle's making, and until that ends Invoke runs on the calling thread.
+						if (form == null || !form.IsHandleCreated || !form.Visible || !form.InvokeRequired)
 							continue;
 						Form shown = form;
 						try
