@@ -398,11 +398,10 @@ namespace MetaDataForms.Tests
 				{
 					Thread cancelled = null;
 					string afterCancel = null;
-					bool rerun = false;
+					bool rerun = false, hooked = false;
 					Action<Form, string> user = delegate(Form wizard, string page)
 					{
 						Button next = (Button)wizard.Controls.Find("buttonNext", true)[0];
-						Thread scan = (Thread)Field(wizard, "fileThread");
 						if (page == "tabPageRescan" && afterCancel == null)
 							((RadioButton)wizard.Controls.Find("radioButtonClear", true)[0]).Checked = true;
 						else if (page == "tabPageRescan")
@@ -413,22 +412,20 @@ namespace MetaDataForms.Tests
 							TreeNode ticked = TickFolder(wizard, folder);
 							ticked.Expand();
 							Find(ticked.Nodes, "Skipped").Checked = false;
-						}
-						else if (cancelled == null && scan != null && scan.IsAlive)
-						{
-							// The cancel lands as the scan's insert transaction has begun, between two database
-							// calls: under Mono an abort that lands in one leaves the connection with a reply half read.
-							cancelled = scan;
-							ManualResetEvent paused = new ManualResetEvent(false);
+							if (hooked)
+								return;
+							hooked = true;
+							// The cancel lands as the file scan's first insert transaction has begun, between two
+							// database calls: under Mono an abort that lands in one leaves the connection with a
+							// reply half read. The scan waits there for it.
 							((MetaDatabase)Field(wizard, "db")).DatabaseInsertStatusEvent += delegate(object sender, DatabaseInsertStatusEventArgs e)
 							{
-								if (Thread.CurrentThread != scan || e.InsertedRecordCount != 0)
+								if (cancelled != null || e.InsertedRecordCount != 0 || Thread.CurrentThread != Field(wizard, "fileThread"))
 									return;
-								paused.Set();
+								cancelled = Thread.CurrentThread;
+								wizard.BeginInvoke(new MethodInvoker(delegate() { ((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick(); }));
 								Thread.Sleep(Timeout.Infinite);
 							};
-							paused.WaitOne(30000);
-							wizard.BeginInvoke(new MethodInvoker(((Button)wizard.Controls.Find("buttonClose", true)[0]).PerformClick));
 						}
 						else if (cancelled != null && afterCancel == null && next.Text == "Rescan")
 						{
